@@ -1,0 +1,51 @@
+Partial Class frmRTNRecordManagement
+    Inherits DevExpress.XtraEditors.XtraForm
+
+    Friend WithEvents BarManagerRecordMgr As DevExpress.XtraBars.BarManager
+    Friend WithEvents StatusBarRecordMgr As DevExpress.XtraBars.Bar
+    Friend WithEvents barDockControlTop As DevExpress.XtraBars.BarDockControl
+    Friend WithEvents barDockControlBottom As DevExpress.XtraBars.BarDockControl
+    Friend WithEvents barDockControlLeft As DevExpress.XtraBars.BarDockControl
+    Friend WithEvents barDockControlRight As DevExpress.XtraBars.BarDockControl
+    Friend WithEvents NavBarControl1 As DevExpress.XtraNavBar.NavBarControl
+    Friend WithEvents NbRecord As DevExpress.XtraNavBar.NavBarGroup
+    Friend WithEvents nbiNewRecord As DevExpress.XtraNavBar.NavBarItem
+    Friend WithEvents nbiSearchEdit As DevExpress.XtraNavBar.NavBarItem
+    Friend WithEvents nbiAuditLogRecord As DevExpress.XtraNavBar.NavBarItem
+    Friend WithEvents nbRecordSeries As DevExpress.XtraNavBar.NavBarGroup
+    Friend WithEvents nbiCustomFields As DevExpress.XtraNavBar.NavBarItem
+    Friend WithEvents nbiHoldType As DevExpress.XtraNavBar.NavBarItem
+    Friend WithEvents nbiFicalYear As DevExpress.XtraNavBar.NavBarItem
+    Friend WithEvents nbCirculation As DevExpress.XtraNavBar.NavBarGroup
+    Friend WithEvents nbiCo As DevExpress.XtraNavBar.NavBarItem
+    Friend WithEvents nbiAuditlogCircu As DevExpress.XtraNavBar.NavBarItem
+    Friend WithEvents nbDisposition As DevExpress.XtraNavBar.NavBarGroup
+    Friend WithEvents nbiCreateBatch As DevExpress.XtraNavBar.NavBarItem
+    Friend WithEvents nbiOpenBatch As DevExpress.XtraNavBar.NavBarItem
+    Friend WithEvents nbiApprovedBatch As DevExpress.XtraNavBar.NavBarItem
+    Friend WithEvents nbiDisposedBatch As DevExpress.XtraNavBar.NavBarItem
+    Friend WithEvents nbiAuditLogDispo As DevExpress.XtraNavBar.NavBarItem
+    Friend WithEvents nbiRecordSeriesViewEdit As DevExpress.XtraNavBar.NavBarItem
+    Friend WithEvents BarLargeButtonItem1 As DevExpress.XtraBars.BarLargeButtonItem
+    Friend WithEvents grpRecordMgmt As DevExpress.XtraEditors.GroupControl
+    Friend WithEvents imgReCmgrSmall As DevExpress.Utils.ImageCollection
+    Friend WithEvents tcRecordMgmt As DevExpress.XtraTab.XtraTabControl
+    Friend WithEvents tpAuditlogRecord As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents tpCustomFields As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents tpHoldType As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents tpCheckOut As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents tpCirculation As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents pnlCOUserSettings As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents lblDefaultRem As DevExpress.XtraEditors.LabelControl
+    Friend WithEvents spnCOEmailReminder As DevExpress.XtraEditors.SpinEdit
+    Friend WithEvents chkCOEmailReminder As DevExpress.XtraEditors.CheckEdit
+    Friend WithEvents spnCODueTime As DevExpress.XtraEditors.SpinEdit
+    Friend WithEvents cmdAddCOUser As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents cmdEditCOUser As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents cmdDeleteCOUser As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents gdCOUsers As DevExpress.XtraGrid.GridControl
+    Friend WithEvents gvCOUsers As DevExpress.XtraGrid.Views.Grid.GridView
+    Friend WithEvents tpFiscalYear As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents pnlFiscalYear As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents cmdEditFY As DevExpress.XtraEditors.SimpleButton
+End Class

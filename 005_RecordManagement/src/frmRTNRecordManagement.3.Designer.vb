@@ -1,0 +1,49 @@
+Partial Class frmRTNRecordManagement
+    Inherits DevExpress.XtraEditors.XtraForm
+
+    Friend WithEvents cmdDeleteFY As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents cmdAddFY As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents gdYearDefinition As DevExpress.XtraGrid.GridControl
+    Friend WithEvents gvYearDefinition As DevExpress.XtraGrid.Views.Grid.GridView
+    Friend WithEvents RepositoryItemDateEdit1 As DevExpress.XtraEditors.Repository.RepositoryItemDateEdit
+    Friend WithEvents tpSecurity As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents cmdEditRTNSecurity As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents cmdAddRTNSecurity As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents cmdRemoveRTNSecurity As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents gdRTNRight As DevExpress.XtraGrid.GridControl
+    Friend WithEvents gvRTNRight As DevExpress.XtraGrid.Views.Grid.GridView
+    Friend WithEvents tpRecordSeries As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents CmdNewRecordSeriesRoot As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents cmdEditDeleteSeries As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents cmdEditRecordSeries As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents CmdNewRecordSeries As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents trvRecordSeries As DevExpress.XtraTreeList.TreeList
+    Friend WithEvents pnlCirculation As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents pnlSecurity As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents pnlRecordSeries As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents tpSearchRecords As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents pnlSearchRecords As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents cmdEditRecord As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents gdRecordsSearch As DevExpress.XtraGrid.GridControl
+    Friend WithEvents gvRecordsSearch As DevExpress.XtraGrid.Views.Grid.GridView
+    Friend WithEvents GridView1 As DevExpress.XtraGrid.Views.Grid.GridView
+    Friend WithEvents pnlHoldType As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents cmdEditHoldtype As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents cmdDeleteHoldtype As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents cmdAddHoldtype As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents gdHoldType As DevExpress.XtraGrid.GridControl
+    Friend WithEvents gvHoldType As DevExpress.XtraGrid.Views.Grid.GridView
+    Friend WithEvents RepositoryItemDateEdit2 As DevExpress.XtraEditors.Repository.RepositoryItemDateEdit
+    Friend WithEvents tpOpenBatch As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents pnlOpenBatch As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents cmdViewOpenBatch As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents gdOpenBatch As DevExpress.XtraGrid.GridControl
+    Friend WithEvents gvOpenBatch As DevExpress.XtraGrid.Views.Grid.GridView
+    Friend WithEvents tpApprovedBatch As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents pnlApprovedBatch As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents cmdViewApprovedBatch As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents gdApprovedBatch As DevExpress.XtraGrid.GridControl
+    Friend WithEvents gvApprovedBatch As DevExpress.XtraGrid.Views.Grid.GridView
+    Friend WithEvents tpDisposedBatch As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents pnlDestroyedBatch As DevExpress.XtraEditors.PanelControl
+End Class
