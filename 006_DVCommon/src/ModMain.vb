@@ -800,4 +800,21 @@ Public Module ModMain
 
     Public Const strProfile_Sep = "♠" ' it is used as a delimiter for strong combinations
 
+    ''' <summary>
+    ''' Decrypts a password kept in the registry (DBpwd, DVSBSa) with the key set the other parts
+    ''' use for those values.
+    ''' </summary>
+    Public Function DecryptString(ByVal cipherText As String) As String
+        Return Decrypt(cipherText, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
+    End Function
+
+    Public Function GetSQLConnectionStringBuilder(ByVal instance As String, ByVal userId As String, ByVal password As String, ByVal database As String) As String
+        Dim builder As New System.Data.SqlClient.SqlConnectionStringBuilder
+        builder.DataSource = instance
+        builder.InitialCatalog = database
+        builder.UserID = userId
+        builder.Password = password
+        Return builder.ConnectionString
+    End Function
+
 End Module
