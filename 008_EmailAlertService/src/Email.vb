@@ -804,7 +804,7 @@ Public Class Email
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         components = New System.ComponentModel.Container()
-        Me.ServiceName = "Service1"
+        Me.ServiceName = "MelranexAlerts"
     End Sub
 
 End Class
