@@ -41,7 +41,7 @@ Partial Class WF_Email
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         components = New System.ComponentModel.Container()
-        Me.ServiceName = "Service1"
+        Me.ServiceName = "MelranexJobs"
     End Sub
 
 End Class

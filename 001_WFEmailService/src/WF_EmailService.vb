@@ -1482,11 +1482,11 @@ Partial Public Class WF_Email
         Try
             Dim DriveLetter As String
             Dim cbRemoteName As Integer
-            Dim RemoteName As Text.StringBuilder
+            Dim RemoteName As System.Text.StringBuilder
             Dim ResultUNC As String
 
             cbRemoteName = 255
-            RemoteName = New Text.StringBuilder(cbRemoteName)
+            RemoteName = New System.Text.StringBuilder(cbRemoteName)
             DriveLetter = Left(strPath, 2)
             ResultUNC = WNetGetConnection(DriveLetter, RemoteName, cbRemoteName)
             Select Case ResultUNC
