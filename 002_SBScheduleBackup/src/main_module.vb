@@ -89,9 +89,9 @@ Module main_module
             End If
             DBName = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DBName")
             SApwd = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SAPwd")
-            SApwd = main_module.Decrypt(SApwd, "PASSPHRASE_HERE", "SALT_HERE", "MD5", 9, "INIT_VECTOR_16CH", 192)
+            SApwd = main_module.Decrypt(SApwd, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
             DVsa = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DVSBSa")
-            DVsa = main_module.Decrypt(DVsa, "PASSPHRASE_HERE", "SALT_HERE", "MD5", 9, "INIT_VECTOR_16CH", 192)
+            DVsa = main_module.Decrypt(DVsa, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
             ' connect timeout=0 waits for a connection without limit. The login is the fixed
             ' DVSBSA account with the decrypted DVsa password.
             constr = "Data Source=" & sqlInstanceName & ";Initial Catalog=" & DBName & ";connect timeout=0;MultipleActiveResultSets=True;User ID=" & "DVSBSA" & ";Password=" & DVsa
@@ -557,7 +557,7 @@ Module main_module
                         ' "manual", then End stops the current process. The new process sees
                         ' "manual" and runs FullBackup before continuing, so the differential is
                         ' replaced by a fresh full set.
-                        System.Diagnostics.Process.Start(Application.StartupPath + "\dvScheduleBackup.exe", "\I")
+                        System.Diagnostics.Process.Start(Application.StartupPath + "\dvScheduleBackup.exe", """\I""")
                         End
                     Else 'Stop after one attempt
                         Throw ex
