@@ -254,3 +254,33 @@ BEGIN
     RETURN 'F'
 END
 GO
+
+-- Item @N (1-based) of the list @LIST whose items are separated by @SEP; a separator at the very end
+-- closes the last item. NULL when the list has fewer items.
+CREATE FUNCTION [dbo].[GETLISTITEM] (@LIST NVARCHAR(MAX), @SEP NVARCHAR(5), @N INT)
+RETURNS NVARCHAR(4000)
+AS
+BEGIN
+    DECLARE @REST NVARCHAR(MAX)
+    DECLARE @P INT
+    DECLARE @I INT
+    IF @LIST IS NULL OR @LIST = ''
+        RETURN NULL
+    SET @REST = @LIST
+    SET @I = 1
+    WHILE @I < @N
+    BEGIN
+        SET @P = CHARINDEX(@SEP, @REST)
+        IF @P = 0
+            RETURN NULL
+        SET @REST = SUBSTRING(@REST, @P + LEN(@SEP), 2147483647)
+        IF @REST = ''
+            RETURN NULL
+        SET @I = @I + 1
+    END
+    SET @P = CHARINDEX(@SEP, @REST)
+    IF @P = 0
+        RETURN @REST
+    RETURN LEFT(@REST, @P - 1)
+END
+GO
