@@ -1,0 +1,303 @@
+// Stand-in for DevExpress.XtraGrid (GridControl, columns, hit info) of the DevExpress WinForms suite:
+// a GridControl is a WinForms control holding a DataGridView that shows the DataSource of its
+// MainView; the views (GridView.cs) answer rows, cells, focus and selection from the bound list.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Data;
+using System.Drawing;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using DevExpress.Utils;
+using DevExpress.XtraEditors.Repository;
+using DevExpress.XtraGrid.Columns;
+using DevExpress.XtraGrid.Views.Base;
+using DevExpress.XtraGrid.Views.Grid;
+
+namespace DevExpress.XtraGrid
+{
+    public class GridControl : UserControl, ISupportInitialize
+    {
+        public const int InvalidRowHandle = -2147483648;
+        public const int NewItemRowHandle = -2147483647;
+        public const int AutoFilterRowHandle = -2147483646;
+
+        internal readonly DataGridView Grid;
+        BaseView mainView;
+        object dataSource;
+        string dataMember = "";
+
+        public GridControl()
+        {
+            Grid = new GridDataGridView { Dock = DockStyle.Fill, AutoGenerateColumns = false, AllowUserToAddRows = false,
+                AllowUserToDeleteRows = false, AllowUserToResizeRows = false, BackgroundColor = SystemColors.Window,
+                BorderStyle = BorderStyle.None, RowHeadersWidth = 24 };
+            Grid.DataError += (s, e) => e.ThrowException = false;
+            Controls.Add(Grid);
+            Size = new Size(400, 200);
+        }
+
+        public BaseView MainView
+        {
+            get => mainView;
+            set
+            {
+                if (mainView == value) return;
+                mainView?.Detach();
+                mainView = value;
+                if (value != null) { value.GridControl = this; if (!ViewCollection.Contains(value)) ViewCollection.Add(value); value.Attach(); }
+            }
+        }
+        public BaseView DefaultView => mainView;
+        public BaseView FocusedView { get => mainView; set { } }
+        public List<BaseView> ViewCollection { get; } = new List<BaseView>();
+        public List<BaseView> Views => ViewCollection;
+        public RepositoryItemList RepositoryItems { get; } = new RepositoryItemList();
+        public List<object> ExternalRepository { get; } = new List<object>();
+        public GridLevelTree LevelTree { get; } = new GridLevelTree();
+        public bool UseEmbeddedNavigator { get; set; }
+        public bool ShowOnlyPredefinedDetails { get; set; }
+        public DevExpress.LookAndFeel.UserLookAndFeel LookAndFeel { get; } = new DevExpress.LookAndFeel.UserLookAndFeel(null);
+        public object EmbeddedNavigator { get; } = new object();
+
+        [DefaultValue(null)]
+        public object DataSource
+        {
+            get => dataSource;
+            set { dataSource = value; mainView?.DataChanged(); }
+        }
+        [DefaultValue("")]
+        public string DataMember
+        {
+            get => dataMember;
+            set { dataMember = value ?? ""; mainView?.DataChanged(); }
+        }
+
+        public void RefreshDataSource() => mainView?.DataChanged();
+        public void BeginUpdate() => Grid.SuspendLayout();
+        public void EndUpdate() { Grid.ResumeLayout(); mainView?.LayoutChanged(); }
+        public void BeginInit() { }
+        public void EndInit() => mainView?.LayoutChanged();
+        public void ForceInitialize() => mainView?.LayoutChanged();
+
+        protected override void OnHandleCreated(EventArgs e)
+        {
+            base.OnHandleCreated(e);
+            mainView?.LayoutChanged();
+        }
+
+        // Printing and export go through the printing stand-in (the view's rows as a table).
+        public void ShowPrintPreview() => DevExpress.XtraPrinting.GridTable.Preview(this, Name);
+        public void ShowRibbonPrintPreview() => ShowPrintPreview();
+        public void Print() => ShowPrintPreview();
+        public void ExportToCsv(string path) => DevExpress.XtraPrinting.Exporter.Write(DevExpress.XtraPrinting.GridTable.From(this), path, "csv");
+        public void ExportToText(string path) => DevExpress.XtraPrinting.Exporter.Write(DevExpress.XtraPrinting.GridTable.From(this), path, "txt");
+        public void ExportToPdf(string path) => DevExpress.XtraPrinting.Exporter.Write(DevExpress.XtraPrinting.GridTable.From(this), path, "pdf");
+        public void ExportToXls(string path) => DevExpress.XtraPrinting.Exporter.Write(DevExpress.XtraPrinting.GridTable.From(this), path, "xls");
+        public void ExportToXlsx(string path) => DevExpress.XtraPrinting.Exporter.Write(DevExpress.XtraPrinting.GridTable.From(this), path, "xlsx");
+        public void ExportToHtml(string path) => DevExpress.XtraPrinting.Exporter.Write(DevExpress.XtraPrinting.GridTable.From(this), path, "html");
+
+        public class RepositoryItemList : List<RepositoryItem>
+        {
+            public void AddRange(RepositoryItem[] items) => base.AddRange(items);
+        }
+    }
+
+    /// <summary>The DataGridView inside a GridControl; double-buffered.</summary>
+    internal class GridDataGridView : DataGridView
+    {
+        public GridDataGridView() { DoubleBuffered = true; }
+    }
+
+    public class GridLevelTree { public List<GridLevelNode> Nodes { get; } = new List<GridLevelNode>(); }
+    public class GridLevelNode { public string RelationName { get; set; } public BaseView LevelTemplate { get; set; } }
+
+    /// <summary>Late-bound access to members of the editor types (the other half of the stand-in).</summary>
+    internal static class Late
+    {
+        const BindingFlags All = BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.Instance;
+        public static object Get(object o, string name)
+        {
+            var p = o?.GetType().GetProperty(name, BindingFlags.Public | BindingFlags.Instance);
+            try { return p?.GetValue(o); } catch { return null; }
+        }
+        public static void Set(object o, string name, object value)
+        {
+            var p = o?.GetType().GetProperty(name, BindingFlags.Public | BindingFlags.Instance);
+            if (p != null && p.CanWrite) try { p.SetValue(o, value); } catch { }
+        }
+        /// <summary>Raises event <paramref name="name"/> of <paramref name="o"/>: through its On... method or its delegate field.</summary>
+        public static void Raise(object o, string name, EventArgs e)
+        {
+            for (var t = o?.GetType(); t != null; t = t.BaseType)
+            {
+                var m = t.GetMethod("On" + name, All, null, new[] { e.GetType() }, null) ?? t.GetMethod("On" + name, All, null, new[] { typeof(EventArgs) }, null);
+                if (m != null) { m.Invoke(o, new object[] { e }); return; }
+                var f = t.GetField(name, All | BindingFlags.DeclaredOnly);
+                if (f != null && typeof(Delegate).IsAssignableFrom(f.FieldType)) { (f.GetValue(o) as Delegate)?.DynamicInvoke(o, e); return; }
+            }
+        }
+        public static bool Is(object o, string typeName) { for (var t = o?.GetType(); t != null; t = t.BaseType) if (t.Name == typeName) return true; return false; }
+    }
+}
+
+namespace DevExpress.XtraGrid.Columns
+{
+    public enum FixedStyle { None, Left, Right }
+    public enum ColumnSortMode { Default, Value, DisplayText, Custom }
+
+    public class OptionsColumn
+    {
+        internal Action Changed;
+        bool allowEdit = true, readOnly, allowFocus = true, showCaption = true;
+        public bool AllowEdit { get => allowEdit; set { allowEdit = value; Changed?.Invoke(); } }
+        public bool ReadOnly { get => readOnly; set { readOnly = value; Changed?.Invoke(); } }
+        public bool AllowFocus { get => allowFocus; set { allowFocus = value; Changed?.Invoke(); } }
+        public bool ShowCaption { get => showCaption; set { showCaption = value; Changed?.Invoke(); } }
+        public bool AllowMove { get; set; } = true;
+        public bool AllowSize { get; set; } = true;
+        public bool AllowSort { get; set; } = true;
+        public bool AllowGroup { get; set; } = true;
+        public bool FixedWidth { get; set; }
+        public bool AllowShowHide { get; set; } = true;
+        public bool ShowInCustomizationForm { get; set; } = true;
+        public bool AllowIncrementalSearch { get; set; } = true;
+        public bool TabStop { get; set; } = true;
+    }
+    public class OptionsColumnFilter { public bool AllowFilter { get; set; } = true; public bool AllowAutoFilter { get; set; } = true; }
+
+    public class GridColumnSummaryItem : GridSummaryItem
+    {
+        public GridColumnSummaryItem() { }
+        public GridColumnSummaryItem(DevExpress.Data.SummaryItemType type, string field, string format) : base(type, field, format) { }
+    }
+
+    public class GridColumn : Component
+    {
+        internal ColumnView view;
+        string caption, fieldName = "";
+        bool visible;
+        int visibleIndex = -1, width = 75;
+        RepositoryItem edit;
+        DevExpress.Data.ColumnSortOrder sortOrder;
+        int groupIndex = -1;
+
+        public GridColumn()
+        {
+            OptionsColumn.Changed = Changed;
+            AppearanceCell.Changed += (s, e) => Changed();
+            AppearanceHeader.Changed += (s, e) => Changed();
+        }
+        void Changed() => view?.LayoutChanged();
+
+        public string Name { get; set; } = "";
+        public string Caption { get => caption ?? fieldName; set { caption = value; Changed(); } }
+        public string CustomizationCaption { get; set; }
+        public string FieldName { get => fieldName; set { fieldName = value ?? ""; Changed(); } }
+        public bool Visible
+        {
+            get => visible;
+            set
+            {
+                if (visible == value) return;
+                visible = value;
+                if (value && visibleIndex < 0) visibleIndex = view == null ? 0 : view.Columns.Where(c => c.visible).Select(c => c.visibleIndex).DefaultIfEmpty(-1).Max() + 1;
+                if (!value) visibleIndex = -1;
+                Changed();
+            }
+        }
+        /// <summary>Position among visible columns; -1 hides the column.</summary>
+        public int VisibleIndex
+        {
+            get => visibleIndex;
+            set
+            {
+                visibleIndex = value; visible = value >= 0;
+                if (view != null && value >= 0)   // the others at that position and after move right
+                    foreach (var c in view.Columns) if (c != this && c.visible && c.visibleIndex >= value) c.visibleIndex++;
+                view?.Renumber();
+                Changed();
+            }
+        }
+        internal void SetVisibleIndexQuiet(int i) => visibleIndex = i;
+        public int Width { get => width; set { width = value; Changed(); } }
+        public int MinWidth { get; set; } = 20;
+        public int MaxWidth { get; set; }
+        public int AbsoluteIndex => view?.Columns.IndexOf(this) ?? -1;
+        public RepositoryItem ColumnEdit { get => edit; set { edit = value; Changed(); } }
+        public RepositoryItem RealColumnEdit => edit;
+        public OptionsColumn OptionsColumn { get; } = new OptionsColumn();
+        public OptionsColumnFilter OptionsFilter { get; } = new OptionsColumnFilter();
+        public AppearanceObjectEx AppearanceCell { get; } = new AppearanceObjectEx();
+        public AppearanceObjectEx AppearanceHeader { get; } = new AppearanceObjectEx();
+        public FormatInfo DisplayFormat { get; } = new FormatInfo();
+        public GridColumnSummaryItem SummaryItem { get; } = new GridColumnSummaryItem();
+        public FixedStyle Fixed { get; set; }
+        public ColumnSortMode SortMode { get; set; }
+        public DevExpress.Data.ColumnSortOrder SortOrder { get => sortOrder; set { sortOrder = value; view?.ApplySort(); } }
+        public int SortIndex { get; set; } = -1;
+        public int GroupIndex { get => groupIndex; set { groupIndex = value; view?.ApplySort(); } }
+        public DevExpress.Data.UnboundColumnType UnboundType { get; set; }
+        public string ToolTip { get; set; }
+        public object Tag { get; set; }
+        public ColumnView View => view;
+        public Type ColumnType => view?.FieldType(fieldName) ?? typeof(object);
+        public bool ReadOnly => OptionsColumn.ReadOnly;
+
+        public void BestFit() => view?.BestFitColumn(this);
+        public override string ToString() => Caption;
+    }
+
+    public class GridColumnCollection : CollectionBase, IEnumerable<GridColumn>
+    {
+        readonly ColumnView view;
+        internal GridColumnCollection(ColumnView v) { view = v; }
+        public ColumnView View => view;
+
+        public GridColumn this[int index] => (GridColumn)List[index];
+        /// <summary>The column whose FieldName (else Name) is <paramref name="fieldName"/>; Nothing if none.</summary>
+        public GridColumn this[string fieldName] => ColumnByFieldName(fieldName) ?? ColumnByName(fieldName);
+
+        public GridColumn ColumnByFieldName(string f) => this.FirstOrDefault(c => string.Equals(c.FieldName, f, StringComparison.OrdinalIgnoreCase));
+        public GridColumn ColumnByName(string n) => this.FirstOrDefault(c => string.Equals(c.Name, n, StringComparison.OrdinalIgnoreCase));
+        public int Add(GridColumn c) { int i = List.Add(c); return i; }
+        public GridColumn AddField(string field) { var c = new GridColumn { FieldName = field }; Add(c); return c; }
+        public GridColumn AddVisible(string field) { var c = AddField(field); c.Visible = true; return c; }
+        public GridColumn AddVisible(string field, string caption) { var c = AddVisible(field); c.Caption = caption; return c; }
+        public void AddRange(GridColumn[] cols) { foreach (var c in cols) Add(c); }
+        public bool Contains(GridColumn c) => c != null && List.Contains(c);
+        public int IndexOf(GridColumn c) => List.IndexOf(c);
+        public void Remove(GridColumn c) { if (Contains(c)) List.Remove(c); }
+        public void Insert(int i, GridColumn c) => List.Insert(i, c);
+
+        protected override void OnInsertComplete(int index, object value) { ((GridColumn)value).view = view; view.LayoutChanged(); }
+        protected override void OnRemoveComplete(int index, object value) { ((GridColumn)value).view = null; view.LayoutChanged(); }
+        protected override void OnClearComplete() => view.LayoutChanged();
+        public new IEnumerator<GridColumn> GetEnumerator() { foreach (GridColumn c in List) yield return c; }
+    }
+}
+
+namespace DevExpress.XtraGrid
+{
+    public class GridSummaryItem
+    {
+        public GridSummaryItem() { }
+        public GridSummaryItem(DevExpress.Data.SummaryItemType type, string field, string format) { SummaryType = type; FieldName = field; DisplayFormat = format; }
+        public DevExpress.Data.SummaryItemType SummaryType { get; set; } = DevExpress.Data.SummaryItemType.None;
+        public string FieldName { get; set; }
+        public string DisplayFormat { get; set; }
+        public object Tag { get; set; }
+        public GridColumn ShowInGroupColumnFooter { get; set; }
+        public object SummaryValue { get; internal set; }
+    }
+    public class GridGroupSummaryItem : GridSummaryItem { }
+    public class GridGroupSummaryItemCollection : List<GridSummaryItem>
+    {
+        public GridGroupSummaryItem Add() { var i = new GridGroupSummaryItem(); base.Add(i); return i; }
+        public GridGroupSummaryItem Add(DevExpress.Data.SummaryItemType type, string field, GridColumn showIn, string format)
+        { var i = new GridGroupSummaryItem { SummaryType = type, FieldName = field, ShowInGroupColumnFooter = showIn, DisplayFormat = format }; base.Add(i); return i; }
+    }
+}
