@@ -1,0 +1,1232 @@
+// Stand-in for the value editors of DevExpress.XtraEditors (ButtonEdit, ComboBoxEdit, LookUpEdit,
+// DateEdit, SpinEdit, CheckEdit, RadioGroup, MemoEdit, HyperLinkEdit, PictureEdit, progress bars,
+// token edit) and their Repository items, each on the matching WinForms control.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Data;
+using System.Drawing;
+using System.Globalization;
+using System.IO;
+using System.Windows.Forms;
+using DevExpress.Utils;
+using DevExpress.XtraEditors.Controls;
+using DevExpress.XtraEditors.Repository;
+
+namespace DevExpress.XtraEditors.Repository
+{
+    public class RepositoryItemMemoEdit : RepositoryItemTextEdit
+    {
+        ScrollBars scroll = ScrollBars.Vertical; bool wrap = true;
+        public override BaseEdit CreateEditor() => new MemoEdit();
+        public ScrollBars ScrollBars { get => scroll; set { scroll = value; OnPropertiesChanged(); } }
+        public bool WordWrap { get => wrap; set { wrap = value; OnPropertiesChanged(); } }
+        public bool AcceptsReturn { get; set; } = true;
+        public bool AcceptsTab { get; set; }
+        public int LinesCount { get; set; }
+    }
+
+    public class RepositoryItemComboBox : RepositoryItemPopupBase
+    {
+        public RepositoryItemComboBox() { Items.Changed = OnPropertiesChanged; }
+        public override BaseEdit CreateEditor() => new ComboBoxEdit();
+        public ComboBoxItemCollection Items { get; } = new ComboBoxItemCollection();
+        public int DropDownRows { get; set; } = 7;
+        public bool Sorted { get; set; }
+        public bool CycleOnDblClick { get; set; } = true;
+        public bool AutoComplete { get; set; } = true;
+        public bool UseCtrlScroll { get; set; }
+        public event EventHandler SelectedIndexChanged;
+        public event EventHandler SelectedValueChanged;
+        protected internal void RaiseSelectedIndexChanged(object s) { if (!IsLockEvents) { SelectedIndexChanged?.Invoke(s, EventArgs.Empty); SelectedValueChanged?.Invoke(s, EventArgs.Empty); } }
+        public override string GetDisplayText(FormatInfo format, object editValue) =>
+            editValue is ListBoxItem li ? li.ToString() : base.GetDisplayText(format, editValue);
+    }
+
+    public class RepositoryItemImageComboBox : RepositoryItemComboBox
+    {
+        public RepositoryItemImageComboBox() { Items.Changed = OnPropertiesChanged; }
+        public override BaseEdit CreateEditor() => new ImageComboBoxEdit();
+        public new ImageComboBoxItemCollection Items { get; } = new ImageComboBoxItemCollection();
+        public object SmallImages { get; set; }
+        public object LargeImages { get; set; }
+        public HorzAlignment GlyphAlignment { get; set; }
+        public override string GetDisplayText(FormatInfo format, object editValue)
+        {
+            var i = Items.GetItem(editValue);
+            return i != null ? i.ToString() : base.GetDisplayText(format, editValue);
+        }
+    }
+
+    /// <summary>Settings of editors that pick a row of a data source (LookUpEdit, GridLookUpEdit).</summary>
+    public class RepositoryItemLookUpEditBase : RepositoryItemPopupBase
+    {
+        object dataSource; string displayMember = "", valueMember = "";
+        public override BaseEdit CreateEditor() => new LookUpEdit();
+        public object DataSource { get => dataSource; set { dataSource = value; OnPropertiesChanged(); } }
+        public string DisplayMember { get => displayMember; set { displayMember = value ?? ""; OnPropertiesChanged(); } }
+        public string ValueMember { get => valueMember; set { valueMember = value ?? ""; OnPropertiesChanged(); } }
+        public event ProcessNewValueEventHandler ProcessNewValue;
+        protected internal bool RaiseProcessNewValue(object s, ProcessNewValueEventArgs e) { ProcessNewValue?.Invoke(s, e); return e.Handled; }
+
+        /// <summary>The rows of the data source as a list (DataTable, DataView, DataSet's first table, IList).</summary>
+        public IList GetRows()
+        {
+            object ds = dataSource;
+            if (ds is DataSet set) ds = set.Tables.Count > 0 ? set.Tables[0] : null;
+            if (ds is DataTable t) return t.DefaultView;
+            if (ds is IListSource src) return src.GetList();
+            return ds as IList ?? new object[0];
+        }
+        public static object GetField(object row, string member)
+        {
+            if (row == null) return null;
+            if (string.IsNullOrEmpty(member)) return row;
+            if (row is DataRowView rv) return rv.Row.Table.Columns.Contains(member) ? rv[member] : null;
+            if (row is DataRow r) return r.Table.Columns.Contains(member) ? r[member] : null;
+            var p = TypeDescriptor.GetProperties(row).Find(member, true);
+            return p?.GetValue(row);
+        }
+        public int FindIndexByValue(object value)
+        {
+            var rows = GetRows();
+            for (int i = 0; i < rows.Count; i++)
+            {
+                var v = GetField(rows[i], ValueMember);
+                if (Equals(v, value) || (v != null && value != null && !(value is DBNull) && v.ToString() == value.ToString())) return i;
+            }
+            return -1;
+        }
+        public object GetDataSourceRowByKeyValue(object keyValue)
+        {
+            int i = FindIndexByValue(keyValue);
+            return i < 0 ? null : GetRows()[i];
+        }
+        public object GetDataSourceRowByDisplayValue(object displayValue)
+        {
+            var rows = GetRows();
+            foreach (var r in rows) if (Convert.ToString(GetField(r, DisplayMember)) == Convert.ToString(displayValue)) return r;
+            return null;
+        }
+        public object GetDataSourceValue(string fieldName, int rowIndex)
+        {
+            var rows = GetRows();
+            return rowIndex >= 0 && rowIndex < rows.Count ? GetField(rows[rowIndex], fieldName) : null;
+        }
+        public object GetKeyValueByDisplayValue(object displayValue) => GetField(GetDataSourceRowByDisplayValue(displayValue), ValueMember);
+        public override string GetDisplayText(FormatInfo format, object editValue)
+        {
+            if (editValue == null || editValue is DBNull) return NullText;
+            var row = GetDataSourceRowByKeyValue(editValue);
+            return row == null ? Convert.ToString(editValue) : Convert.ToString(GetField(row, DisplayMember));
+        }
+    }
+
+    public class RepositoryItemLookUpEdit : RepositoryItemLookUpEditBase
+    {
+        public RepositoryItemLookUpEdit() { NullText = "[EditValue is null]"; }
+        public override BaseEdit CreateEditor() => new LookUpEdit();
+        public LookUpColumnInfoCollection Columns { get; } = new LookUpColumnInfoCollection();
+        public bool ShowHeader { get; set; } = true;
+        public bool ShowFooter { get; set; } = true;
+        public bool ShowLines { get; set; } = true;
+        public int DropDownRows { get; set; } = 7;
+        public int SortColumnIndex { get; set; }
+        public int AutoSearchColumnIndex { get; set; }
+        public SearchMode SearchMode { get; set; }
+        public BestFitMode BestFitMode { get; set; }
+        public bool HotTrackItems { get; set; } = true;
+        public HighlightStyle HighlightedItemStyle { get; set; }
+
+        /// <summary>One column per field of the data source.</summary>
+        public void PopulateColumns()
+        {
+            Columns.Clear();
+            var rows = GetRows();
+            if (rows is DataView dv) foreach (DataColumn c in dv.Table.Columns) Columns.Add(new LookUpColumnInfo(c.ColumnName, c.Caption));
+            else if (rows is ITypedList tl) foreach (PropertyDescriptor p in tl.GetItemProperties(null)) Columns.Add(new LookUpColumnInfo(p.Name));
+            OnPropertiesChanged();
+        }
+    }
+
+    public class RepositoryItemCheckedComboBoxEdit : RepositoryItemPopupBase
+    {
+        object dataSource; string displayMember = "", valueMember = "";
+        public RepositoryItemCheckedComboBoxEdit() { Items.Changed = OnPropertiesChanged; }
+        public override BaseEdit CreateEditor() => new CheckedComboBoxEdit();
+        public CheckedListBoxItemCollection Items { get; } = new CheckedListBoxItemCollection();
+        public object DataSource { get => dataSource; set { dataSource = value; OnPropertiesChanged(); } }
+        public string DisplayMember { get => displayMember; set { displayMember = value ?? ""; OnPropertiesChanged(); } }
+        public string ValueMember { get => valueMember; set { valueMember = value ?? ""; OnPropertiesChanged(); } }
+        public char SeparatorChar { get; set; } = ',';
+        public bool SelectAllItemVisible { get; set; } = true;
+        public string SelectAllItemCaption { get; set; } = "(Select All)";
+        public int DropDownRows { get; set; } = 7;
+
+        /// <summary>The items shown: the data source's rows when set, else Items.</summary>
+        public List<CheckedListBoxItem> GetItems()
+        {
+            if (dataSource == null) return new List<CheckedListBoxItem>(Items);
+            var l = new List<CheckedListBoxItem>();
+            var tmp = new RepositoryItemLookUpEditBase { DataSource = dataSource };
+            foreach (var r in tmp.GetRows())
+                l.Add(new CheckedListBoxItem(RepositoryItemLookUpEditBase.GetField(r, valueMember), Convert.ToString(RepositoryItemLookUpEditBase.GetField(r, displayMember))));
+            return l;
+        }
+        public override string GetDisplayText(FormatInfo format, object editValue)
+        {
+            if (editValue == null || editValue is DBNull || editValue.ToString() == "") return NullText;
+            var shown = new List<string>();
+            var items = GetItems();
+            foreach (var part in editValue.ToString().Split(SeparatorChar))
+            {
+                var v = part.Trim();
+                var it = items.Find(i => Convert.ToString(i.Value) == v);
+                shown.Add(it != null ? it.ToString() : v);
+            }
+            return string.Join(SeparatorChar + " ", shown);
+        }
+    }
+
+    public class RepositoryItemPopupContainerEdit : RepositoryItemPopupBase
+    {
+        public override BaseEdit CreateEditor() => new PopupContainerEdit();
+        public PopupContainerControl PopupControl { get; set; }
+        public bool CloseOnLostFocus { get; set; } = true;
+        public event QueryResultValueEventHandler QueryResultValue;
+        public event QueryDisplayTextEventHandler QueryDisplayText;
+        protected internal object RaiseQueryResultValue(object s, object value)
+        {
+            if (QueryResultValue == null) return value;
+            var e = new QueryResultValueEventArgs { Value = value }; QueryResultValue(s, e); return e.Value;
+        }
+        protected internal string RaiseQueryDisplayText(object s, object value, string text)
+        {
+            if (QueryDisplayText == null) return text;
+            var e = new QueryDisplayTextEventArgs(value, text); QueryDisplayText(s, e); return e.DisplayText;
+        }
+    }
+
+    public class RepositoryItemDateEdit : RepositoryItemPopupBase
+    {
+        DateTime min = DateTime.MinValue, max = DateTime.MinValue;
+        public override BaseEdit CreateEditor() => new DateEdit();
+        public RepositoryItemTimeEdit CalendarTimeProperties { get; } = new RepositoryItemTimeEdit();
+        public RepositoryItemTimeEdit VistaTimeProperties => CalendarTimeProperties;
+        public DateTime MinValue { get => min; set { min = value; OnPropertiesChanged(); } }
+        public DateTime MaxValue { get => max; set { max = value; OnPropertiesChanged(); } }
+        public DefaultBoolean VistaDisplayMode { get; set; }
+        public DefaultBoolean VistaEditTime { get; set; }
+        public bool ShowToday { get; set; } = true;
+        public bool ShowClear { get; set; } = true;
+        public DateTime NullDate { get; set; } = DateTime.MinValue;
+        public override string GetDisplayText(FormatInfo format, object editValue)
+        {
+            if (editValue is DateTime d && (d == NullDate || d == DateTime.MinValue)) return NullText;
+            var f = format ?? DisplayFormat;
+            if (editValue is DateTime && f.IsEmpty) return ((DateTime)editValue).ToString("d");
+            return base.GetDisplayText(format, editValue);
+        }
+    }
+
+    public class RepositoryItemTimeEdit : RepositoryItemButtonEdit
+    {
+        public RepositoryItemTimeEdit() { Buttons[0].Kind = ButtonPredefines.Combo; }
+        public override BaseEdit CreateEditor() => new TimeEdit();
+        public bool Use24HourFormat { get; set; } = true;
+        public string TimeFormat { get; set; } = "T";
+        public override string GetDisplayText(FormatInfo format, object editValue) =>
+            editValue is DateTime d && (format ?? DisplayFormat).IsEmpty ? d.ToString("T") : base.GetDisplayText(format, editValue);
+    }
+
+    public class RepositoryItemSpinEdit : RepositoryItemButtonEdit
+    {
+        decimal min, max, inc = 1; bool isFloat;
+        public RepositoryItemSpinEdit() { Buttons.Clear(); Buttons.Add(new EditorButton(ButtonPredefines.SpinUp)); }
+        public override BaseEdit CreateEditor() => new SpinEdit();
+        public decimal MinValue { get => min; set { min = value; OnPropertiesChanged(); } }
+        public decimal MaxValue { get => max; set { max = value; OnPropertiesChanged(); } }
+        public decimal Increment { get => inc; set { inc = value; OnPropertiesChanged(); } }
+        public bool IsFloatValue { get => isFloat; set { isFloat = value; OnPropertiesChanged(); } }
+        public bool AllowNullInput2 { get; set; }
+        public SpinStyles SpinStyle { get; set; }
+    }
+    public enum SpinStyles { Vertical, Horizontal }
+
+    public class RepositoryItemCheckEdit : RepositoryItem
+    {
+        string caption = ""; bool allowGrayed;
+        public override BaseEdit CreateEditor() => new CheckEdit();
+        public string Caption { get => caption; set { caption = value ?? ""; OnPropertiesChanged(); } }
+        public bool AllowGrayed { get => allowGrayed; set { allowGrayed = value; OnPropertiesChanged(); } }
+        public object ValueChecked { get; set; } = true;
+        public object ValueUnchecked { get; set; } = false;
+        public object ValueGrayed { get; set; }
+        public StyleIndeterminate NullStyle { get; set; }
+        public CheckStyles CheckStyle { get; set; }
+        public int RadioGroupIndex { get; set; } = -1;
+        public HorzAlignment GlyphAlignment { get; set; }
+        public bool FullFocusRect { get; set; }
+        public event EventHandler CheckedChanged;
+        public event EventHandler CheckStateChanged;
+        protected internal void RaiseCheckedChanged(object s) { if (!IsLockEvents) CheckedChanged?.Invoke(s, EventArgs.Empty); }
+        protected internal void RaiseCheckStateChanged(object s) { if (!IsLockEvents) CheckStateChanged?.Invoke(s, EventArgs.Empty); }
+
+        public CheckState GetStateByValue(object v)
+        {
+            if (Equals(v, ValueChecked) || (v is bool b && b && ValueChecked is bool)) return CheckState.Checked;
+            if (Equals(v, ValueUnchecked) || (v is bool b2 && !b2 && ValueUnchecked is bool)) return CheckState.Unchecked;
+            if (v != null && ValueChecked != null && v.ToString() == ValueChecked.ToString()) return CheckState.Checked;
+            if (v == null || v is DBNull) return NullStyle == StyleIndeterminate.Unchecked ? CheckState.Unchecked : CheckState.Indeterminate;
+            return AllowGrayed ? CheckState.Indeterminate : CheckState.Unchecked;
+        }
+        public object GetValueByState(CheckState s) => s == CheckState.Checked ? ValueChecked : s == CheckState.Unchecked ? ValueUnchecked : ValueGrayed;
+        public override string GetDisplayText(FormatInfo format, object editValue) => GetStateByValue(editValue).ToString();
+    }
+
+    public class RepositoryItemRadioGroup : RepositoryItem
+    {
+        int columns;
+        public RepositoryItemRadioGroup() { Items.Changed = OnPropertiesChanged; }
+        public override BaseEdit CreateEditor() => new RadioGroup();
+        public RadioGroupItemCollection Items { get; } = new RadioGroupItemCollection();
+        public int Columns { get => columns; set { columns = value; OnPropertiesChanged(); } }
+        public bool EnableFocusRect { get; set; }
+        public HorzAlignment GlyphAlignment { get; set; }
+        public override string GetDisplayText(FormatInfo format, object editValue)
+        {
+            int i = Items.GetItemIndexByValue(editValue);
+            return i >= 0 ? Items[i].Description : base.GetDisplayText(format, editValue);
+        }
+    }
+
+    public class RepositoryItemHyperLinkEdit : RepositoryItemButtonEdit
+    {
+        string caption = "";
+        public RepositoryItemHyperLinkEdit() { Buttons.Clear(); }
+        public override BaseEdit CreateEditor() => new HyperLinkEdit();
+        public string Caption { get => caption; set { caption = value ?? ""; OnPropertiesChanged(); } }
+        public KeyShortcut StartKey { get; set; } = new KeyShortcut(Keys.Control | Keys.Enter);
+        public Color LinkColor { get; set; } = Color.Blue;
+        public Image Image { get; set; }
+        public bool SingleClick { get; set; } = true;
+        public bool BrowserWindowStyle { get; set; }
+        public ShowDropDown ShowDropDown { get; set; }
+        public event OpenLinkEventHandler OpenLink;
+        protected internal void RaiseOpenLink(object s, OpenLinkEventArgs e) => OpenLink?.Invoke(s, e);
+        public override string GetDisplayText(FormatInfo format, object editValue) =>
+            caption != "" ? caption : base.GetDisplayText(format, editValue);
+    }
+
+    public class RepositoryItemPictureEdit : RepositoryItem
+    {
+        PictureSizeMode mode;
+        public override BaseEdit CreateEditor() => new PictureEdit();
+        public PictureSizeMode SizeMode { get => mode; set { mode = value; OnPropertiesChanged(); } }
+        public ContentAlignment PictureAlignment { get; set; } = ContentAlignment.MiddleCenter;
+        public bool ShowMenu { get; set; } = true;
+        public bool ShowZoomSubMenu { get; set; }
+        public bool ShowCameraMenuItem { get; set; }
+        public int ZoomPercent { get; set; } = 100;
+        public int PictureInterpolationMode { get; set; }
+        public object PictureStoreMode { get; set; }
+        public override string GetDisplayText(FormatInfo format, object editValue) => "";
+    }
+
+    public class RepositoryItemProgressBar : RepositoryItem
+    {
+        int min, max = 100, step = 10;
+        public override BaseEdit CreateEditor() => new ProgressBarControl();
+        public int Minimum { get => min; set { min = value; OnPropertiesChanged(); } }
+        public int Maximum { get => max; set { max = value; OnPropertiesChanged(); } }
+        public int Step { get => step; set { step = value; OnPropertiesChanged(); } }
+        public bool ShowTitle { get; set; }
+        public bool PercentView { get; set; } = true;
+        public Color StartColor { get; set; }
+        public Color EndColor { get; set; }
+        public ProgressViewStyle ProgressViewStyle { get; set; }
+        public ProgressKind ProgressKind { get; set; }
+    }
+    public enum ProgressViewStyle { Broken, Solid }
+    public enum ProgressKind { Horizontal, Vertical }
+
+    public class RepositoryItemMarqueeProgressBar : RepositoryItem
+    {
+        public override BaseEdit CreateEditor() => new MarqueeProgressBarControl();
+        public int MarqueeAnimationSpeed { get; set; } = 100;
+        public bool ShowTitle { get; set; }
+        public bool Stopped { get; set; }
+        public Color StartColor { get; set; }
+        public Color EndColor { get; set; }
+        public ProgressViewStyle ProgressViewStyle { get; set; }
+        public ProgressKind ProgressKind { get; set; }
+    }
+
+    public class RepositoryItemTokenEdit : RepositoryItemTextEdit
+    {
+        public RepositoryItemTokenEdit() { Tokens.Changed = OnPropertiesChanged; }
+        public override BaseEdit CreateEditor() => new TokenEdit();
+        public TokenEditTokenCollection Tokens { get; } = new TokenEditTokenCollection();
+        public List<string> Separators { get; } = new List<string>();
+        public TokenEditMode EditMode { get; set; }
+        public TokenEditDropDownShowMode DropDownShowMode { get; set; }
+        public TokenEditAutoHeightMode AutoHeightMode { get; set; }
+        public int MaxExpandLines { get; set; }
+        public event TokenEditValidateTokenEventHandler ValidateToken;
+        protected internal void RaiseValidateToken(object s, TokenEditValidateTokenEventArgs e) => ValidateToken?.Invoke(s, e);
+        public override string GetDisplayText(FormatInfo format, object editValue)
+        {
+            if (editValue == null || editValue is DBNull || editValue.ToString() == "") return "";
+            var shown = new List<string>();
+            foreach (var v in editValue.ToString().Split(','))
+            {
+                var t = Tokens.Find(x => Convert.ToString(x.Value) == v.Trim());
+                shown.Add(t != null ? t.Description : v.Trim());
+            }
+            return string.Join("; ", shown);
+        }
+    }
+}
+
+namespace DevExpress.XtraEditors
+{
+    public enum TokenEditMode { Default, Manual, TokenList }
+    public enum TokenEditDropDownShowMode { Default, Regular, Outlook }
+    public enum TokenEditAutoHeightMode { Default, Expand, RestrictedExpand }
+
+    public class TokenEditToken
+    {
+        public TokenEditToken() { }
+        public TokenEditToken(object value) { Value = value; Description = Convert.ToString(value); }
+        public TokenEditToken(string description, object value) { Description = description; Value = value; }
+        public string Description { get; set; }
+        public object Value { get; set; }
+        public override bool Equals(object obj) => obj is TokenEditToken t && Equals(Convert.ToString(t.Value), Convert.ToString(Value));
+        public override int GetHashCode() => Convert.ToString(Value).GetHashCode();
+        public override string ToString() => Description;
+    }
+    public class TokenEditTokenCollection : List<TokenEditToken>
+    {
+        internal Action Changed;
+        public new void Add(TokenEditToken t) { base.Add(t); Changed?.Invoke(); }
+        public new void Clear() { base.Clear(); Changed?.Invoke(); }
+        public new bool Remove(TokenEditToken t) { bool r = base.Remove(t); Changed?.Invoke(); return r; }
+        public void AddToken(string description, object value) => Add(new TokenEditToken(description, value));
+    }
+    public class TokenEditValidateTokenEventArgs : EventArgs
+    {
+        public TokenEditValidateTokenEventArgs(string description) { Description = description; Value = description; }
+        public string Description { get; }
+        public object Value { get; set; }
+        public bool IsValid { get; set; }
+    }
+    public delegate void TokenEditValidateTokenEventHandler(object sender, TokenEditValidateTokenEventArgs e);
+
+    public class QueryResultValueEventArgs : EventArgs { public object Value { get; set; } }
+    public delegate void QueryResultValueEventHandler(object sender, QueryResultValueEventArgs e);
+    public class QueryDisplayTextEventArgs : EventArgs
+    {
+        public QueryDisplayTextEventArgs(object value, string text) { EditValue = value; DisplayText = text; }
+        public object EditValue { get; }
+        public string DisplayText { get; set; }
+    }
+    public delegate void QueryDisplayTextEventHandler(object sender, QueryDisplayTextEventArgs e);
+
+    /// <summary>A text editor with buttons at its side (ButtonClick raised when one is clicked).</summary>
+    public class ButtonEdit : TextEdit
+    {
+        readonly FlowLayoutPanel buttonPanel = new FlowLayoutPanel { Dock = DockStyle.Right, AutoSize = true, WrapContents = false, Margin = Padding.Empty, Padding = Padding.Empty };
+        public ButtonEdit()
+        {
+            Controls.Add(buttonPanel);
+            Box.BringToFront();
+            OnPropertiesChanged();
+        }
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemButtonEdit();
+        public new RepositoryItemButtonEdit Properties => (RepositoryItemButtonEdit)PropertiesCore;
+        public event ButtonPressedEventHandler ButtonClick { add => Properties.ButtonClick += value; remove => Properties.ButtonClick -= value; }
+        public event ButtonPressedEventHandler ButtonPressed { add => Properties.ButtonPressed += value; remove => Properties.ButtonPressed -= value; }
+        /// <summary>Raises ButtonClick for a button, as a click on it does.</summary>
+        public virtual void PerformClick(EditorButton button) => Properties.RaiseButtonClick(this, new ButtonPressedEventArgs(button));
+
+        protected internal override void OnPropertiesChanged()
+        {
+            base.OnPropertiesChanged();
+            if (buttonPanel == null) return;
+            var p = Properties;
+            Box.ReadOnly = p.ReadOnly || p.TextEditStyle == TextEditStyles.DisableTextEditor;
+            Box.Visible = p.TextEditStyle != TextEditStyles.HideTextEditor;
+            if (p.TextEditStyle == TextEditStyles.HideTextEditor) buttonPanel.Dock = DockStyle.Fill;
+            buttonPanel.Controls.Clear();
+            foreach (var b in p.Buttons)
+            {
+                if (!b.Visible) continue;
+                var eb = b;
+                var btn = new Button
+                {
+                    Text = b.GetCaption(), Image = b.Image, Enabled = b.Enabled && !p.ReadOnly, Margin = Padding.Empty,
+                    Width = b.Width > 0 ? b.Width : (b.Caption.Length > 3 ? TextRenderer.MeasureText(b.Caption, Font).Width + 10 : 20),
+                    Height = Math.Max(Height, 18), TabStop = false, FlatStyle = FlatStyle.System, Tag = b
+                };
+                if (p.TextEditStyle == TextEditStyles.HideTextEditor) btn.Dock = DockStyle.Fill;
+                btn.Click += (s, e) => OnEditorButtonClick(eb);
+                buttonPanel.Controls.Add(btn);
+            }
+        }
+        protected virtual void OnEditorButtonClick(EditorButton b) => PerformClick(b);
+    }
+
+    /// <summary>The window a popup editor drops down: three frame parts, then the content panel
+    /// (Controls(3)) that holds the popup control.</summary>
+    public class PopupContainerForm : Form
+    {
+        public PopupContainerForm(Control content)
+        {
+            FormBorderStyle = FormBorderStyle.None; ShowInTaskbar = false; StartPosition = FormStartPosition.Manual; KeyPreview = true;
+            var buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, Height = 28, FlowDirection = FlowDirection.RightToLeft };
+            OkButton = new Button { Text = "OK", Width = 60 }; CancelButtonControl = new Button { Text = "Cancel", Width = 60 };
+            buttons.Controls.Add(CancelButtonControl); buttons.Controls.Add(OkButton);
+            buttons.Visible = false;
+            Controls.Add(buttons);
+            Controls.Add(new Panel { Dock = DockStyle.Top, Height = 1, BackColor = SystemColors.ControlDark });
+            Controls.Add(new Panel { Dock = DockStyle.Left, Width = 1, BackColor = SystemColors.ControlDark });
+            ContentPanel = new Panel { Dock = DockStyle.Fill, BorderStyle = BorderStyle.FixedSingle };
+            Controls.Add(ContentPanel);
+            ContentPanel.BringToFront();
+            if (content != null) { content.Dock = DockStyle.Fill; content.Visible = true; ContentPanel.Controls.Add(content); }
+        }
+        public Panel ContentPanel { get; }
+        public Button OkButton { get; }
+        public Button CancelButtonControl { get; }
+        protected override bool ShowWithoutActivation => false;
+    }
+
+    /// <summary>An editor with a drop-down window (PopupContainerForm).</summary>
+    public abstract class PopupBaseEdit : ButtonEdit, Utils.Win.IPopupControl
+    {
+        PopupContainerForm popup;
+        protected PopupBaseEdit() { }
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemPopupBase();
+        public new RepositoryItemPopupBase Properties => (RepositoryItemPopupBase)PropertiesCore;
+        public event EventHandler Popup { add => Properties.Popup += value; remove => Properties.Popup -= value; }
+        public event CancelEventHandler QueryPopUp { add => Properties.QueryPopUp += value; remove => Properties.QueryPopUp -= value; }
+        public event CloseUpEventHandler CloseUp { add => Properties.CloseUp += value; remove => Properties.CloseUp -= value; }
+        public event ClosedEventHandler Closed { add => Properties.Closed += value; remove => Properties.Closed -= value; }
+        public bool IsPopupOpen => popup != null && popup.Visible;
+        public Form PopupWindow => popup ?? (popup = CreatePopupForm());
+        protected abstract Control CreatePopupContent();
+        /// <summary>The value the popup holds when it is closed with OK.</summary>
+        protected virtual object GetPopupValue() => EditValue;
+        protected virtual bool ShowOkCancel => false;
+
+        PopupContainerForm CreatePopupForm()
+        {
+            var f = new PopupContainerForm(CreatePopupContent());
+            f.Controls[0].Visible = ShowOkCancel;
+            f.OkButton.Click += (s, e) => ClosePopup(PopupCloseMode.ButtonClick, true);
+            f.CancelButtonControl.Click += (s, e) => ClosePopup(PopupCloseMode.Cancel, false);
+            f.Deactivate += (s, e) => { if (f.Visible) ClosePopup(PopupCloseMode.Normal, true); };
+            f.KeyDown += (s, e) => { if (e.KeyCode == Keys.Escape) ClosePopup(PopupCloseMode.Cancel, false); else if (e.KeyCode == Keys.Enter) ClosePopup(PopupCloseMode.Normal, true); };
+            return f;
+        }
+
+        public virtual void ShowPopup()
+        {
+            if (Properties.ReadOnly || IsPopupOpen || !Properties.RaiseQueryPopUp(this)) return;
+            var f = (PopupContainerForm)PopupWindow;
+            BeforePopup(f);
+            var size = Properties.PopupFormSize.Width > 0 ? Properties.PopupFormSize : new Size(Math.Max(Width, 150), 200);
+            f.Size = new Size(Math.Max(size.Width, Width), size.Height);
+            f.Location = PointToScreen(new Point(0, Height));
+            f.Show(FindForm());
+            Properties.RaisePopup(this);
+        }
+        protected virtual void BeforePopup(PopupContainerForm f) { }
+        public void ClosePopup() => ClosePopup(PopupCloseMode.Normal, true);
+        public void CancelPopup() => ClosePopup(PopupCloseMode.Cancel, false);
+        protected void ClosePopup(PopupCloseMode mode, bool accept)
+        {
+            if (!IsPopupOpen) return;
+            var e = new CloseUpEventArgs(GetPopupValue(), accept);
+            Properties.RaiseCloseUp(this, e);
+            popup.Hide();
+            if (e.AcceptValue) EditValue = e.Value;
+            Properties.RaiseClosed(this, new ClosedEventArgs(mode));
+        }
+        protected override void OnEditorButtonClick(EditorButton b)
+        {
+            base.OnEditorButtonClick(b);
+            if (b.Kind == ButtonPredefines.Combo || b.Kind == ButtonPredefines.DropDown) { if (IsPopupOpen) ClosePopup(); else ShowPopup(); }
+        }
+        protected override void OnKeyDown(KeyEventArgs e)
+        {
+            base.OnKeyDown(e);
+            if (!e.Handled && (e.KeyCode == Keys.F4 || (e.Alt && e.KeyCode == Keys.Down))) { ShowPopup(); e.Handled = true; }
+        }
+        protected override void Dispose(bool disposing) { if (disposing) popup?.Dispose(); base.Dispose(disposing); }
+    }
+
+    /// <summary>A combo box: Properties.Items, SelectedIndex/SelectedItem/EditValue.</summary>
+    public class ComboBoxEdit : BaseEdit
+    {
+        protected readonly ComboBox Combo = new ComboBox { IntegralHeight = false };
+        public ComboBoxEdit()
+        {
+            Combo.SelectedIndexChanged += (s, e) => { if (!Updating) { Updating = true; try { SetEditValue(Combo.SelectedItem, false); } finally { Updating = false; } RaiseSelectedIndexChanged(); } };
+            Combo.TextChanged += (s, e) => { if (!Updating && Combo.DropDownStyle == ComboBoxStyle.DropDown && Combo.SelectedIndex < 0) { Updating = true; try { SetEditValue(Combo.Text, false); } finally { Updating = false; } } };
+            Inner = Combo;
+            OnPropertiesChanged();
+        }
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemComboBox();
+        public new RepositoryItemComboBox Properties => (RepositoryItemComboBox)PropertiesCore;
+        public event EventHandler SelectedIndexChanged;
+        public event EventHandler SelectedValueChanged;
+        int lastIndex = -1;
+        void RaiseSelectedIndexChanged()
+        {
+            if (Combo.SelectedIndex == lastIndex) return;
+            lastIndex = Combo.SelectedIndex;
+            if (Properties.IsLockEvents) return;
+            SelectedIndexChanged?.Invoke(this, EventArgs.Empty);
+            SelectedValueChanged?.Invoke(this, EventArgs.Empty);
+            Properties.RaiseSelectedIndexChanged(this);
+        }
+        protected virtual IList ItemList => Properties.Items;
+
+        public int SelectedIndex
+        {
+            get => Combo.SelectedIndex;
+            set
+            {
+                if (value < -1 || value >= ItemList.Count) value = -1;
+                EditValue = value < 0 ? null : ItemValue(ItemList[value]);
+            }
+        }
+        public object SelectedItem
+        {
+            get => Combo.SelectedIndex < 0 ? EditValue : ItemList[Combo.SelectedIndex];
+            set => EditValue = ItemValue(value);
+        }
+        protected virtual object ItemValue(object item) => item;
+        protected virtual int IndexOfValue(object value)
+        {
+            var items = ItemList;
+            for (int i = 0; i < items.Count; i++) if (Equals(ItemValue(items[i]), value)) return i;
+            if (value != null) for (int i = 0; i < items.Count; i++) if (Convert.ToString(ItemValue(items[i])) == value.ToString()) return i;
+            return -1;
+        }
+
+        protected override void UpdateDisplay()
+        {
+            if (Updating) return;
+            Updating = true;
+            try
+            {
+                int i = IndexOfValue(EditValue);
+                Combo.SelectedIndex = i;
+                if (i < 0) Combo.Text = EditValue == null || EditValue is DBNull ? "" : Convert.ToString(EditValue);
+            }
+            finally { Updating = false; }
+            RaiseSelectedIndexChanged();
+        }
+
+        protected internal override void OnPropertiesChanged()
+        {
+            base.OnPropertiesChanged();
+            var p = Properties;
+            Combo.DropDownStyle = p.TextEditStyle == TextEditStyles.Standard ? ComboBoxStyle.DropDown : ComboBoxStyle.DropDownList;
+            Combo.Enabled = !p.ReadOnly && p.Enabled && Enabled;
+            Combo.MaxDropDownItems = Math.Max(1, p.DropDownRows);
+            Combo.FlatStyle = p.BorderStyle == BorderStyles.NoBorder || p.BorderStyle == BorderStyles.Flat ? FlatStyle.Flat : FlatStyle.Standard;
+            RefreshItems();
+        }
+        protected void RefreshItems()
+        {
+            Updating = true;
+            try
+            {
+                Combo.BeginUpdate();
+                Combo.Items.Clear();
+                foreach (var i in ItemList) Combo.Items.Add(i ?? "");
+                Combo.EndUpdate();
+                int idx = IndexOfValue(EditValue);
+                Combo.SelectedIndex = idx;
+                if (idx < 0 && Combo.DropDownStyle == ComboBoxStyle.DropDown) Combo.Text = Convert.ToString(EditValue);
+            }
+            finally { Updating = false; }
+        }
+        public override string Text { get => Combo.Text; set => EditValue = value; }
+        public void ShowPopup() => Combo.DroppedDown = true;
+        public void ClosePopup() => Combo.DroppedDown = false;
+        public bool IsPopupOpen => Combo.DroppedDown;
+        public override void SelectAll() => Combo.SelectAll();
+    }
+
+    /// <summary>A combo box of ImageComboBoxItems (value, description, image).</summary>
+    public class ImageComboBoxEdit : ComboBoxEdit
+    {
+        public ImageComboBoxEdit()
+        {
+            Combo.DrawMode = DrawMode.OwnerDrawFixed;
+            Combo.DrawItem += DrawItem;
+        }
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemImageComboBox();
+        public new RepositoryItemImageComboBox Properties => (RepositoryItemImageComboBox)PropertiesCore;
+        protected override IList ItemList => Properties.Items;
+        protected override object ItemValue(object item) => item is ImageComboBoxItem i ? i.Value : item;
+        public new ImageComboBoxItem SelectedItem
+        {
+            get => SelectedIndex < 0 ? null : Properties.Items[SelectedIndex];
+            set => EditValue = value?.Value;
+        }
+        void DrawItem(object sender, DrawItemEventArgs e)
+        {
+            e.DrawBackground();
+            if (e.Index < 0 || e.Index >= Properties.Items.Count) return;
+            var item = Properties.Items[e.Index];
+            int x = e.Bounds.X + 2;
+            var img = ImageCollection.GetImage(Properties.SmallImages, item.ImageIndex);
+            if (img != null) { e.Graphics.DrawImage(img, new Rectangle(x, e.Bounds.Y + (e.Bounds.Height - 16) / 2, 16, 16)); x += 19; }
+            TextRenderer.DrawText(e.Graphics, item.ToString(), e.Font, new Point(x, e.Bounds.Y + 1), e.ForeColor);
+        }
+    }
+
+    /// <summary>Picks a row of Properties.DataSource: shows DisplayMember, EditValue is ValueMember.</summary>
+    public class LookUpEditBase : ComboBoxEdit
+    {
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemLookUpEdit();
+        public new RepositoryItemLookUpEditBase Properties => (RepositoryItemLookUpEditBase)PropertiesCore;
+        protected override IList ItemList => Properties.GetRows();
+        protected override object ItemValue(object row) => RepositoryItemLookUpEditBase.GetField(row, Properties.ValueMember);
+        protected internal override void OnPropertiesChanged()
+        {
+            Combo.DisplayMember = "";
+            base.OnPropertiesChanged();
+        }
+        protected override void UpdateDisplay()
+        {
+            base.UpdateDisplay();
+            if (Combo.SelectedIndex < 0 && Combo.DropDownStyle == ComboBoxStyle.DropDownList) Combo.Text = "";
+        }
+        public override string Text { get => SelectedIndex < 0 ? (EditValue == null || EditValue is DBNull ? "" : Convert.ToString(EditValue)) : Convert.ToString(RepositoryItemLookUpEditBase.GetField(ItemList[SelectedIndex], Properties.DisplayMember)); set => EditValue = Properties.GetKeyValueByDisplayValue(value) ?? value; }
+        /// <summary>A field of the selected row.</summary>
+        public object GetColumnValue(string fieldName) => SelectedIndex < 0 ? null : RepositoryItemLookUpEditBase.GetField(ItemList[SelectedIndex], fieldName);
+        public object GetSelectedDataRow() => SelectedIndex < 0 ? null : ItemList[SelectedIndex];
+        public int ItemIndex { get => SelectedIndex; set => SelectedIndex = value; }
+
+        protected void InitCombo()
+        {
+            Combo.Format += (s, e) => e.Value = Convert.ToString(RepositoryItemLookUpEditBase.GetField(e.ListItem, Properties.DisplayMember));
+            Combo.FormattingEnabled = true;
+        }
+        public LookUpEditBase() { InitCombo(); }
+    }
+
+    public class LookUpEdit : LookUpEditBase
+    {
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemLookUpEdit();
+        public new RepositoryItemLookUpEdit Properties => (RepositoryItemLookUpEdit)PropertiesCore;
+        public event ProcessNewValueEventHandler ProcessNewValue { add => Properties.ProcessNewValue += value; remove => Properties.ProcessNewValue -= value; }
+        protected override void OnValidating(CancelEventArgs e)
+        {
+            // A typed text that is no row's display text is offered to ProcessNewValue.
+            if (Combo.DropDownStyle == ComboBoxStyle.DropDown && Combo.SelectedIndex < 0 && Combo.Text != "")
+            {
+                var a = new ProcessNewValueEventArgs(Combo.Text);
+                if (Properties.RaiseProcessNewValue(this, a)) { RefreshItems(); EditValue = Properties.GetKeyValueByDisplayValue(a.DisplayValue) ?? a.DisplayValue; }
+            }
+            base.OnValidating(e);
+        }
+    }
+
+    /// <summary>A combo box with a checked list: EditValue is the checked values joined by SeparatorChar.</summary>
+    public class CheckedComboBoxEdit : PopupBaseEdit
+    {
+        CheckedListBoxControl list;
+        public CheckedComboBoxEdit() { Box.ReadOnly = true; }
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemCheckedComboBoxEdit();
+        public new RepositoryItemCheckedComboBoxEdit Properties => (RepositoryItemCheckedComboBoxEdit)PropertiesCore;
+        protected override bool ShowOkCancel => true;
+        protected override Control CreatePopupContent() => list = new CheckedListBoxControl { CheckOnClick = true };
+        protected override void BeforePopup(PopupContainerForm f)
+        {
+            list.Items.Clear();
+            var values = new HashSet<string>();
+            if (EditValue != null && !(EditValue is DBNull)) foreach (var v in EditValue.ToString().Split(Properties.SeparatorChar)) values.Add(v.Trim());
+            foreach (var i in Properties.GetItems())
+                list.Items.Add(new CheckedListBoxItem(i.Value, i.ToString(), values.Contains(Convert.ToString(i.Value)) ? CheckState.Checked : CheckState.Unchecked, i.Enabled));
+        }
+        protected override object GetPopupValue()
+        {
+            var vals = new List<string>();
+            foreach (var i in list.Items) if (i.CheckState == CheckState.Checked) vals.Add(Convert.ToString(i.Value));
+            return string.Join(Properties.SeparatorChar + " ", vals);
+        }
+        protected override string DisplayTextFor(object value) => Properties.GetDisplayText(null, value);
+        public void SetEditValue(object value) => EditValue = value;
+        public void CheckAll() { var l = new List<string>(); foreach (var i in Properties.GetItems()) l.Add(Convert.ToString(i.Value)); EditValue = string.Join(Properties.SeparatorChar + " ", l); }
+        public void RefreshEditValue() => UpdateDisplay();
+    }
+
+    /// <summary>The panel a PopupContainerEdit drops down.</summary>
+    public class PopupContainerControl : PanelControl
+    {
+        public PopupContainerControl() { Visible = false; }
+        public PopupContainerEdit OwnerEdit { get; internal set; }
+    }
+
+    /// <summary>An editor that drops down a PopupContainerControl.</summary>
+    public class PopupContainerEdit : PopupBaseEdit
+    {
+        Control oldParent;
+        public PopupContainerEdit() { Box.ReadOnly = true; }
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemPopupContainerEdit();
+        public new RepositoryItemPopupContainerEdit Properties => (RepositoryItemPopupContainerEdit)PropertiesCore;
+        public event QueryResultValueEventHandler QueryResultValue { add => Properties.QueryResultValue += value; remove => Properties.QueryResultValue -= value; }
+        public event QueryDisplayTextEventHandler QueryDisplayText { add => Properties.QueryDisplayText += value; remove => Properties.QueryDisplayText -= value; }
+        protected override Control CreatePopupContent() => null;
+        protected override void BeforePopup(PopupContainerForm f)
+        {
+            var pc = Properties.PopupControl;
+            if (pc == null) return;
+            pc.OwnerEdit = this;
+            if (pc.Parent != f.ContentPanel) { oldParent = pc.Parent; var sz = pc.Size; f.ContentPanel.Controls.Add(pc); pc.Dock = DockStyle.Fill; if (Properties.PopupFormSize.Width <= 0) Properties.PopupFormSize = new Size(sz.Width, sz.Height + 2); }
+            pc.Visible = true;
+        }
+        protected override object GetPopupValue() => Properties.RaiseQueryResultValue(this, EditValue);
+        protected override string DisplayTextFor(object value) => Properties.RaiseQueryDisplayText(this, value, base.DisplayTextFor(value));
+    }
+
+    public class DateEdit : BaseEdit
+    {
+        readonly DateTimePicker picker = new DateTimePicker { Format = DateTimePickerFormat.Short };
+        public DateEdit()
+        {
+            picker.ValueChanged += (s, e) => { if (!Updating) { Updating = true; try { SetEditValue(Properties.VistaEditTime == DefaultBoolean.True ? picker.Value : picker.Value.Date, false); ShowFormat(); } finally { Updating = false; } } };
+            picker.KeyDown += (s, e) => { if ((e.KeyCode == Keys.Delete || e.KeyCode == Keys.Back) && !Properties.ReadOnly) EditValue = null; };
+            Inner = picker;
+            OnPropertiesChanged();
+        }
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemDateEdit();
+        public new RepositoryItemDateEdit Properties => (RepositoryItemDateEdit)PropertiesCore;
+        public DateTime DateTime
+        {
+            get => EditValue is DateTime d ? d : DateTime.TryParse(Convert.ToString(EditValue), out var p) ? p : DateTime.MinValue;
+            set => EditValue = value;
+        }
+        public event EventHandler DateTimeChanged { add => EditValueChanged += value; remove => EditValueChanged -= value; }
+        public override object EditValue
+        {
+            get => base.EditValue;
+            set => base.EditValue = value is string s && DateTime.TryParse(s, out var d) ? d : value is string s2 && s2 == "" ? null : value;
+        }
+        protected override void UpdateDisplay()
+        {
+            bool was = Updating; Updating = true;
+            try { if (EditValue is DateTime d && d > picker.MinDate && d < picker.MaxDate) picker.Value = d; ShowFormat(); }
+            finally { Updating = was; }
+        }
+        void ShowFormat()
+        {
+            bool empty = !(EditValue is DateTime d) || d == DateTime.MinValue;
+            var f = Properties.DisplayFormat.IsEmpty ? Properties.EditFormat : Properties.DisplayFormat;
+            string fmt = f.FormatString;
+            if (empty) { picker.Format = DateTimePickerFormat.Custom; picker.CustomFormat = " "; }
+            else if (string.IsNullOrEmpty(fmt) || fmt == "d") picker.Format = Properties.VistaEditTime == DefaultBoolean.True ? DateTimePickerFormat.Custom : DateTimePickerFormat.Short;
+            else if (fmt == "D") picker.Format = DateTimePickerFormat.Long;
+            else { picker.Format = DateTimePickerFormat.Custom; picker.CustomFormat = fmt.Length == 1 ? CultureInfo.CurrentCulture.DateTimeFormat.GetAllDateTimePatterns(fmt[0])[0] : fmt; }
+            if (!empty && picker.Format == DateTimePickerFormat.Custom && Properties.VistaEditTime == DefaultBoolean.True && string.IsNullOrEmpty(fmt)) picker.CustomFormat = "g";
+        }
+        protected internal override void OnPropertiesChanged()
+        {
+            base.OnPropertiesChanged();
+            var p = Properties;
+            picker.Enabled = !p.ReadOnly && p.Enabled && Enabled;
+            if (p.MinValue > DateTimePicker.MinimumDateTime) picker.MinDate = p.MinValue;
+            if (p.MaxValue > DateTimePicker.MinimumDateTime && p.MaxValue < DateTimePicker.MaximumDateTime) picker.MaxDate = p.MaxValue;
+            ShowFormat();
+        }
+        public override string Text { get => Properties.GetDisplayText(EditValue); set => EditValue = value; }
+        public void ShowPopup() { picker.Focus(); SendKeys.Send("%{DOWN}"); }
+    }
+
+    public class TimeEdit : BaseEdit
+    {
+        readonly DateTimePicker picker = new DateTimePicker { Format = DateTimePickerFormat.Time, ShowUpDown = true };
+        public TimeEdit()
+        {
+            picker.ValueChanged += (s, e) => { if (!Updating) { Updating = true; try { SetEditValue(picker.Value, false); } finally { Updating = false; } } };
+            Inner = picker;
+        }
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemTimeEdit();
+        public new RepositoryItemTimeEdit Properties => (RepositoryItemTimeEdit)PropertiesCore;
+        public DateTime Time { get => EditValue is DateTime d ? d : picker.Value; set => EditValue = value; }
+        protected override void UpdateDisplay()
+        {
+            bool was = Updating; Updating = true;
+            try { if (EditValue is DateTime d && d > picker.MinDate) picker.Value = d; else if (TimeSpan.TryParse(Convert.ToString(EditValue), out var t)) picker.Value = DateTime.Today + t; }
+            finally { Updating = was; }
+        }
+        protected internal override void OnPropertiesChanged() { base.OnPropertiesChanged(); picker.Enabled = !Properties.ReadOnly && Enabled; }
+    }
+
+    public class SpinEdit : BaseEdit
+    {
+        readonly NumericUpDown spin = new NumericUpDown();
+        public SpinEdit()
+        {
+            spin.ValueChanged += (s, e) => { if (!Updating) { Updating = true; try { SetEditValue(spin.Value, false); } finally { Updating = false; } } };
+            spin.KeyPress += (s, e) =>
+            {
+                if (char.IsControl(e.KeyChar) || spin.ReadOnly) return;
+                if (!Properties.Mask.IsAllowed(spin.Text + e.KeyChar) && !(char.IsDigit(e.KeyChar))) e.Handled = true;
+                if (spin.DecimalPlaces == 0 && (e.KeyChar == '.' || e.KeyChar == ',')) e.Handled = true;
+            };
+            spin.TextChanged += (s, e) => { if (!Updating && decimal.TryParse(spin.Text, out var v)) { Updating = true; try { SetEditValue(v, false); } finally { Updating = false; } } };
+            Inner = spin;
+            base.EditValue = 0m;
+            OnPropertiesChanged();
+        }
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemSpinEdit();
+        public new RepositoryItemSpinEdit Properties => (RepositoryItemSpinEdit)PropertiesCore;
+        public decimal Value { get => Convert.ToDecimal(EditValue ?? 0m); set => EditValue = value; }
+        public override object EditValue
+        {
+            get => base.EditValue;
+            set
+            {
+                object v = value;
+                if (v != null && !(v is DBNull) && !(v is decimal)) v = decimal.TryParse(Convert.ToString(v), out var d) ? d : 0m;
+                base.EditValue = v;
+            }
+        }
+        public override string Text { get => spin.Text; set => EditValue = value; }
+        protected override void UpdateDisplay()
+        {
+            bool was = Updating; Updating = true;
+            try
+            {
+                decimal v = EditValue is decimal d ? d : 0m;
+                if (v < spin.Minimum) spin.Minimum = v;
+                if (v > spin.Maximum) spin.Maximum = v;
+                spin.Value = v;
+                spin.Text = v.ToString("F" + spin.DecimalPlaces);
+            }
+            finally { Updating = was; }
+        }
+        protected internal override void OnPropertiesChanged()
+        {
+            base.OnPropertiesChanged();
+            var p = Properties;
+            bool limited = p.MinValue != 0 || p.MaxValue != 0;
+            spin.Minimum = limited ? p.MinValue : decimal.MinValue;
+            spin.Maximum = limited ? p.MaxValue : decimal.MaxValue;
+            spin.Increment = p.Increment;
+            string m = (p.Mask.EditMask ?? "").ToLowerInvariant();
+            spin.DecimalPlaces = p.IsFloatValue ? (m.StartsWith("n") && m.Length > 1 && int.TryParse(m.Substring(1), out var n) ? n : 2) : 0;
+            spin.ReadOnly = p.ReadOnly;
+            spin.Enabled = p.Enabled && Enabled;
+            spin.TextAlign = p.Appearance.TextOptions.HAlignment == HorzAlignment.Near ? HorizontalAlignment.Left : HorizontalAlignment.Right;
+        }
+    }
+
+    public class MemoEdit : TextEdit
+    {
+        public MemoEdit() : base(new TextBox { Multiline = true, AcceptsReturn = true, ScrollBars = ScrollBars.Vertical }) { Size = new Size(100, 96); }
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemMemoEdit();
+        public new RepositoryItemMemoEdit Properties => (RepositoryItemMemoEdit)PropertiesCore;
+        public string[] Lines { get => Box.Lines; set => EditValue = string.Join(Environment.NewLine, value); }
+        protected internal override void OnPropertiesChanged()
+        {
+            base.OnPropertiesChanged();
+            Box.ScrollBars = Properties.ScrollBars;
+            Box.WordWrap = Properties.WordWrap;
+            Box.AcceptsTab = Properties.AcceptsTab;
+        }
+    }
+
+    public class CheckEdit : BaseEdit
+    {
+        readonly CheckBox box = new CheckBox { AutoEllipsis = true };
+        public CheckEdit()
+        {
+            box.CheckStateChanged += (s, e) =>
+            {
+                if (Updating) return;
+                Updating = true;
+                try { SetEditValue(Properties.GetValueByState(box.CheckState), false); } finally { Updating = false; }
+                RaiseCheckEvents();
+            };
+            Inner = box;
+            base.EditValue = false;
+            Size = new Size(75, 19);
+            OnPropertiesChanged();
+        }
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemCheckEdit();
+        public new RepositoryItemCheckEdit Properties => (RepositoryItemCheckEdit)PropertiesCore;
+        public event EventHandler CheckedChanged;
+        public event EventHandler CheckStateChanged;
+        CheckState lastState = CheckState.Unchecked;
+        void RaiseCheckEvents()
+        {
+            var st = box.CheckState;
+            if (st == lastState) return;
+            bool checkedChanged = (st == CheckState.Checked) != (lastState == CheckState.Checked);
+            lastState = st;
+            if (Properties.IsLockEvents) return;
+            CheckStateChanged?.Invoke(this, EventArgs.Empty); Properties.RaiseCheckStateChanged(this);
+            if (checkedChanged) { CheckedChanged?.Invoke(this, EventArgs.Empty); Properties.RaiseCheckedChanged(this); }
+        }
+        public bool Checked { get => CheckState == CheckState.Checked; set => CheckState = value ? CheckState.Checked : CheckState.Unchecked; }
+        public CheckState CheckState
+        {
+            get => Properties.GetStateByValue(EditValue);
+            set => EditValue = Properties.GetValueByState(value);
+        }
+        protected override void UpdateDisplay()
+        {
+            bool was = Updating; Updating = true;
+            try { box.CheckState = Properties.GetStateByValue(EditValue); } finally { Updating = was; }
+            RaiseCheckEvents();
+        }
+        protected internal override void OnPropertiesChanged()
+        {
+            base.OnPropertiesChanged();
+            var p = Properties;
+            box.Text = p.Caption;
+            box.ThreeState = p.AllowGrayed;
+            box.AutoCheck = !p.ReadOnly;
+            box.Appearance = System.Windows.Forms.Appearance.Normal;
+            box.CheckAlign = p.GlyphAlignment == HorzAlignment.Far ? ContentAlignment.MiddleRight : p.GlyphAlignment == HorzAlignment.Center ? ContentAlignment.MiddleCenter : ContentAlignment.MiddleLeft;
+            box.TextAlign = p.Appearance.TextOptions.ToContentAlignment(ContentAlignment.MiddleLeft);
+        }
+        public override string Text { get => Properties.Caption; set => Properties.Caption = value; }
+        public void Toggle() { if (!Properties.ReadOnly) Checked = !Checked; }
+    }
+
+    /// <summary>Radio buttons for Properties.Items; EditValue is the selected item's Value.</summary>
+    public class RadioGroup : BaseEdit
+    {
+        readonly TableLayoutPanel panel = new TableLayoutPanel();
+        readonly List<RadioButton> buttons = new List<RadioButton>();
+        int selected = -1;
+        public RadioGroup()
+        {
+            Inner = panel;
+            Size = new Size(100, 96);
+            OnPropertiesChanged();
+        }
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemRadioGroup();
+        public new RepositoryItemRadioGroup Properties => (RepositoryItemRadioGroup)PropertiesCore;
+        public event EventHandler SelectedIndexChanged;
+        public int SelectedIndex
+        {
+            get => selected;
+            set { if (value < -1 || value >= Properties.Items.Count) value = -1; EditValue = value < 0 ? null : Properties.Items[value].Value; }
+        }
+        protected override void UpdateDisplay()
+        {
+            int idx = EditValue == null ? -1 : Properties.Items.GetItemIndexByValue(EditValue);
+            bool was = Updating; Updating = true;
+            try { for (int i = 0; i < buttons.Count; i++) buttons[i].Checked = i == idx; } finally { Updating = was; }
+            if (idx != selected)
+            {
+                selected = idx;
+                if (!Properties.IsLockEvents) SelectedIndexChanged?.Invoke(this, EventArgs.Empty);
+            }
+        }
+        protected internal override void OnPropertiesChanged()
+        {
+            base.OnPropertiesChanged();
+            var p = Properties;
+            panel.SuspendLayout();
+            panel.Controls.Clear(); buttons.Clear();
+            panel.ColumnStyles.Clear(); panel.RowStyles.Clear();
+            int n = p.Items.Count;
+            int cols = p.Columns > 0 ? p.Columns : n == 0 ? 1 : (Width > Height * 2 && n <= 4 ? n : 1);
+            int rows = Math.Max(1, (n + cols - 1) / cols);
+            panel.ColumnCount = cols; panel.RowCount = rows;
+            for (int c = 0; c < cols; c++) panel.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 100f / cols));
+            for (int r = 0; r < rows; r++) panel.RowStyles.Add(new RowStyle(SizeType.Percent, 100f / rows));
+            for (int i = 0; i < n; i++)
+            {
+                int idx = i;
+                var rb = new RadioButton
+                {
+                    Text = p.Items[i].Description, Enabled = p.Items[i].Enabled && !p.ReadOnly, Dock = DockStyle.Fill, AutoEllipsis = true,
+                    Margin = new Padding(2, 0, 2, 0), AutoCheck = false, Tag = p.Items[i].Tag
+                };
+                rb.Click += (s, e) => { if (!Properties.ReadOnly) SelectedIndex = idx; };
+                rb.KeyDown += (s, e) => OnKeyDown(e);
+                buttons.Add(rb);
+                panel.Controls.Add(rb, i % cols, i / cols);
+            }
+            panel.ResumeLayout();
+            int sel = selected; selected = -2;
+            Updating = true; try { } finally { Updating = false; }
+            selected = sel;
+            bool was = Updating; Updating = true;
+            int cur = EditValue == null ? -1 : p.Items.GetItemIndexByValue(EditValue);
+            try { for (int i = 0; i < buttons.Count; i++) buttons[i].Checked = i == cur; } finally { Updating = was; }
+            if (cur != selected && p.Items.Count > 0) { selected = cur; if (!p.IsLockEvents) SelectedIndexChanged?.Invoke(this, EventArgs.Empty); }
+        }
+        protected override void OnResize(EventArgs e) { base.OnResize(e); }
+    }
+
+    /// <summary>A link: shows its text (or Properties.Caption) and raises OpenLink when clicked.</summary>
+    public class HyperLinkEdit : BaseEdit
+    {
+        readonly LinkLabel link = new LinkLabel { AutoEllipsis = true, TextAlign = ContentAlignment.MiddleLeft };
+        public HyperLinkEdit()
+        {
+            link.LinkClicked += (s, e) => OpenLink_();
+            link.KeyDown += (s, e) => { if (Properties.StartKey != null && e.KeyData == Properties.StartKey.Key) OpenLink_(); };
+            Inner = link;
+            OnPropertiesChanged();
+        }
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemHyperLinkEdit();
+        public new RepositoryItemHyperLinkEdit Properties => (RepositoryItemHyperLinkEdit)PropertiesCore;
+        public event OpenLinkEventHandler OpenLink { add => Properties.OpenLink += value; remove => Properties.OpenLink -= value; }
+        void OpenLink_()
+        {
+            var e = new OpenLinkEventArgs(EditValue);
+            Properties.RaiseOpenLink(this, e);
+            if (e.Handled || e.EditValue == null || e.EditValue.ToString() == "") return;
+            try { System.Diagnostics.Process.Start(e.EditValue.ToString()); } catch (Exception) { }
+        }
+        public void ShowBrowser() => OpenLink_();
+        protected override void UpdateDisplay() => link.Text = Properties.GetDisplayText(EditValue);
+        public override string Text { get => link.Text; set => EditValue = value; }
+        protected internal override void OnPropertiesChanged()
+        {
+            base.OnPropertiesChanged();
+            link.Text = Properties.GetDisplayText(EditValue);
+            link.LinkColor = Properties.Appearance.ForeColor.IsEmpty ? Properties.LinkColor : Properties.Appearance.ForeColor;
+            link.Image = Properties.Image;
+            link.ImageAlign = ContentAlignment.MiddleLeft;
+            link.Padding = Properties.Image != null ? new Padding(Properties.Image.Width + 2, 0, 0, 0) : Padding.Empty;
+            link.Enabled = !Properties.ReadOnly;
+            link.TextAlign = Properties.Appearance.TextOptions.ToContentAlignment(ContentAlignment.MiddleLeft);
+        }
+    }
+
+    /// <summary>An image box; EditValue is an Image or its bytes.</summary>
+    public class PictureEdit : BaseEdit
+    {
+        readonly PictureBox pic = new PictureBox();
+        public PictureEdit()
+        {
+            Inner = pic;
+            OnPropertiesChanged();
+        }
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemPictureEdit();
+        public new RepositoryItemPictureEdit Properties => (RepositoryItemPictureEdit)PropertiesCore;
+        public Image Image { get => pic.Image; set => EditValue = value; }
+        public override object EditValue
+        {
+            get => base.EditValue;
+            set => base.EditValue = value;
+        }
+        protected override void UpdateDisplay()
+        {
+            object v = EditValue;
+            if (v is Image img) pic.Image = img;
+            else if (v is byte[] b && b.Length > 0) { try { pic.Image = Image.FromStream(new MemoryStream(b)); } catch (ArgumentException) { pic.Image = null; } }
+            else pic.Image = null;
+            ApplySizeMode();
+        }
+        void ApplySizeMode()
+        {
+            switch (Properties.SizeMode)
+            {
+                case PictureSizeMode.Stretch: case PictureSizeMode.StretchHorizontal: case PictureSizeMode.StretchVertical: pic.SizeMode = PictureBoxSizeMode.StretchImage; break;
+                case PictureSizeMode.Zoom: pic.SizeMode = PictureBoxSizeMode.Zoom; break;
+                case PictureSizeMode.Squeeze:
+                    pic.SizeMode = pic.Image != null && (pic.Image.Width > pic.Width || pic.Image.Height > pic.Height) ? PictureBoxSizeMode.Zoom : PictureBoxSizeMode.CenterImage; break;
+                default: pic.SizeMode = Properties.PictureAlignment == ContentAlignment.TopLeft ? PictureBoxSizeMode.Normal : PictureBoxSizeMode.CenterImage; break;
+            }
+        }
+        protected internal override void OnPropertiesChanged()
+        {
+            base.OnPropertiesChanged();
+            pic.BorderStyle = Properties.BorderStyle == BorderStyles.NoBorder ? System.Windows.Forms.BorderStyle.None : Properties.BorderStyle == BorderStyles.Default ? System.Windows.Forms.BorderStyle.Fixed3D : System.Windows.Forms.BorderStyle.FixedSingle;
+            if (!Properties.Appearance.BackColor.IsEmpty) { pic.BackColor = Properties.Appearance.BackColor; BackColor = Properties.Appearance.BackColor; }
+            ApplySizeMode();
+        }
+        protected override void OnResize(EventArgs e) { base.OnResize(e); if (pic != null) ApplySizeMode(); }
+        public void LoadImage() { using (var d = new OpenFileDialog { Filter = "Images|*.bmp;*.gif;*.jpg;*.jpeg;*.png;*.ico;*.tif;*.tiff" }) if (d.ShowDialog() == DialogResult.OK) EditValue = Image.FromFile(d.FileName); }
+    }
+
+    public class ProgressBarControl : BaseEdit
+    {
+        protected readonly ProgressBar Bar = new ProgressBar();
+        public ProgressBarControl()
+        {
+            Inner = Bar;
+            base.EditValue = 0;
+            Size = new Size(100, 18);
+            OnPropertiesChanged();
+        }
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemProgressBar();
+        public new RepositoryItemProgressBar Properties => (RepositoryItemProgressBar)PropertiesCore;
+        public int Position { get => Bar.Value; set => EditValue = value; }
+        public void PerformStep() => Position = Position + Properties.Step;
+        public void Increment(int value) => Position = Position + value;
+        public void Reset() => Position = Properties.Minimum;
+        protected override void UpdateDisplay()
+        {
+            int v = 0;
+            try { v = Convert.ToInt32(EditValue ?? 0); } catch (FormatException) { } catch (InvalidCastException) { }
+            Bar.Value = Math.Max(Bar.Minimum, Math.Min(Bar.Maximum, v));
+            if (Properties.ShowTitle) Bar.Refresh();
+        }
+        protected internal override void OnPropertiesChanged()
+        {
+            base.OnPropertiesChanged();
+            Bar.Minimum = Math.Min(Properties.Minimum, Properties.Maximum);
+            Bar.Maximum = Math.Max(Properties.Minimum, Properties.Maximum);
+            Bar.Step = Properties.Step;
+            if (!Properties.StartColor.IsEmpty) Bar.ForeColor = Properties.StartColor;
+        }
+    }
+
+    public class MarqueeProgressBarControl : BaseEdit
+    {
+        readonly ProgressBar bar = new ProgressBar { Style = ProgressBarStyle.Marquee, MarqueeAnimationSpeed = 100 };
+        public MarqueeProgressBarControl() { Inner = bar; Size = new Size(100, 18); }
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemMarqueeProgressBar();
+        public new RepositoryItemMarqueeProgressBar Properties => (RepositoryItemMarqueeProgressBar)PropertiesCore;
+        protected internal override void OnPropertiesChanged()
+        {
+            base.OnPropertiesChanged();
+            if (bar == null) return;
+            bar.MarqueeAnimationSpeed = Properties.Stopped ? 0 : Math.Max(1, Properties.MarqueeAnimationSpeed);
+        }
+        public override string Text { get => Convert.ToString(EditValue); set => EditValue = value; }
+    }
+
+    /// <summary>Tokens (values with shown descriptions); EditValue is the comma-joined values.</summary>
+    public class TokenEdit : TextEdit
+    {
+        public TokenEdit() { Box.ReadOnly = true; }
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemTokenEdit();
+        public new RepositoryItemTokenEdit Properties => (RepositoryItemTokenEdit)PropertiesCore;
+        public event TokenEditValidateTokenEventHandler ValidateToken { add => Properties.ValidateToken += value; remove => Properties.ValidateToken -= value; }
+        public bool HasTokens => EditValue != null && !(EditValue is DBNull) && EditValue.ToString() != "";
+        protected override string DisplayTextFor(object value) => Properties.GetDisplayText(null, value);
+        protected override object ParseText(string text) => EditValue;
+        protected internal override void OnPropertiesChanged() { base.OnPropertiesChanged(); Box.ReadOnly = true; UpdateDisplay(); }
+        public void ActivateTextEditor() => Box.Focus();
+        public void CloseTextEditor(bool accept) { }
+        public List<TokenEditToken> SelectedItems
+        {
+            get
+            {
+                var l = new List<TokenEditToken>();
+                if (HasTokens) foreach (var v in EditValue.ToString().Split(',')) { var t = Properties.Tokens.Find(x => Convert.ToString(x.Value) == v.Trim()); if (t != null) l.Add(t); }
+                return l;
+            }
+        }
+    }
+}
