@@ -284,3 +284,40 @@ BEGIN
     RETURN LEFT(@REST, @P - 1)
 END
 GO
+
+-- Disposal date of a record of series @SERIESID with base date @BASEDATE, by the series' duration
+-- type: 1 days, 2 months, 3 31 December of the base year + duration, 4 years; any other type is a
+-- fiscal year starting on the month and day of its STARTDATE (a base month at or after the start
+-- month counts to the next fiscal year). NULL without base date or series.
+CREATE FUNCTION [dbo].[RTNDISPOSALDATE] (@SERIESID VARCHAR(10), @BASEDATE DATETIME)
+RETURNS DATETIME
+AS
+BEGIN
+    DECLARE @TYPE INT
+    DECLARE @DURATION INT
+    DECLARE @START DATETIME
+    DECLARE @Y INT
+    SET @TYPE = NULL
+    IF @BASEDATE IS NULL
+        RETURN NULL
+    SELECT @TYPE = DURATIONTYPE, @DURATION = ISNULL(DURATION, 0) FROM RTNRECORDSERIES WHERE SERIESID = @SERIESID
+    IF @TYPE IS NULL
+        RETURN NULL
+    IF @TYPE = 1
+        RETURN DATEADD(DAY, @DURATION, @BASEDATE)
+    IF @TYPE = 2
+        RETURN DATEADD(MONTH, @DURATION, @BASEDATE)
+    IF @TYPE = 3
+        RETURN CAST(CAST(YEAR(@BASEDATE) + @DURATION AS VARCHAR(4)) + '1231' AS DATETIME)
+    IF @TYPE = 4
+        RETURN DATEADD(YEAR, @DURATION, @BASEDATE)
+    SET @START = NULL
+    SELECT @START = STARTDATE FROM RTNYEARTYPE WHERE YEARTYPEID = @TYPE
+    IF @START IS NULL
+        RETURN NULL
+    SET @Y = YEAR(@BASEDATE) + @DURATION
+    IF MONTH(@BASEDATE) >= MONTH(@START)
+        SET @Y = @Y + 1
+    RETURN CAST(CAST(@Y AS VARCHAR(4)) + RIGHT('0' + CAST(MONTH(@START) AS VARCHAR(2)), 2) + RIGHT('0' + CAST(DAY(@START) AS VARCHAR(2)), 2) AS DATETIME)
+END
+GO

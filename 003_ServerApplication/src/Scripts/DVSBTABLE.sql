@@ -595,10 +595,10 @@ GO
 
 -- Seed rows ----------------------------------------------------------------------------------------
 INSERT INTO [dbo].[USERMASTER] ([USERID], [USERNAME], [FULLNAME], [EMAIL], [AUTHENTICATION], [ACTIVE], [DELFLAG], [LOGIN], [RTNRIGHT], [TASKEMAILALERT])
-VALUES ('UR0001', N'admin', N'Administrator', N'', 0, 1, '1', '0', '111111', 'T')
+VALUES ('UR0001', N'admin', N'Administrator', N'', 0, 1, '1', '0', NULL, 'T')
 GO
 INSERT INTO [dbo].[GROUPMASTER] ([GROUPID], [GROUPNAME], [GROUPDESC], [GROUPRTNRIGHT])
-VALUES ('GR0001', N'Administrators', N'Administrators', '111111')
+VALUES ('GR0001', N'Administrators', N'Administrators', NULL)
 GO
 INSERT INTO [dbo].[USERGROUP] ([USERID], [GROUPID]) VALUES ('UR0001', 'GR0001')
 GO
