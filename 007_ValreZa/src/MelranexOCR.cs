@@ -48,7 +48,7 @@ namespace ValreZa
         [DebuggerStepThrough()]
         private void InitializeComponent()
         {
-            this.ServiceName = "IndexingService";
+            this.ServiceName = "MelranexOCRSB";
         }
 
         public enum OCR
@@ -655,10 +655,9 @@ namespace ValreZa
                         {
                             OCR_FileCount = System.Convert.ToInt16(OCR_FileCount + 1);
                         }
-                        // Swaps "tif" back for an upper-case "PDF" to get the original file's path
-                        // again. Windows paths ignore case, so this still names the downloaded
-                        // file.
-                        path = Strings.Mid(path, 1, Strings.Len(path) - 3) + "PDF";
+                        // Swaps "tif" back for the row's own extension to get the original
+                        // file's path again (the name is case-sensitive off Windows).
+                        path = Strings.Mid(path, 1, Strings.Len(path) - 3) + strExt.Substring(1);
                         fleSize = new System.IO.FileInfo(OCRedFilePath).Length;
                         // When OCRVerNot is false, Import and ReOCR rows get a new database
                         // version before the document is replaced. Scan rows never do.
@@ -677,7 +676,7 @@ namespace ValreZa
                         System.IO.File.Copy(OCRedFilePath, path, true);
                         Thread.Sleep(10);
                         System.IO.File.Delete(string.Format("{0}_old.PDF", Strings.Mid(path, 1, Strings.Len(path) - 4)));
-                        // This removes the intermediate TIFF. path still ends in "PDF" here, so
+                        // This removes the intermediate TIFF. path still ends in the PDF extension here, so
                         // the extension is swapped back to "tif" again.
                         System.IO.File.Delete(Strings.Mid(path, 1, Strings.Len(path) - 3) + "tif");
                         WriteLogOCR("Done successfully");
