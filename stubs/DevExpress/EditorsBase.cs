@@ -646,7 +646,7 @@ namespace DevExpress.XtraEditors
         public string ToolTipTitle { get; set; }
         public ToolTipIconType ToolTipIconType { get; set; }
         public SuperToolTip SuperTip { get; set; }
-        public Utils.Menu.DXPopupMenu MenuManager { get; set; }
+        public Utils.Menu.IDXMenuManager MenuManager { get; set; }
 
         /// <summary>An error text shows an error icon beside the editor.</summary>
         public string ErrorText

@@ -592,8 +592,8 @@ namespace DevExpress.XtraEditors
         public void UnCheckAll() { for (int i = 0; i < ItemCount; i++) SetItemChecked(i, false); }
         public bool GetItemEnabled(int index) => !(ItemAt(index) is CheckedListBoxItem ci) || ci.Enabled;
 
-        public class CheckedIndexCollection : List<int> { public int Item(int i) => this[i]; }
-        public class CheckedItemCollection : List<object> { public object Item(int i) => this[i]; }
+        public class CheckedIndexCollection : List<int> { }
+        public class CheckedItemCollection : List<object> { }
         public CheckedIndexCollection CheckedIndices { get { var l = new CheckedIndexCollection(); for (int i = 0; i < ItemCount; i++) if (GetItemChecked(i)) l.Add(i); return l; } }
         public CheckedItemCollection CheckedItems { get { var l = new CheckedItemCollection(); for (int i = 0; i < ItemCount; i++) if (GetItemChecked(i)) l.Add(ItemAt(i)); return l; } }
         public int CheckedItemsCount => CheckedIndices.Count;
