@@ -427,6 +427,9 @@ Partial Public Class WF_Email
                             End If
 
                             For Each fle As String In fns
+                                ' The path below the watch folder is taken with "\" as the code's string work expects
+                                ' (a no-op on Windows; on Linux MONO_IOMAP=all maps "\" back for the file calls).
+                                fle = strPath & fle.Substring(strPath.Length).Replace(Path.DirectorySeparatorChar, "\"c)
 
                                 ''EDITED FOR PATH TOO LONG ISSUE
                                 Dim blnLengtherr As Boolean = False
