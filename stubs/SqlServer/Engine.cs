@@ -518,6 +518,7 @@ public sealed partial class Session
         {
             case IntegerLiteral il: return long.Parse(il.Value);
             case StringLiteral sl: return sl.Value;
+            case IdentifierLiteral idl: return idl.Value;
             case NullLiteral: return null;
             case VariableReference vr: return (f.Get(vr.Name) ?? throw new SqlErr(137, $"Must declare the scalar variable \"{vr.Name}\".", 15)).Value;
         }
@@ -549,10 +550,13 @@ public sealed partial class Session
         finally { CurFrame = saved; }
     }
 
+    static readonly bool Trace = Environment.GetEnvironmentVariable("SQLSTANDIN_TRACE") == "1";
+
     public SqliteCommand Cmd(string sql, Dictionary<string, object> ps)
     {
         var c = DbConn.CreateCommand();
         c.CommandText = sql;
+        if (Trace) Console.Error.WriteLine("[trace] " + sql);
         c.CommandTimeout = 0;
         if (ps != null) foreach (var kv in ps) c.Parameters.AddWithValue(kv.Key, kv.Value ?? DBNull.Value);
         return c;

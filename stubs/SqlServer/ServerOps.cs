@@ -138,7 +138,7 @@ public sealed partial class Session
             if (!SysViewCols.ContainsKey(k) || k.EndsWith("_is")) return null;
             if (!sys && !name.StartsWith("sys", StringComparison.OrdinalIgnoreCase)) return null;
             if (!sys && TableExists(name)) return null;
-            key = k;
+            key = k.ToLowerInvariant();
         }
         string tmp = "__sv_" + name.ToLowerInvariant() + (schema != null && schema.Equals("INFORMATION_SCHEMA", StringComparison.OrdinalIgnoreCase) ? "_is" : "");
         var cols = SysViewCols[key];
@@ -151,11 +151,13 @@ public sealed partial class Session
         using var cmd = DbConn.CreateCommand();
         cmd.CommandText = ins;
         var ps = Enumerable.Range(0, ncol).Select(i => cmd.Parameters.Add("$p" + i, SqliteType.Text)).ToArray();
+        int nrows = 0;
         foreach (var r in rows)
         {
             for (int i = 0; i < ncol; i++) { var v = i < r.Length ? r[i] : null; ps[i].SqliteType = v is long ? SqliteType.Integer : v is byte[] ? SqliteType.Blob : v is double ? SqliteType.Real : SqliteType.Text; ps[i].Value = v ?? DBNull.Value; }
-            cmd.ExecuteNonQuery();
+            cmd.ExecuteNonQuery(); nrows++;
         }
+        if (Trace) Console.Error.WriteLine($"[trace] {tmp}: {nrows} rows");
         return "temp." + Tr.Q(tmp);
     }
 

@@ -281,6 +281,7 @@ public sealed partial class Tr
             case RealLiteral: return TypeInfo.Float;
             case MoneyLiteral: return new TypeInfo(SqlT.Money);
             case StringLiteral sl: return new TypeInfo(sl.IsNational ? SqlT.NVarChar : SqlT.VarChar, Math.Max(1, sl.Value.Length));
+            case IdentifierLiteral: return TypeInfo.NVarChar;
             case BinaryLiteral: return TypeInfo.VarBinaryMax;
             case NullLiteral: return null;
             case VariableReference v: return F.Get(v.Name)?.Type;
@@ -381,6 +382,7 @@ public sealed partial class Tr
             case RealLiteral rl: return double.Parse(rl.Value, CultureInfo.InvariantCulture).ToString("R", CultureInfo.InvariantCulture);
             case MoneyLiteral ml: return ml.Value.TrimStart('$');
             case StringLiteral sl: return Lit(sl.Value);
+            case IdentifierLiteral idl: return Lit(idl.Value);
             case NullLiteral: return "NULL";
             case DefaultLiteral: return "NULL";
             case BinaryLiteral bl:
