@@ -26,17 +26,34 @@ namespace DevExpress.XtraGrid
         public const int AutoFilterRowHandle = -2147483646;
 
         internal readonly DataGridView Grid;
+        readonly TextBox findBox;
+        /// <summary>The footer line with the column summaries (GridView.OptionsView.ShowFooter).</summary>
+        internal readonly Label FooterLabel;
+        readonly Panel findPanel;
+        /// <summary>Shows or hides the find box above the rows; its text filters them.</summary>
+        internal void ShowFind(bool show)
+        {
+            findPanel.Visible = show;
+            if (show) findBox.Focus(); else findBox.Text = "";
+        }
         BaseView mainView;
         object dataSource;
         string dataMember = "";
 
         public GridControl()
         {
-            Grid = new GridDataGridView { Dock = DockStyle.Fill, AutoGenerateColumns = false, AllowUserToAddRows = false,
+            Grid = new GridDataGridView { Owner = this, Dock = DockStyle.Fill, AutoGenerateColumns = false, AllowUserToAddRows = false,
                 AllowUserToDeleteRows = false, AllowUserToResizeRows = false, BackgroundColor = SystemColors.Window,
                 BorderStyle = BorderStyle.None, RowHeadersWidth = 24 };
             Grid.DataError += (s, e) => e.ThrowException = false;
             Controls.Add(Grid);
+            findBox = new TextBox { Dock = DockStyle.Fill };
+            findPanel = new Panel { Dock = DockStyle.Top, Height = findBox.PreferredHeight + 6, Padding = new Padding(3), Visible = false };
+            findPanel.Controls.Add(findBox);
+            Controls.Add(findPanel);
+            FooterLabel = new Label { Dock = DockStyle.Bottom, AutoSize = false, Height = 20, TextAlign = ContentAlignment.MiddleRight, Visible = false, BorderStyle = BorderStyle.FixedSingle };
+            Controls.Add(FooterLabel);
+            findBox.TextChanged += (s, e) => (mainView as DevExpress.XtraGrid.Views.Base.ColumnView)?.ApplyFindFilter(findBox.Text);
             Size = new Size(400, 200);
         }
 
@@ -76,6 +93,10 @@ namespace DevExpress.XtraGrid
             set { dataMember = value ?? ""; mainView?.DataChanged(); }
         }
 
+        /// <summary>Raised for each key the grid (or its cell editor) processes; Handled stops the grid's own handling.</summary>
+        public event KeyEventHandler ProcessGridKey;
+        internal bool RaiseProcessGridKey(KeyEventArgs e) { ProcessGridKey?.Invoke(this, e); return e.Handled; }
+
         public void RefreshDataSource() => mainView?.DataChanged();
         public void BeginUpdate() => Grid.SuspendLayout();
         public void EndUpdate() { Grid.ResumeLayout(); mainView?.LayoutChanged(); }
@@ -103,13 +124,25 @@ namespace DevExpress.XtraGrid
         public class RepositoryItemList : List<RepositoryItem>
         {
             public void AddRange(RepositoryItem[] items) => base.AddRange(items);
+            /// <summary>Adds a new repository item for the editor named <paramref name="editorName"/> (e.g. "TextEdit").</summary>
+            public RepositoryItem Add(string editorName)
+            {
+                var t = typeof(RepositoryItem).Assembly.GetType("DevExpress.XtraEditors.Repository.RepositoryItem" + editorName) ?? typeof(RepositoryItemTextEdit);
+                var item = (RepositoryItem)Activator.CreateInstance(t);
+                Add(item);
+                return item;
+            }
         }
     }
 
     /// <summary>The DataGridView inside a GridControl; double-buffered.</summary>
     internal class GridDataGridView : DataGridView
     {
+        internal GridControl Owner;
         public GridDataGridView() { DoubleBuffered = true; }
+        protected override bool ProcessDataGridViewKey(KeyEventArgs e) => Owner.RaiseProcessGridKey(e) || base.ProcessDataGridViewKey(e);
+        protected override bool ProcessDialogKey(Keys keyData) =>
+            IsCurrentCellInEditMode && Owner.RaiseProcessGridKey(new KeyEventArgs(keyData)) || base.ProcessDialogKey(keyData);
     }
 
     public class GridLevelTree { public List<GridLevelNode> Nodes { get; } = new List<GridLevelNode>(); }
@@ -292,6 +325,25 @@ namespace DevExpress.XtraGrid
         public object Tag { get; set; }
         public GridColumn ShowInGroupColumnFooter { get; set; }
         public object SummaryValue { get; internal set; }
+        public void SetSummary(DevExpress.Data.SummaryItemType type, string format) { SummaryType = type; DisplayFormat = format; }
+
+        /// <summary>Computes the summary over the given values and returns its display text.</summary>
+        internal string Compute(IEnumerable<object> values)
+        {
+            var vals = values.Where(v => v != null && !(v is DBNull)).ToList();
+            var nums = vals.Select(v => decimal.TryParse(Convert.ToString(v), out var d) ? d : 0m).ToList();
+            switch (SummaryType)
+            {
+                case DevExpress.Data.SummaryItemType.Count: SummaryValue = vals.Count; break;
+                case DevExpress.Data.SummaryItemType.Sum: SummaryValue = nums.Sum(); break;
+                case DevExpress.Data.SummaryItemType.Average: SummaryValue = nums.Count == 0 ? 0m : nums.Average(); break;
+                case DevExpress.Data.SummaryItemType.Min: SummaryValue = nums.Count == 0 ? 0m : nums.Min(); break;
+                case DevExpress.Data.SummaryItemType.Max: SummaryValue = nums.Count == 0 ? 0m : nums.Max(); break;
+                default: return null;
+            }
+            var f = string.IsNullOrEmpty(DisplayFormat) ? "{0}" : DisplayFormat.Contains("{") ? DisplayFormat : "{0:" + DisplayFormat + "}";
+            try { return string.Format(f, SummaryValue); } catch (FormatException) { return Convert.ToString(SummaryValue); }
+        }
     }
     public class GridGroupSummaryItem : GridSummaryItem { }
     public class GridGroupSummaryItemCollection : List<GridSummaryItem>

@@ -222,7 +222,14 @@ namespace DevExpress.XtraGrid.Views.Base
         {
             get { var c = new GridColumnCollection(new ColumnView()); foreach (var x in Ordered()) c.Add(x); return c; }
         }
-        internal IEnumerable<GridColumn> Ordered() => Columns.Where(c => c.Visible && c.VisibleIndex >= 0).OrderBy(c => c.VisibleIndex);
+        internal IEnumerable<GridColumn> Ordered() => Columns.Where(c => c.Visible && c.VisibleIndex >= 0 && (ShowGrouped || c.GroupIndex < 0)).OrderBy(c => c.VisibleIndex);
+        internal virtual bool ShowGrouped => true;
+        internal IEnumerable<GridColumn> GroupColumns => Columns.Where(c => c.GroupIndex >= 0).OrderBy(c => c.GroupIndex);
+
+        /// <summary>The footer summary text of a column over the given rows (null when it has none).</summary>
+        internal string FooterText(GridColumn c, IEnumerable<int> handles) =>
+            c.SummaryItem.SummaryType == DevExpress.Data.SummaryItemType.None ? null
+            : c.SummaryItem.Compute(handles.Select(h => GetRowCellValue(h, string.IsNullOrEmpty(c.SummaryItem.FieldName) ? c.FieldName : c.SummaryItem.FieldName)));
 
         /// <summary>Makes VisibleIndex 0..n-1 among visible columns, keeping their order.</summary>
         internal void Renumber() { int i = 0; foreach (var c in Ordered().ToList()) c.SetVisibleIndexQuiet(i++); }
@@ -266,6 +273,7 @@ namespace DevExpress.XtraGrid.Views.Base
         {
             if (e.ListChangedType == ListChangedType.PropertyDescriptorChanged || e.ListChangedType == ListChangedType.PropertyDescriptorAdded)
                 props = ListBindingHelper.GetListItemProperties(list);
+            UpdateFooter();
             int prev = focused;
             if (RowCount == 0) focused = GridControl.InvalidRowHandle;
             else if (focused >= RowCount) focused = RowCount - 1;
@@ -491,6 +499,22 @@ namespace DevExpress.XtraGrid.Views.Base
             set { if (list is DataView dv) dv.RowFilter = value ?? ""; }
         }
         public bool ActiveFilterEnabled { get; set; } = true;
+        public string FindFilterText { get; set; }
+        internal bool FindPanelVisible;
+        public void ShowFindPanel() { FindPanelVisible = true; GridControl?.ShowFind(true); }
+        public void HideFindPanel() { FindPanelVisible = false; GridControl?.ShowFind(false); ApplyFindFilter(""); }
+        public bool IsFindPanelVisible => FindPanelVisible;
+        /// <summary>Keeps the rows where any visible column's text contains <paramref name="text"/>.</summary>
+        public void ApplyFindFilter(string text)
+        {
+            FindFilterText = text;
+            if (!(DataList is DataView dv)) return;
+            if (string.IsNullOrEmpty(text)) { dv.RowFilter = ""; return; }
+            var esc = text.Replace("'", "''").Replace("[", "[[]").Replace("%", "[%]").Replace("*", "[*]");
+            dv.RowFilter = string.Join(" OR ", Ordered().Where(c => dv.Table.Columns.Contains(c.FieldName))
+                .Select(c => "CONVERT([" + c.FieldName + "], System.String) LIKE '%" + esc + "%'"));
+        }
+
         public void ClearColumnsFilter() => ActiveFilterString = "";
 
         // ---- events ----
@@ -549,11 +573,21 @@ namespace DevExpress.XtraGrid.Views.Base
                     byGridCol[gc] = c;
                 }
                 ApplyCellEdits(g);
+                UpdateFooter();
             }
             finally { syncing = false; }
             SyncGridFocus();
         }
 
+        internal virtual bool ShowFooter => false;
+        void UpdateFooter()
+        {
+            var label = GridControl?.FooterLabel;
+            if (label == null) return;
+            var texts = ShowFooter ? Ordered().Select(c => FooterText(c, Enumerable.Range(0, RowCount))).Where(t => t != null).ToList() : new List<string>();
+            label.Text = string.Join("    ", texts);
+            label.Visible = texts.Count > 0;
+        }
         internal virtual bool AutoWidth => true;
         internal virtual bool AllowSort => true;
         internal virtual void ApplyOptions(DataGridView g)
@@ -1008,24 +1042,10 @@ namespace DevExpress.XtraGrid.Views.Grid
         public int FooterPanelHeight { get; set; } = -1;
         public string GroupPanelText { get; set; }
         public GridGroupSummaryItemCollection GroupSummary { get; } = new GridGroupSummaryItemCollection();
-        public string FindFilterText { get; set; }
         public GridHitInfo CalcHitInfo(Point p) => HitTest(p);
         public GridHitInfo CalcHitInfo(int x, int y) => HitTest(new Point(x, y));
         public void ExpandAllGroups() { }
         public void CollapseAllGroups() { }
-        public void ShowFindPanel() { OptionsFind.AlwaysVisible = true; }
-        public void HideFindPanel() { OptionsFind.AlwaysVisible = false; ApplyFindFilter(""); }
-        public bool IsFindPanelVisible => OptionsFind.AlwaysVisible;
-        /// <summary>Keeps the rows where any visible column's text contains <paramref name="text"/>.</summary>
-        public void ApplyFindFilter(string text)
-        {
-            FindFilterText = text;
-            if (!(DataList is DataView dv)) return;
-            if (string.IsNullOrEmpty(text)) { dv.RowFilter = ""; return; }
-            var esc = text.Replace("'", "''").Replace("[", "[[]").Replace("%", "[%]").Replace("*", "[*]");
-            dv.RowFilter = string.Join(" OR ", Ordered().Where(c => dv.Table.Columns.Contains(c.FieldName))
-                .Select(c => "CONVERT([" + c.FieldName + "], System.String) LIKE '%" + esc + "%'"));
-        }
         public void ExportToXls(string path) => GridControl?.ExportToXls(path);
         public void ExportToXlsx(string path) => GridControl?.ExportToXlsx(path);
         public void ExportToCsv(string path) => GridControl?.ExportToCsv(path);
@@ -1048,6 +1068,8 @@ namespace DevExpress.XtraGrid.Views.Grid
         internal void RaiseCustomDraw(RowCellCustomDrawEventArgs e) { CustomDrawCell?.Invoke(this, e); if (!e.Handled) RowCellCustomDraw?.Invoke(this, e); }
 
         internal override bool AutoWidth => OptionsView.ColumnAutoWidth;
+        internal override bool ShowGrouped => OptionsView.ShowGroupedColumns;
+        internal override bool ShowFooter => OptionsView.ShowFooter;
         internal override bool AllowSort => OptionsCustomization.AllowSort;
         internal override void ApplyOptions(DataGridView g)
         {

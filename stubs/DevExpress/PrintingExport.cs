@@ -23,6 +23,8 @@ namespace DevExpress.XtraPrinting
         public int[] Widths;
         public HorzAlign[] Aligns;
         public List<string[]> Rows = new List<string[]>();
+        public HashSet<int> GroupRows = new HashSet<int>();
+        public string[] Footer;
         public Font Font = new Font("Tahoma", 8.25f), HeaderFont = new Font("Tahoma", 8.25f, FontStyle.Bold);
         public int RowHeight = -1;
         public bool AutoWidth = true;
@@ -38,7 +40,31 @@ namespace DevExpress.XtraPrinting
             t.Widths = cols.Select(c => c.Width).ToArray();
             t.Aligns = cols.Select(c => c.AppearanceCell.TextOptions.HAlignment == DevExpress.Utils.HorzAlignment.Center ? HorzAlign.Center
                 : c.AppearanceCell.TextOptions.HAlignment == DevExpress.Utils.HorzAlignment.Far ? HorzAlign.Far : HorzAlign.Near).ToArray();
-            for (int h = 0; h < view.RowCount; h++) t.Rows.Add(cols.Select(c => view.GetRowCellDisplayText(h, c)).ToArray());
+            var groups = view.GroupColumns.ToList();
+            var sums = (view as GridView)?.GroupSummary ?? new DevExpress.XtraGrid.GridGroupSummaryItemCollection();
+            string last = null;
+            for (int h = 0; h < view.RowCount; h++)
+            {
+                if (groups.Count > 0)
+                {
+                    // A caption row opens each group: "Caption: value" and the group summaries.
+                    var key = string.Join(" / ", groups.Select(g => g.Caption + ": " + view.GetRowCellDisplayText(h, g)));
+                    if (key != last)
+                    {
+                        last = key;
+                        var members = Enumerable.Range(h, view.RowCount - h).TakeWhile(x => string.Join(" / ", groups.Select(g => g.Caption + ": " + view.GetRowCellDisplayText(x, g))) == key).ToList();
+                        var text = key + string.Concat(sums.Select(si => si.Compute(members.Select(x => view.GetRowCellValue(x, si.FieldName)))));
+                        t.GroupRows.Add(t.Rows.Count);
+                        t.Rows.Add(new[] { text }.Concat(cols.Skip(1).Select(c => "")).ToArray());
+                    }
+                }
+                t.Rows.Add(cols.Select(c => view.GetRowCellDisplayText(h, c)).ToArray());
+            }
+            if (view.ShowFooter)
+            {
+                var f = cols.Select(c => view.FooterText(c, Enumerable.Range(0, view.RowCount)) ?? "").ToArray();
+                if (f.Any(x => x.Length > 0)) t.Footer = f;
+            }
             if (grid.Font != null) t.Font = grid.Font;
             if (view is GridView gv)
             {
@@ -49,6 +75,15 @@ namespace DevExpress.XtraPrinting
                 if (gv.Appearance.Row.Options.UseFont) t.Font = gv.Appearance.Row.Font;
             }
             return t;
+        }
+
+        /// <summary>Captions, rows (group captions included) and footer, for the data exports.</summary>
+        public List<string[]> AllRows()
+        {
+            var all = new List<string[]> { Captions };
+            all.AddRange(Rows);
+            if (Footer != null) all.Add(Footer);
+            return all;
         }
 
         /// <summary>Header row (marked to repeat on each page) and data rows, top down from <paramref name="top"/>.</summary>
@@ -68,8 +103,16 @@ namespace DevExpress.XtraPrinting
                 x0 += w[i];
             }
             y += hh;
-            foreach (var row in Rows)
+            for (int ri = 0; ri < Rows.Count; ri++)
             {
+                var row = Rows[ri];
+                if (GroupRows.Contains(ri))
+                {
+                    list.Add(new TextBrick { Text = row[0], Font = HeaderFont, BackColor = Color.WhiteSmoke, Sides = BorderSide.All, BorderColor = Color.LightGray,
+                        Rect = new RectangleF(0, y, w.Sum(), rh), Modifier = BrickModifier.Detail, StringFormat = new BrickStringFormat(StringAlignment.Near, StringAlignment.Center) });
+                    y += rh;
+                    continue;
+                }
                 x0 = 0;
                 for (int i = 0; i < n; i++)
                 {
@@ -79,6 +122,16 @@ namespace DevExpress.XtraPrinting
                     x0 += w[i];
                 }
                 y += rh;
+            }
+            if (Footer != null)
+            {
+                x0 = 0;
+                for (int i = 0; i < n; i++)
+                {
+                    list.Add(new TextBrick { Text = Footer[i], Font = HeaderFont, Sides = BorderSide.Top, BorderColor = Color.Gray, Rect = new RectangleF(x0, y, w[i], rh),
+                        Modifier = BrickModifier.Detail, StringFormat = new BrickStringFormat(StringAlignment.Near, StringAlignment.Center) });
+                    x0 += w[i];
+                }
             }
             return list;
         }
@@ -96,12 +149,12 @@ namespace DevExpress.XtraPrinting
 
     internal static class Exporter
     {
-        public static void Write(GridTable t, string path, string fmt) => Write(new[] { t.Captions }.Concat(t.Rows).ToList(), null, path, fmt, ",");
+        public static void Write(GridTable t, string path, string fmt) => Write(t.AllRows(), null, path, fmt, ",");
 
         public static void Write(PrintingSystem ps, string path, string fmt, CsvExportOptions csv)
         {
             if (fmt == "pdf") { Pdf(ps, path); return; }
-            var rows = ps.Table != null ? new[] { ps.Table.Captions }.Concat(ps.Table.Rows).ToList() : Lines(ps);
+            var rows = ps.Table != null ? ps.Table.AllRows() : Lines(ps);
             Write(rows, ps, path, fmt, csv?.Separator ?? (fmt == "txt" ? "\t" : ","));
         }
 

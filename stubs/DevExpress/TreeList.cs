@@ -356,16 +356,18 @@ namespace DevExpress.XtraTreeList.Nodes
         internal void AddNode(TreeListNode n)
         {
             n.Parent = owner; list.Add(n);
+            owner?.SyncPlaceholder();
             if (n.Visible) Shown.Add(n.TreeNode);
         }
-        internal void RemoveNode(TreeListNode n) { list.Remove(n); n.TreeNode.Remove(); n.Parent = null; }
-        internal void ClearNodes() { list.Clear(); Shown.Clear(); }
+        internal void RemoveNode(TreeListNode n) { list.Remove(n); n.TreeNode.Remove(); n.Parent = null; owner?.SyncPlaceholder(); }
+        internal void ClearNodes() { list.Clear(); Shown.Clear(); owner?.SyncPlaceholder(); }
         /// <summary>Shows again the visible nodes, in order (after a node's Visible changed).</summary>
         internal void Reshow()
         {
             var sel = tree.View.SelectedNode;
             Shown.Clear();
             foreach (var n in list) if (n.Visible) Shown.Add(n.TreeNode);
+            owner?.SyncPlaceholder();
             if (sel != null && sel.TreeView != null) tree.View.SelectedNode = sel;
         }
         public IEnumerator<TreeListNode> GetEnumerator() => list.GetEnumerator();
@@ -394,7 +396,16 @@ namespace DevExpress.XtraTreeList.Nodes
         public TreeListNode ParentNode => Parent;
         public TreeListNode RootNode { get { var n = this; while (n.Parent != null) n = n.Parent; return n; } }
         public int Level => Parent == null ? 0 : Parent.Level + 1;
-        public bool HasChildren => Nodes.Count > 0;
+        bool childrenFlag;
+        TreeNode placeholder;
+        /// <summary>True when the node has children; set True, it shows an expand button before its children are loaded.</summary>
+        public bool HasChildren { get => Nodes.Count > 0 || childrenFlag; set { childrenFlag = value; SyncPlaceholder(); } }
+        internal void SyncPlaceholder()
+        {
+            bool want = childrenFlag && Nodes.Count == 0;
+            if (want && (placeholder == null || placeholder.TreeView == null)) { placeholder = new TreeNode(""); TreeNode.Nodes.Add(placeholder); }
+            else if (!want && placeholder != null) { placeholder.Remove(); placeholder = null; }
+        }
         public object Tag { get; set; }
         public bool Focused => tree.FocusedNode == this;
         public bool Selected { get => Focused; set { if (value) tree.FocusedNode = this; } }
