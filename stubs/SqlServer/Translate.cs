@@ -342,7 +342,7 @@ public sealed partial class Tr
                 return fc.Parameters.Count > 0 ? T(fc.Parameters[0], sc) : null;
             case "ISNULL": return fc.Parameters.Count > 0 ? T(fc.Parameters[0], sc) ?? T(fc.Parameters[1], sc) : null;
             case "RAND": case "POWER": case "SQRT": case "LOG": case "EXP": case "PI": return TypeInfo.Float;
-            case "SERVERPROPERTY": case "DATABASEPROPERTYEX": return new TypeInfo(SqlT.Variant);
+            case "SERVERPROPERTY": case "DATABASEPROPERTYEX": return null;
             default: return n.StartsWith("ERROR_") || n.EndsWith("NAME") ? TypeInfo.NVarChar : (S.IsUserFunction(n) ? S.FunctionReturnType(n) : TypeInfo.NVarChar);
         }
     }
