@@ -567,15 +567,20 @@ public sealed partial class Session
             if (Server.State.Databases.Any(x => x.Files.Any(fl => fl.Path.Equals(mdf, StringComparison.Ordinal)))) throw new SqlErr(5120, $"Unable to open the physical file \"{mdf}\". Operating system error 32: \"32(The process cannot access the file because it is being used by another process.)\".", 16);
             var info = ReadDbInfo(mdf);
             if (info == null) throw new SqlErr(5172, $"The header for file '{mdf}' is not a valid database file header. The FILE SIZE property is incorrect.", 16);
-            // files named by the attach win; the rest come from the file's own record
+            // files named by the attach win (typed by what they are); names and the rest come from the file's own record
             var rows = d.Files.First(x => x.Type == "ROWS"); rows.Name = info.Files.FirstOrDefault(x => x.Type == "ROWS")?.Name ?? rows.Name;
+            foreach (var fl in d.Files.Where(x => x != rows))
+            {
+                if (fl.Type == "ROWS2" || fl.Type == "ROWS")
+                    fl.Type = fl.Path.EndsWith(".ldf", StringComparison.OrdinalIgnoreCase) ? "LOG" : Directory.Exists(fl.Path) || Path.GetExtension(fl.Path) == "" ? "FILESTREAM" : "ROWS2";
+                var known = info.Files.FirstOrDefault(x => x.Type == fl.Type && Path.GetFileName(Server.NormPath(x.Path)) == Path.GetFileName(fl.Path)) ?? info.Files.FirstOrDefault(x => x.Type == fl.Type);
+                if (known != null) { fl.Name = known.Name; fl.FileGroup = known.FileGroup; }
+                fl.Name ??= name + (fl.Type == "LOG" ? "_log" : "_" + fl.Type.ToLowerInvariant());
+            }
             foreach (var fl in info.Files.Where(x => x.Type != "ROWS"))
             {
-                var given = d.Files.FirstOrDefault(x => x.Type == fl.Type && (x.Type != "FILESTREAM" || true) && !x.Equals(rows) && x.Name == null);
-                var byType = d.Files.FirstOrDefault(x => x.Type == fl.Type && x != rows);
-                if (byType != null) { byType.Name = fl.Name; continue; }
-                string p = fl.Path;
-                if (fl.Type == "LOG") p = Path.Combine(Path.GetDirectoryName(mdf)!, Path.GetFileName(Server.NormPath(fl.Path)));
+                if (d.Files.Any(x => x.Type == fl.Type)) continue;
+                string p = fl.Type == "LOG" ? Path.Combine(Path.GetDirectoryName(mdf)!, Path.GetFileName(Server.NormPath(fl.Path))) : fl.Path;
                 d.Files.Add(new DbFile { Name = fl.Name, Path = p, Type = fl.Type, FileGroup = fl.FileGroup });
             }
             foreach (var g in info.FileGroups) if (!d.FileGroups.Contains(g, StringComparer.OrdinalIgnoreCase)) d.FileGroups.Add(g);
