@@ -46,6 +46,7 @@ namespace DevExpress.XtraGrid
                 AllowUserToDeleteRows = false, AllowUserToResizeRows = false, BackgroundColor = SystemColors.Window,
                 BorderStyle = BorderStyle.None, RowHeadersWidth = 24 };
             Grid.DataError += (s, e) => e.ThrowException = false;
+            Grid.HandleCreated += (s, e) => mainView?.LayoutChanged();
             Controls.Add(Grid);
             findBox = new TextBox { Dock = DockStyle.Fill };
             findPanel = new Panel { Dock = DockStyle.Top, Height = findBox.PreferredHeight + 6, Padding = new Padding(3), Visible = false };
@@ -103,12 +104,6 @@ namespace DevExpress.XtraGrid
         public void BeginInit() { }
         public void EndInit() => mainView?.LayoutChanged();
         public void ForceInitialize() => mainView?.LayoutChanged();
-
-        protected override void OnHandleCreated(EventArgs e)
-        {
-            base.OnHandleCreated(e);
-            mainView?.LayoutChanged();
-        }
 
         // Printing and export go through the printing stand-in (the view's rows as a table).
         public void ShowPrintPreview() => DevExpress.XtraPrinting.GridTable.Preview(this, Name);

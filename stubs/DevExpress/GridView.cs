@@ -339,7 +339,7 @@ namespace DevExpress.XtraGrid.Views.Base
                 }
             }
             finally { settingValue = false; }
-            GridControl?.Grid.InvalidateRow(h < GridControl.Grid.RowCount ? h : 0);
+            if (GridControl != null && h < GridControl.Grid.RowCount) GridControl.Grid.InvalidateRow(h);
             if (column != null) OnCellValueChanged(h, column, GetRowCellValue(h, field));
         }
         public void SetFocusedRowCellValue(string field, object value) => SetRowCellValue(focused, field, value);
@@ -551,7 +551,7 @@ namespace DevExpress.XtraGrid.Views.Base
                 ApplyOptions(g);
                 foreach (var c in Ordered())
                 {
-                    var gc = MakeColumn(c.ColumnEdit);
+                    var gc = c.ColumnEdit == null && (FieldType(c.FieldName) == typeof(bool)) ? new DataGridViewCheckBoxColumn() : MakeColumn(c.ColumnEdit);
                     gc.DataPropertyName = c.FieldName;
                     gc.Name = string.IsNullOrEmpty(c.Name) ? c.FieldName : c.Name;
                     gc.HeaderText = c.OptionsColumn.ShowCaption ? c.Caption : "";
@@ -595,7 +595,7 @@ namespace DevExpress.XtraGrid.Views.Base
             g.ReadOnly = !Editable;
             g.MultiSelect = OptionsSelection.MultiSelect;
             g.SelectionMode = DataGridViewSelectionMode.FullRowSelect;
-            g.EditMode = DataGridViewEditMode.EditOnEnter;
+            g.EditMode = DataGridViewEditMode.EditOnKeystrokeOrF2;
         }
         static DataGridViewContentAlignment Align(HorzAlignment h) =>
             h == HorzAlignment.Center ? DataGridViewContentAlignment.MiddleCenter : h == HorzAlignment.Far ? DataGridViewContentAlignment.MiddleRight : DataGridViewContentAlignment.MiddleLeft;
@@ -831,7 +831,14 @@ namespace DevExpress.XtraGrid.Views.Base
         void G_CellClick(object s, DataGridViewCellEventArgs e)
         {
             if (e.RowIndex < 0 || e.ColumnIndex < 0) return;
-            var item = CellItem(GridControl.Grid.Rows[e.RowIndex].Cells[e.ColumnIndex]);
+            var g = GridControl.Grid;
+            // A click on an editable cell opens its editor (a check box toggles at once).
+            if (Editable && !g.Columns[e.ColumnIndex].ReadOnly && !g.IsCurrentCellInEditMode && g.CurrentCell?.RowIndex == e.RowIndex && g.CurrentCell.ColumnIndex == e.ColumnIndex)
+            {
+                g.BeginEdit(true);
+                if (g.CurrentCell is DataGridViewCheckBoxCell cb && g.IsCurrentCellInEditMode) { cb.Value = !(cb.EditedFormattedValue is bool v && v); g.CommitEdit(DataGridViewDataErrorContexts.Commit); g.EndEdit(); }
+            }
+            var item = CellItem(g.Rows[e.RowIndex].Cells[e.ColumnIndex]);
             if (item != null && Late.Is(item, "RepositoryItemPictureEdit")) Late.Raise(item, "Click", EventArgs.Empty);
         }
         static MouseEventArgs Dx(MouseEventArgs e) => new DXMouseEventArgs(e.Button, e.Clicks, e.X, e.Y, e.Delta);
