@@ -36,6 +36,26 @@ public sealed partial class Session
     public long RowCount; public object Identity, ScopeIdentity; public long LastError;
     public bool NoCount; public int TranCount; public long TranId; SqliteConnection tranConn;
     public Frame CurFrame;
+    public string InitialDb;
+    public TdsOut PendingOut;
+
+    public TdsOut TakeOut()
+    {
+        Out = PendingOut ?? new TdsOut();
+        PendingOut = null;
+        return Out;
+    }
+
+    /// <summary>sp_reset_connection: a pooled connection is handed to a new user.</summary>
+    public void Reset(TdsOut o)
+    {
+        RollbackSilently();
+        lock (conns) { foreach (var c in conns.Values) try { c.Dispose(); } catch { } conns.Clear(); }
+        attached.Clear(); metaDone.Clear(); colCache.Clear(); TempIdentity.Clear();
+        NoCount = false; RowCount = 0; Identity = ScopeIdentity = null; LastError = 0;
+        o.EnvChange(18, "", "");
+        if (!Db.Equals(InitialDb, StringComparison.OrdinalIgnoreCase) && Server.FindDb(InitialDb) != null) { o.EnvChange(1, InitialDb, Db); Db = InitialDb; }
+    }
     readonly Dictionary<string, SqliteConnection> conns = new(StringComparer.OrdinalIgnoreCase);
     readonly Dictionary<SqliteConnection, HashSet<string>> attached = new();
     int tmpN;
@@ -987,6 +1007,7 @@ public sealed partial class Session
     {
         var info = Server.FindDb(db) ?? throw new SqlErr(911, $"Database '{db}' does not exist. Make sure that the name is entered correctly.", 16);
         if (info.State != "ONLINE") throw new SqlErr(942, $"Database '{info.Name}' cannot be opened because it is offline.", 14);
+        if (!Server.HasDbAccess(Login, info)) throw new SqlErr(916, $"The server principal \"{Login}\" is not able to access the database \"{info.Name}\" under the current security context.", 14);
         GetConn(info.Name);
         string old = Db; Db = info.Name;
         Out.EnvChange(1, info.Name, old);

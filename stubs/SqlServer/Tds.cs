@@ -249,13 +249,17 @@ public sealed class TdsConnection
         return true;
     }
 
+    bool resetRequested;
+
     (byte type, byte[] data) ReadMessage()
     {
-        var body = new MemoryStream(); var hdr = new byte[8]; byte type = 0;
+        var body = new MemoryStream(); var hdr = new byte[8]; byte type = 0; bool first = true;
         while (true)
         {
             if (!ReadExact(hdr, 8)) return (0, null);
             type = hdr[0];
+            if (first && (hdr[1] & 0x18) != 0) resetRequested = true;
+            first = false;
             int len = (hdr[2] << 8) | hdr[3];
             var buf = new byte[len - 8];
             if (!ReadExact(buf, len - 8)) return (0, null);
@@ -274,6 +278,13 @@ public sealed class TdsConnection
                 var (type, data) = ReadMessage();
                 if (data == null) break;
                 if (session != null && session.Killed) break;
+                if (resetRequested && session != null && type is 0x01 or 0x03 or 0x0E)
+                {
+                    resetRequested = false;
+                    var o = new TdsOut();
+                    session.Reset(o);
+                    session.PendingOut = o;
+                }
                 switch (type)
                 {
                     case 0x12: PreLogin(data); break;
@@ -342,8 +353,15 @@ public sealed class TdsConnection
             o.Done(0xFD, 0x02, 0, 0); o.Send(ns, 0x04, packetSize);
             client.Close(); return false;
         }
+        if (!Server.HasDbAccess(login.Name, dbi))
+        {
+            o.Message(true, 4060, $"Cannot open database \"{db}\" requested by the login. The login failed.", 11, 1, "", 1);
+            o.Message(true, 18456, $"Login failed for user '{user}'.", 14, 1, "", 1);
+            o.Done(0xFD, 0x02, 0, 0); o.Send(ns, 0x04, packetSize);
+            client.Close(); return false;
+        }
         session = new Session(this, login.Name, host, app);
-        session.Db = dbi.Name;
+        session.Db = dbi.Name; session.InitialDb = dbi.Name;
         o.EnvChange(1, dbi.Name, "master");
         o.Message(false, 5701, $"Changed database context to '{dbi.Name}'.", 0, 2);
         o.EnvChangeBytes(7, TdsOut.Collation, null);
@@ -367,8 +385,7 @@ public sealed class TdsConnection
     {
         int off = SkipAllHeaders(d);
         string sql = Encoding.Unicode.GetString(d, off, d.Length - off);
-        var o = new TdsOut();
-        session.Out = o;
+        var o = session.TakeOut();
         session.ExecBatch(sql, null);
         o.Send(ns, 0x04, packetSize);
     }
@@ -377,7 +394,7 @@ public sealed class TdsConnection
     {
         int off = SkipAllHeaders(d);
         int req = BitConverter.ToUInt16(d, off);
-        var o = new TdsOut(); session.Out = o;
+        var o = session.TakeOut();
         try
         {
             switch (req)
@@ -413,7 +430,7 @@ public sealed class TdsConnection
     void Rpc(byte[] d)
     {
         int p = SkipAllHeaders(d);
-        var o = new TdsOut(); session.Out = o;
+        var o = session.TakeOut();
         while (p < d.Length)
         {
             string name; int procId = 0;
