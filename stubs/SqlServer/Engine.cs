@@ -153,6 +153,11 @@ public sealed partial class Session
         }
         catch (ReturnSignal) { }
         catch (SqlErr e) { ReportError(e, null); }
+        catch (Exception e) when (e is not IOException)
+        {
+            Console.Error.WriteLine("[engine] " + e);
+            ReportError(new SqlErr(50000, "Internal error in the SQL Server stand-in: " + e.Message, 16), null);
+        }
         finally { Status = "sleeping"; LastCmd = "AWAITING COMMAND"; }
         Out.Done(0xFD, (ushort)(Out.HadError ? 0x02 : 0), 0, 0);
     }
@@ -212,6 +217,11 @@ public sealed partial class Session
         }
         catch (SqlErr e) { ReportError(e, new Frame { InProc = true }); }
         catch (ReturnSignal) { }
+        catch (Exception e) when (e is not IOException)
+        {
+            Console.Error.WriteLine("[engine] " + e);
+            ReportError(new SqlErr(50000, "Internal error in the SQL Server stand-in: " + e.Message, 16), new Frame { InProc = true });
+        }
         finally { Status = "sleeping"; }
         Out.ReturnStatus(status);
         foreach (var (ord, p, v) in outputs) Out.ReturnValue((ushort)ord, p.Name, p.Type, v);
@@ -280,7 +290,16 @@ public sealed partial class Session
         foreach (var st in stmts)
         {
             if (Killed) throw new SqlErr(0, "Session killed.", 20) { AbortBatch = true };
-            try { Exec(st, f); }
+            try
+            {
+                try { Exec(st, f); }
+                catch (Exception e) when (e is not SqlErr && e is not ReturnSignal && e is not BreakSignal && e is not ContinueSignal)
+                {
+                    Console.Error.WriteLine("[engine] " + e);
+                    if (e is SqliteException se) throw Map(se, st.GetType().Name);
+                    throw new SqlErr(50000, "Internal error in the SQL Server stand-in: " + e.Message, 16);
+                }
+            }
             catch (SqlErr e) when (f.TryDepth == 0 && !e.AbortBatch)
             {
                 ReportError(e, f);
@@ -859,9 +878,27 @@ public sealed partial class Session
         return d == null ? "NULL" : Conv.Str(d);
     }
 
+    /// <summary>UPDATE/DELETE name a FROM alias as their target: the alias' table is the target.</summary>
+    static TableReference AliasTarget(TableReference target, FromClause from)
+    {
+        if (from == null || target is not NamedTableReference nt || nt.SchemaObject.SchemaIdentifier != null) return target;
+        string n = nt.SchemaObject.BaseIdentifier.Value;
+        IEnumerable<TableReference> Walk(TableReference t) => t switch
+        {
+            QualifiedJoin q => Walk(q.FirstTableReference).Concat(Walk(q.SecondTableReference)),
+            UnqualifiedJoin u => Walk(u.FirstTableReference).Concat(Walk(u.SecondTableReference)),
+            JoinParenthesisTableReference jp => Walk(jp.Join),
+            _ => new[] { t }
+        };
+        foreach (var t in from.TableReferences.SelectMany(Walk))
+            if (t is NamedTableReference x && x.Alias != null && x.Alias.Value.Equals(n, StringComparison.OrdinalIgnoreCase)) return x;
+        return target;
+    }
+
     void Update(UpdateSpecification up, Frame f)
     {
-        var (tbl, name, cols) = Target(up.Target, f);
+        var aliasTarget = AliasTarget(up.Target, up.FromClause);
+        var (tbl, name, cols) = Target(aliasTarget, f);
         var tr = new Tr(this, f);
         var sc = new Scope();
         string targetAlias = null;
@@ -944,7 +981,7 @@ public sealed partial class Session
 
     void Delete(DeleteSpecification del, Frame f)
     {
-        var (tbl, name, cols) = Target(del.Target, f);
+        var (tbl, name, cols) = Target(AliasTarget(del.Target, del.FromClause), f);
         var tr = new Tr(this, f);
         var sc = new Scope();
         string sql;

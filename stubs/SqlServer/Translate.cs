@@ -302,10 +302,10 @@ public sealed partial class Tr
                     if (a.IsNumeric) return a; if (c.IsNumeric) return c;
                     return a;
                 }
-            case CastCall cc: return DataType(cc.DataType);
-            case ConvertCall cv: return DataType(cv.DataType);
-            case TryCastCall tc: return DataType(tc.DataType);
-            case TryConvertCall tv: return DataType(tv.DataType);
+            case CastCall cc: return DataType(cc.DataType, true);
+            case ConvertCall cv: return DataType(cv.DataType, true);
+            case TryCastCall tc: return DataType(tc.DataType, true);
+            case TryConvertCall tv: return DataType(tv.DataType, true);
             case SearchedCaseExpression s: return s.WhenClauses.Select(w => T(w.ThenExpression, sc)).FirstOrDefault(x => x != null) ?? T(s.ElseExpression, sc);
             case SimpleCaseExpression s: return s.WhenClauses.Select(w => T(w.ThenExpression, sc)).FirstOrDefault(x => x != null) ?? T(s.ElseExpression, sc);
             case CoalesceExpression co: return co.Expressions.Select(x => T(x, sc)).FirstOrDefault(x => x != null);
@@ -347,14 +347,14 @@ public sealed partial class Tr
         }
     }
 
-    public static TypeInfo DataType(DataTypeReference dt)
+    public static TypeInfo DataType(DataTypeReference dt, bool cast = false)
     {
         if (dt is SqlDataTypeReference s)
         {
             string name = s.SqlDataTypeOption.ToString();
             if (s.Parameters.Count > 0) name += "(" + string.Join(",", s.Parameters.Select(p => p is MaxLiteral ? "MAX" : p.Value)) + ")";
-            else if (s.SqlDataTypeOption is SqlDataTypeOption.Char or SqlDataTypeOption.NChar or SqlDataTypeOption.Binary) name += "(1)";
-            else if (s.SqlDataTypeOption is SqlDataTypeOption.VarChar or SqlDataTypeOption.NVarChar or SqlDataTypeOption.VarBinary) name += "(30)";
+            else if (s.SqlDataTypeOption is SqlDataTypeOption.Char or SqlDataTypeOption.NChar or SqlDataTypeOption.Binary or SqlDataTypeOption.VarChar or SqlDataTypeOption.NVarChar or SqlDataTypeOption.VarBinary)
+                name += cast ? "(30)" : "(1)";
             return TypeInfo.Parse(name);
         }
         var n = dt.Name.BaseIdentifier.Value;
@@ -367,6 +367,7 @@ public sealed partial class Tr
         {
             string name = s.SqlDataTypeOption.ToString().ToUpperInvariant();
             if (s.Parameters.Count > 0) name += "(" + string.Join(",", s.Parameters.Select(p => p is MaxLiteral ? "MAX" : p.Value)) + ")";
+            else if (s.SqlDataTypeOption is SqlDataTypeOption.Char or SqlDataTypeOption.NChar or SqlDataTypeOption.Binary or SqlDataTypeOption.VarChar or SqlDataTypeOption.NVarChar or SqlDataTypeOption.VarBinary) name += "(30)";
             return name;
         }
         return dt.Name.BaseIdentifier.Value.ToUpperInvariant();
@@ -432,8 +433,8 @@ public sealed partial class Tr
                     }
                     break;
                 }
-            case CastCall cc: return $"tsql_convert('{TypeText(cc.DataType)}', {E(cc.Parameter, sc)}, -1)";
-            case ConvertCall cv: return $"tsql_convert('{TypeText(cv.DataType)}', {E(cv.Parameter, sc)}, {(cv.Style == null ? "-1" : E(cv.Style, sc))})";
+            case CastCall cc: return $"tsql_convert('{TypeText(cc.DataType)}', {E(cc.Parameter, sc)}, {DefaultStyle(cc.DataType, cc.Parameter, sc)})";
+            case ConvertCall cv: return $"tsql_convert('{TypeText(cv.DataType)}', {E(cv.Parameter, sc)}, {(cv.Style == null ? DefaultStyle(cv.DataType, cv.Parameter, sc) : E(cv.Style, sc))})";
             case TryCastCall tc: return $"tsql_tryconvert('{TypeText(tc.DataType)}', {E(tc.Parameter, sc)}, -1)";
             case TryConvertCall tv: return $"tsql_tryconvert('{TypeText(tv.DataType)}', {E(tv.Parameter, sc)}, {(tv.Style == null ? "-1" : E(tv.Style, sc))})";
             case SearchedCaseExpression s:
@@ -470,6 +471,13 @@ public sealed partial class Tr
         throw new SqlErr(102, "Unsupported expression " + e?.GetType().Name, 15);
     }
 
+    /// <summary>datetime to text without a style gives SQL Server's default form ('Dec 15 2024 10:03AM').</summary>
+    string DefaultStyle(DataTypeReference target, ScalarExpression e, Scope sc)
+    {
+        var tt = DataType(target, true); var te = T(e, sc);
+        return tt != null && tt.IsString && te != null && te.IsDate ? "0" : "-1";
+    }
+
     /// <summary>An expression converted to the type of the other side of a comparison (dates, bits, guids given as text).</summary>
     string Coerce(ScalarExpression e, TypeInfo target, Scope sc)
     {
@@ -495,7 +503,7 @@ public sealed partial class Tr
         string All() => string.Join(", ", ps.Select(p => E(p, sc)));
         if (DatePartFuncs.Contains(N))
         {
-            string part = ps[0] is ColumnReferenceExpression c ? c.MultiPartIdentifier.Identifiers[^1].Value : ps[0] is StringLiteral sl ? sl.Value : "day";
+            string part = ps[0] switch { ColumnReferenceExpression c => c.MultiPartIdentifier.Identifiers[^1].Value, StringLiteral sl => sl.Value, IdentifierLiteral il => il.Value, Literal l => l.Value, _ => "day" };
             return $"tsql_{N.ToLowerInvariant()}('{part}', " + string.Join(", ", ps.Skip(1).Select(p => E(p, sc))) + ")";
         }
         switch (N)
