@@ -905,8 +905,9 @@ public sealed partial class Session
         var mdf = files.First(x => x.Type == "ROWS").Path;
         if (existing == null && !replace && File.Exists(mdf) && Server.State.Databases.All(x => x.DataFile != mdf))
             throw new SqlErr(3142, $"File \"{files[0].Name}\" cannot be restored over the existing \"{mdf}\". Reissue the RESTORE statement using WITH REPLACE to overwrite pre-existing files, or WITH MOVE to identify an alternate location.", 16);
-        var other = Server.State.Databases.FirstOrDefault(x => x != existing && x.Files.Any(fl => fl.Path == mdf));
-        if (other != null) throw new SqlErr(3156, $"File '{files[0].Name}' cannot be restored to '{mdf}'. Use WITH MOVE to identify a valid location for the file.", 16);
+        foreach (var fl in files)
+            if (Server.State.Databases.Any(x => x != existing && x.Files.Any(o => o.Path == fl.Path)))
+                throw new SqlErr(3156, $"File '{fl.Name}' cannot be restored to '{fl.Path}'. Use WITH MOVE to identify a valid location for the file.", 16);
         if (existing != null) CloseEverywhere(existing.Name);
         var dir = Path.GetDirectoryName(mdf);
         if (!string.IsNullOrEmpty(dir)) Directory.CreateDirectory(dir);
