@@ -284,6 +284,7 @@ namespace DevExpress.XtraEditors.Controls
     {
         public ImageComboBoxItem GetItem(object value) { foreach (var i in this) if (Equals(i.Value, value)) return i; return null; }
         public void Add(string description, object value, int imageIndex) => Add(new ImageComboBoxItem(description, value, imageIndex));
+        public void AddRange(object[] items) { var l = new List<ImageComboBoxItem>(); foreach (var i in items) l.Add(i as ImageComboBoxItem ?? new ImageComboBoxItem(i)); AddRange(l); }
     }
 
     public class CheckedListBoxItemCollection : EditorItemCollection<CheckedListBoxItem>
@@ -354,6 +355,8 @@ namespace DevExpress.XtraEditors.Repository
             AppearanceDisabled.Changed += (s, e) => OnPropertiesChanged();
         }
         public BaseEdit OwnerEdit => owner;
+        /// <summary>The item itself (as an editor's Properties are).</summary>
+        public RepositoryItem Properties => this;
         public virtual string EditorTypeName => GetType().Name.Replace("RepositoryItem", "");
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public AppearanceObject AppearanceReadOnly { get; } = new AppearanceObject();
@@ -443,6 +446,7 @@ namespace DevExpress.XtraEditors.Repository
         public bool UseSystemPasswordChar { get => usePwd; set { usePwd = value; OnPropertiesChanged(); } }
         public CharacterCasing CharacterCasing { get => casing; set { casing = value; OnPropertiesChanged(); } }
         public Mask.MaskProperties Mask { get; } = new Mask.MaskProperties();
+        public string EditMask { get => Mask.EditMask; set => Mask.EditMask = value; }
         public bool ValidateOnEnterKey { get; set; }
         public string NullValuePrompt { get; set; }
         public bool NullValuePromptShowForEmptyValue { get; set; }

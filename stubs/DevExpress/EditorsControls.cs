@@ -243,6 +243,9 @@ namespace DevExpress.XtraEditors
         public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel(null);
         public DefaultBoolean AllowHtmlText { get; set; }
         public bool AllowTouchScroll { get; set; }
+        public ToolTipController ToolTipController { get; set; }
+        string toolTip;
+        public string ToolTip { get => toolTip; set { toolTip = value; (ToolTipController ?? ToolTipController.DefaultController).SetToolTip(this, value); } }
         public new BorderStyles BorderStyle
         {
             get => border;

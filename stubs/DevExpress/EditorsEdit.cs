@@ -31,12 +31,14 @@ namespace DevExpress.XtraEditors.Repository
     {
         public RepositoryItemComboBox() { Items.Changed = OnPropertiesChanged; }
         public override BaseEdit CreateEditor() => new ComboBoxEdit();
+        public new RepositoryItemComboBox Properties => this;
         public ComboBoxItemCollection Items { get; } = new ComboBoxItemCollection();
         public int DropDownRows { get; set; } = 7;
         public bool Sorted { get; set; }
         public bool CycleOnDblClick { get; set; } = true;
         public bool AutoComplete { get; set; } = true;
         public bool UseCtrlScroll { get; set; }
+        public bool HotTrackItems { get; set; } = true;
         public event EventHandler SelectedIndexChanged;
         public event EventHandler SelectedValueChanged;
         protected internal void RaiseSelectedIndexChanged(object s) { if (!IsLockEvents) { SelectedIndexChanged?.Invoke(s, EventArgs.Empty); SelectedValueChanged?.Invoke(s, EventArgs.Empty); } }
@@ -126,6 +128,7 @@ namespace DevExpress.XtraEditors.Repository
     public class RepositoryItemLookUpEdit : RepositoryItemLookUpEditBase
     {
         public RepositoryItemLookUpEdit() { NullText = "[EditValue is null]"; }
+        public new RepositoryItemLookUpEdit Properties => this;
         public override BaseEdit CreateEditor() => new LookUpEdit();
         public LookUpColumnInfoCollection Columns { get; } = new LookUpColumnInfoCollection();
         public bool ShowHeader { get; set; } = true;
@@ -137,6 +140,7 @@ namespace DevExpress.XtraEditors.Repository
         public SearchMode SearchMode { get; set; }
         public BestFitMode BestFitMode { get; set; }
         public bool HotTrackItems { get; set; } = true;
+        public bool CaseSensitiveSearch { get; set; }
         public HighlightStyle HighlightedItemStyle { get; set; }
 
         /// <summary>One column per field of the data source.</summary>
@@ -268,6 +272,13 @@ namespace DevExpress.XtraEditors.Repository
         public int RadioGroupIndex { get; set; } = -1;
         public HorzAlignment GlyphAlignment { get; set; }
         public bool FullFocusRect { get; set; }
+        /// <summary>With CheckStyle UserDefined: the images shown for the states.</summary>
+        public object Images { get; set; }
+        public int ImageIndexChecked { get; set; } = -1;
+        public int ImageIndexUnchecked { get; set; } = -1;
+        public int ImageIndexGrayed { get; set; } = -1;
+        public Image GetStateImage(CheckState s) => CheckStyle != CheckStyles.UserDefined ? null :
+            ImageCollection.GetImage(Images, s == CheckState.Checked ? ImageIndexChecked : s == CheckState.Unchecked ? ImageIndexUnchecked : ImageIndexGrayed);
         public event EventHandler CheckedChanged;
         public event EventHandler CheckStateChanged;
         protected internal void RaiseCheckedChanged(object s) { if (!IsLockEvents) CheckedChanged?.Invoke(s, EventArgs.Empty); }
@@ -987,7 +998,7 @@ namespace DevExpress.XtraEditors
         protected override void UpdateDisplay()
         {
             bool was = Updating; Updating = true;
-            try { box.CheckState = Properties.GetStateByValue(EditValue); } finally { Updating = was; }
+            try { box.CheckState = Properties.GetStateByValue(EditValue); box.Image = Properties.GetStateImage(box.CheckState); } finally { Updating = was; }
             RaiseCheckEvents();
         }
         protected internal override void OnPropertiesChanged()

@@ -13,10 +13,8 @@ namespace DevExpress.LookAndFeel
     public enum LookAndFeelStyle { Flat, UltraFlat, Style3D, Office2003, Skin }
     public enum ActiveLookAndFeelStyle { Flat, UltraFlat, Style3D, Office2003, WindowsXP, Skin }
 
-    public interface ISkinProvider { string SkinName { get; } }
-
     /// <summary>The look and feel of one control, or (Default) of the whole application.</summary>
-    public class UserLookAndFeel : ISkinProvider, IDisposable
+    public class UserLookAndFeel : Skins.ISkinProvider, IDisposable
     {
         static readonly UserLookAndFeel defaultLF = new UserLookAndFeel(null) { UseDefaultLookAndFeel = false, skinName = "DevExpress Style" };
         public static UserLookAndFeel Default => defaultLF;
@@ -105,6 +103,8 @@ namespace DevExpress.LookAndFeel.Helpers
 
 namespace DevExpress.Skins
 {
+    public interface ISkinProvider { string SkinName { get; } }
+
     public class SkinBorder
     {
         public Color All { get; set; }
@@ -185,19 +185,19 @@ namespace DevExpress.Skins
         public const string SkinTextBorder = "TextBorder";
         public const string SkinGroupPanel = "GroupPanel";
         public const string SkinButton = "Button";
-        public static Skin GetSkin(LookAndFeel.ISkinProvider provider) => SkinManager.Default.GetSkin(provider?.SkinName);
+        public static Skin GetSkin(ISkinProvider provider) => SkinManager.Default.GetSkin(provider?.SkinName);
     }
 
     public static class EditorsSkins
     {
         public const string SkinTextBox = "TextBox";
-        public static Skin GetSkin(LookAndFeel.ISkinProvider provider) => SkinManager.Default.GetSkin(provider?.SkinName);
+        public static Skin GetSkin(ISkinProvider provider) => SkinManager.Default.GetSkin(provider?.SkinName);
     }
 
     public static class TabSkins
     {
         public const string SkinTabPane = "TabPane";
         public const string SkinTabHeader = "TabHeader";
-        public static Skin GetSkin(LookAndFeel.ISkinProvider provider) => SkinManager.Default.GetSkin(provider?.SkinName);
+        public static Skin GetSkin(ISkinProvider provider) => SkinManager.Default.GetSkin(provider?.SkinName);
     }
 }
