@@ -351,7 +351,9 @@ namespace DevExpress.XtraGrid.Views.Base
         {
             if (column == null) return "";
             var v = GetRowCellValue(h, column);
-            return DisplayText(h, column, v, DefaultText(column, v));
+            var item = column.ColumnEdit;
+            bool text = item != null && column.DisplayFormat.IsEmpty && !Late.Is(item, "RepositoryItemCheckEdit") && !Late.Is(item, "RepositoryItemPictureEdit");
+            return DisplayText(h, column, v, text ? ItemText(item, v) : DefaultText(column, v));
         }
         internal static string DefaultText(GridColumn c, object v)
         {
@@ -470,14 +472,68 @@ namespace DevExpress.XtraGrid.Views.Base
         public override void RefreshData() { GridControl?.Grid.Refresh(); }
         public void RefreshRow(int h) { if (GridBound && IsValidRowHandle(h)) GridControl.Grid.InvalidateRow(h); }
 
-        // ---- editing (the DataGridView's own cell editors) ----
-        public BaseEdit ActiveEditor => GridControl?.Grid.EditingControl as BaseEdit;
-        public object EditingValue { get => GridControl?.Grid.CurrentCell?.EditedFormattedValue; set { var c = GridControl?.Grid.CurrentCell; if (c != null) c.Value = value; } }
-        public bool IsEditing => GridControl != null && GridControl.Grid.IsCurrentCellInEditMode;
-        public void CloseEditor() { if (IsEditing) GridControl.Grid.EndEdit(); }
-        public bool PostEditor() { if (IsEditing) GridControl.Grid.CommitEdit(DataGridViewDataErrorContexts.Commit); return true; }
-        public void HideEditor() { if (IsEditing) GridControl.Grid.CancelEdit(); GridControl?.Grid.EndEdit(); }
+        // ---- editing: a repository item's own editor placed over the cell, else the DataGridView's cell editor ----
+        BaseEdit inplace;
+        int inplaceRow;
+        GridColumn inplaceCol;
+        bool inplaceCancel;
+        public BaseEdit ActiveEditor => inplace ?? GridControl?.Grid.EditingControl as BaseEdit;
+        public object EditingValue
+        {
+            get => inplace != null ? inplace.EditValue : GridControl?.Grid.CurrentCell?.EditedFormattedValue;
+            set { if (inplace != null) inplace.EditValue = value; else { var c = GridControl?.Grid.CurrentCell; if (c != null) c.Value = value; } }
+        }
+        public bool IsEditing => inplace != null || GridControl != null && GridControl.Grid.IsCurrentCellInEditMode;
+        public void CloseEditor() { if (inplace != null) EndInPlace(true); else if (IsEditing) GridControl.Grid.EndEdit(); }
+        public bool PostEditor() { if (inplace != null) { Commit(); return true; } if (IsEditing) GridControl.Grid.CommitEdit(DataGridViewDataErrorContexts.Commit); return true; }
+        public void HideEditor() { if (inplace != null) { inplaceCancel = true; EndInPlace(false); return; } if (IsEditing) GridControl.Grid.CancelEdit(); GridControl?.Grid.EndEdit(); }
         public void ShowEditor() { if (GridBound) GridControl.Grid.BeginEdit(true); }
+
+        /// <summary>Items edited in their own editor over the cell (all but check boxes and pictures).</summary>
+        static bool InPlace(RepositoryItem item) => item != null && !Late.Is(item, "RepositoryItemCheckEdit") && !Late.Is(item, "RepositoryItemPictureEdit");
+
+        /// <summary>Opens the item's editor over the cell; it uses the item itself as its Properties,
+        /// so the item's events (EditValueChanged, ProcessNewValue ...) fire from it.</summary>
+        void ShowInPlace(int row, int ci, GridColumn col, RepositoryItem item)
+        {
+            var g = GridControl.Grid;
+            BaseEdit ed;
+            try { ed = item.CreateEditor(); } catch (Exception) { return; }
+            var field = typeof(BaseEdit).GetField("props", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
+            if (field != null && field.FieldType.IsInstanceOfType(item)) { field.SetValue(ed, item); item.owner = ed; ed.OnPropertiesChanged(); }
+            else ed.Properties.Assign(item);
+            var v = GetRowCellValue(row, col);
+            ed.EditValue = v is DBNull ? null : v;
+            ed.Bounds = g.GetCellDisplayRectangle(ci, row, false);
+            inplace = ed; inplaceRow = row; inplaceCol = col; inplaceCancel = false;
+            ed.KeyDown += (s, e) =>
+            {
+                if (e.KeyCode == Keys.Escape) { inplaceCancel = true; g.Focus(); }
+                else if (e.KeyCode == Keys.Enter || e.KeyCode == Keys.Tab) { g.Focus(); e.Handled = true; }
+            };
+            ed.Validated += (s, e) => { if (inplace == ed) EndInPlace(!inplaceCancel); };
+            g.Controls.Add(ed);
+            ed.BringToFront();
+            ed.Focus();
+            ShownEditor?.Invoke(this, EventArgs.Empty);
+        }
+        void Commit()
+        {
+            var v = inplace.EditValue;
+            var old = GetRowCellValue(inplaceRow, inplaceCol);
+            if (!Equals(v ?? DBNull.Value, old ?? DBNull.Value) && Convert.ToString(v) != Convert.ToString(old)) SetRowCellValue(inplaceRow, inplaceCol, v);
+        }
+        void EndInPlace(bool commit)
+        {
+            var ed = inplace;
+            if (ed == null) return;
+            if (commit && !inplaceCancel) Commit();
+            inplace = null; inplaceCancel = false;
+            GridControl.Grid.Controls.Remove(ed);
+            if (ed.Properties.OwnerEdit == ed) ed.Properties.owner = null;
+            GridControl.Grid.InvalidateCell(GridControl.Grid.CurrentCell ?? GridControl.Grid.Rows[0].Cells[0]);
+            HiddenEditor?.Invoke(this, EventArgs.Empty);
+        }
         public bool Editable => OptionsBehavior.Editable && !OptionsBehavior.ReadOnly;
 
         // ---- sorting, filtering ----
@@ -567,8 +623,6 @@ namespace DevExpress.XtraGrid.Views.Base
                     if (c.AppearanceCell.TextOptions.WordWrap == WordWrap.Wrap) gc.DefaultCellStyle.WrapMode = DataGridViewTriState.True;
                     gc.DefaultCellStyle.Alignment = Align(c.AppearanceCell.TextOptions.HAlignment);
                     gc.HeaderCell.Style.Alignment = Align(c.AppearanceHeader.TextOptions.HAlignment);
-                    if (c.ColumnEdit != null && Late.Is(c.ColumnEdit, "RepositoryItemComboBox") && gc is DataGridViewComboBoxColumn cc) FillCombo(cc.Items, c.ColumnEdit);
-                    if (c.ColumnEdit != null && Late.Is(c.ColumnEdit, "RepositoryItemLookUpEdit") && gc is DataGridViewComboBoxColumn lc) BindLookUp(lc, c.ColumnEdit);
                     g.Columns.Add(gc);
                     byGridCol[gc] = c;
                 }
@@ -600,34 +654,19 @@ namespace DevExpress.XtraGrid.Views.Base
         static DataGridViewContentAlignment Align(HorzAlignment h) =>
             h == HorzAlignment.Center ? DataGridViewContentAlignment.MiddleCenter : h == HorzAlignment.Far ? DataGridViewContentAlignment.MiddleRight : DataGridViewContentAlignment.MiddleLeft;
 
-        /// <summary>The DataGridView column kind for a repository item (check box, combo, picture, text).</summary>
+        /// <summary>The DataGridView column kind for a repository item: check box, picture, else text
+        /// (other items edit in their own editor over the cell and show their display text).</summary>
         static DataGridViewColumn MakeColumn(RepositoryItem item)
         {
             if (Late.Is(item, "RepositoryItemCheckEdit")) return new DataGridViewCheckBoxColumn { ThreeState = false };
-            if (Late.Is(item, "RepositoryItemComboBox") || Late.Is(item, "RepositoryItemLookUpEdit") || Late.Is(item, "RepositoryItemImageComboBox"))
-                return new DataGridViewComboBoxColumn { DisplayStyle = DataGridViewComboBoxDisplayStyle.Nothing, FlatStyle = FlatStyle.Flat };
             if (Late.Is(item, "RepositoryItemPictureEdit")) return new DataGridViewImageColumn { ImageLayout = DataGridViewImageCellLayout.Zoom };
             return new DataGridViewTextBoxColumn();
         }
         static DataGridViewCell MakeCell(RepositoryItem item)
         {
             if (Late.Is(item, "RepositoryItemCheckEdit")) return new DataGridViewCheckBoxCell();
-            if (Late.Is(item, "RepositoryItemComboBox") || Late.Is(item, "RepositoryItemLookUpEdit")) return new DataGridViewComboBoxCell { DisplayStyle = DataGridViewComboBoxDisplayStyle.Nothing, FlatStyle = FlatStyle.Flat };
             if (Late.Is(item, "RepositoryItemPictureEdit")) return new DataGridViewImageCell { ImageLayout = DataGridViewImageCellLayout.Zoom };
             return new DataGridViewTextBoxCell();
-        }
-        static void FillCombo(DataGridViewComboBoxCell.ObjectCollection items, RepositoryItem item)
-        {
-            items.Clear();
-            if (Late.Get(item, "Items") is IEnumerable src) foreach (var o in src) if (o != null && !items.Contains(o)) items.Add(o);
-        }
-        static void BindLookUp(object comboColumnOrCell, RepositoryItem item)
-        {
-            var ds = Late.Get(item, "DataSource");
-            if (ds == null) return;
-            string dm = Convert.ToString(Late.Get(item, "DisplayMember")), vm = Convert.ToString(Late.Get(item, "ValueMember"));
-            if (comboColumnOrCell is DataGridViewComboBoxColumn col) { col.DataSource = ds; col.DisplayMember = dm; col.ValueMember = vm; }
-            else if (comboColumnOrCell is DataGridViewComboBoxCell cell) { cell.DataSource = ds; cell.DisplayMember = dm; cell.ValueMember = vm; }
         }
         static bool SameKind(DataGridViewCell cell, RepositoryItem item) => cell.GetType() == MakeCell(item).GetType();
 
@@ -642,18 +681,9 @@ namespace DevExpress.XtraGrid.Views.Base
                     if (cell.Tag != null || !byGridCol.TryGetValue(cell.OwningColumn, out var col)) continue;
                     var item = gv.RaiseCustomRowCellEdit(r.Index, col, col.ColumnEdit, false);
                     object tag = (object)item ?? DBNull.Value;
-                    if (item != null && item != col.ColumnEdit && !SameKind(cell, item)) { var nc = MakeCell(item); r.Cells[cell.ColumnIndex] = nc; PrepareCell(nc, item); nc.Tag = tag; }
-                    else { PrepareCell(cell, item); cell.Tag = tag; }
+                    if (item != null && item != col.ColumnEdit && !SameKind(cell, item)) { var nc = MakeCell(item); r.Cells[cell.ColumnIndex] = nc; nc.Tag = tag; }
+                    else cell.Tag = tag;
                 }
-        }
-        static void PrepareCell(DataGridViewCell cell, RepositoryItem item)
-        {
-            if (item == null) return;
-            if (cell is DataGridViewComboBoxCell cb)
-            {
-                if (Late.Is(item, "RepositoryItemLookUpEdit")) BindLookUp(cb, item);
-                else { FillCombo(cb.Items, item); if (cell.Value != null && !(cell.Value is DBNull) && !cb.Items.Contains(cell.Value)) cb.Items.Add(cell.Value); }
-            }
         }
         internal RepositoryItem CellItem(DataGridViewCell cell) =>
             cell.Tag as RepositoryItem ?? (byGridCol.TryGetValue(cell.OwningColumn, out var c) ? c.ColumnEdit : null);
@@ -736,8 +766,14 @@ namespace DevExpress.XtraGrid.Views.Base
             }
             if (!(cell is DataGridViewTextBoxCell)) return;
             var v = GetRowCellValue(e.RowIndex, col);
-            string def = DefaultText(col, v), text = DisplayText(e.RowIndex, col, v, def);
+            var item = CellItem(cell);
+            string def = item != null && col.DisplayFormat.IsEmpty ? ItemText(item, v) : DefaultText(col, v), text = DisplayText(e.RowIndex, col, v, def);
+            if (item != null) { e.Value = text; e.FormattingApplied = true; return; }
             if (text != def || !col.DisplayFormat.IsEmpty) { e.Value = text; e.FormattingApplied = true; }
+        }
+        static string ItemText(RepositoryItem item, object v)
+        {
+            try { return item.GetDisplayText(v); } catch (Exception) { return v == null || v is DBNull ? "" : Convert.ToString(v); }
         }
         static bool Truth(object v, RepositoryItem item)
         {
@@ -781,10 +817,11 @@ namespace DevExpress.XtraGrid.Views.Base
             if (!col.OptionsColumn.AllowEdit || !col.OptionsColumn.AllowFocus) ce.Cancel = true;
             if (!ce.Cancel) ShowingEditor?.Invoke(this, ce);
             if (ce.Cancel) { e.Cancel = true; return; }
-            if (reentering || !(this is GridView gv) || !gv.HasCustomRowCellEditForEditing) return;
             var g = GridControl.Grid;
             var cell = g.Rows[e.RowIndex].Cells[e.ColumnIndex];
-            var item = gv.RaiseCustomRowCellEdit(e.RowIndex, col, CellItem(cell), true);
+            var item = CellItem(cell);
+            if (!reentering && this is GridView gv && gv.HasCustomRowCellEditForEditing) item = gv.RaiseCustomRowCellEdit(e.RowIndex, col, item, true);
+            if (InPlace(item)) { e.Cancel = true; int r0 = e.RowIndex, c0 = e.ColumnIndex; g.BeginInvoke((Action)(() => ShowInPlace(r0, c0, col, item))); return; }
             if (item == null || item == CellItem(cell)) return;
             // A different editor for this edit: the cell takes the matching kind, then editing starts again.
             e.Cancel = true;
@@ -793,7 +830,7 @@ namespace DevExpress.XtraGrid.Views.Base
             {
                 var c = g.Rows[row].Cells[ci];
                 if (!SameKind(c, item)) { var nc = MakeCell(item); g.Rows[row].Cells[ci] = nc; c = nc; }
-                c.Tag = item; PrepareCell(c, item);
+                c.Tag = item;
                 reentering = true;
                 try { g.CurrentCell = c; g.BeginEdit(true); } finally { reentering = false; }
             }));
