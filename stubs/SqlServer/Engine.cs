@@ -630,14 +630,15 @@ public sealed partial class Session
         }
         Console.Error.WriteLine($"[sqlite] {m} in: {Trunc(sql)}");
         Match x;
-        if ((x = Regex.Match(m, @"no such table: (?:\w+\.)?(\S+)")).Success) return new SqlErr(208, $"Invalid object name '{x.Groups[1].Value.Trim('\'')}'.", 16);
-        if ((x = Regex.Match(m, @"no such column: (\S+)")).Success) return new SqlErr(207, $"Invalid column name '{x.Groups[1].Value.Split('.').Last().Trim('\'', '"')}'.", 16);
+        if ((x = Regex.Match(m, @"no such table: (?:\w+\.)?([^\s']+)")).Success) return new SqlErr(208, $"Invalid object name '{x.Groups[1].Value}'.", 16);
+        if ((x = Regex.Match(m, @"no such column: ([^\s']+)")).Success) return new SqlErr(207, $"Invalid column name '{x.Groups[1].Value.Split('.').Last().Trim('"')}'.", 16);
         if ((x = Regex.Match(m, @"UNIQUE constraint failed: (\w+)\.(\w+)")).Success) return new SqlErr(2627, $"Violation of PRIMARY KEY constraint 'PK_{x.Groups[1].Value}'. Cannot insert duplicate key in object 'dbo.{x.Groups[1].Value}'.", 14);
         if ((x = Regex.Match(m, @"NOT NULL constraint failed: (\w+)\.(\w+)")).Success) return new SqlErr(515, $"Cannot insert the value NULL into column '{x.Groups[2].Value}', table '{x.Groups[1].Value}'; column does not allow nulls. INSERT fails.", 16);
         if ((x = Regex.Match(m, @"(?:table|view|index) ""?(\S+?)""? already exists")).Success) return new SqlErr(2714, $"There is already an object named '{x.Groups[1].Value}' in the database.", 16);
         if (m.Contains("database is locked") || m.Contains("busy")) return new SqlErr(1205, "Transaction was deadlocked on lock resources with another process and has been chosen as the deadlock victim. Rerun the transaction.", 13);
         if (m.Contains("syntax error")) return new SqlErr(102, "Incorrect syntax: " + m, 15);
-        return new SqlErr(50000, m, 16);
+        var plain = Regex.Match(m, @"^SQLite Error \d+: '(.*)'\.?$", RegexOptions.Singleline);
+        return new SqlErr(50000, plain.Success ? plain.Groups[1].Value : m, 16);
     }
 
     public object Global(string name, Frame f) => name.ToUpperInvariant() switch
@@ -1433,11 +1434,7 @@ public sealed partial class Session
             }
             else EnsureMeta();
             Run($"INSERT OR REPLACE INTO {metaTable} (tbl, col, seed, incr, cur) VALUES ('{key}', $c, {seed}, {incr}, {seed - incr})", new() { ["$c"] = identCol });
-            string ic = Tr.Q(identCol), qt = Tr.Q(name);
-            string trg = Tr.Q("__ident_" + name);
-            Run($"CREATE {(temp ? "TEMP " : "")}TRIGGER {trg} AFTER INSERT ON {qt} BEGIN " +
-                $"UPDATE {metaTable.Replace("temp.", "")} SET cur = CASE WHEN NEW.{ic} IS NULL THEN cur + incr WHEN (NEW.{ic} - cur) * incr > 0 THEN NEW.{ic} ELSE cur END WHERE tbl = '{key}'; " +
-                $"UPDATE {qt} SET {ic} = (SELECT cur FROM {metaTable.Replace("temp.", "")} WHERE tbl = '{key}') WHERE rowid = NEW.rowid AND NEW.{ic} IS NULL; END", null);
+            IdentityTrigger(name, identCol, temp);
         }
         InvalidateCols();
     }
@@ -1467,17 +1464,55 @@ public sealed partial class Session
         foreach (var cd in at.Definition.ColumnDefinitions)
         {
             var t = Tr.DataType(cd.DataType);
-            var sb = new StringBuilder($"ALTER TABLE {Tr.Q(name)} ADD COLUMN {Tr.Q(cd.ColumnIdentifier.Value)} {t?.ToString() ?? Tr.TypeText(cd.DataType)}");
+            string col = cd.ColumnIdentifier.Value;
+            var sb = new StringBuilder($"ALTER TABLE {Tr.Q(name)} ADD COLUMN {Tr.Q(col)} {t?.ToString() ?? Tr.TypeText(cd.DataType)}");
             if (t != null && t.IsString) sb.Append(" COLLATE TSQL");
             bool notNull = cd.Constraints.OfType<NullableConstraintDefinition>().Any(n => !n.Nullable);
             string dflt = cd.DefaultConstraint != null ? DefaultSql(tr, cd.DefaultConstraint.Expression, t) : null;
-            if (dflt != null && !dflt.Contains("strftime") && !dflt.Contains("random")) sb.Append(" DEFAULT (" + dflt + ")");
+            bool varying = dflt != null && (dflt.Contains("strftime") || dflt.Contains("random"));
+            const string placeholder = "'__default_placeholder__'";
+            if (varying) sb.Append(" DEFAULT (" + placeholder + ")");
+            else if (dflt != null) sb.Append(" DEFAULT (" + dflt + ")");
             else if (notNull) sb.Append(" DEFAULT " + (t != null && t.IsString ? "''" : "0"));
             if (notNull) sb.Append(" NOT NULL");
             Run(sb.ToString(), null);
-            if (dflt != null && (dflt.Contains("strftime") || dflt.Contains("random"))) Run($"UPDATE {Tr.Q(name)} SET {Tr.Q(cd.ColumnIdentifier.Value)} = {dflt}", null);
+            if (varying)
+            {
+                // SQLite adds columns with constant defaults only: fill the rows, then write the real default into the schema
+                Run($"UPDATE {Tr.Q(name)} SET {Tr.Q(col)} = {dflt}", null);
+                RewriteTableSql(name, sql => sql.Replace("DEFAULT (" + placeholder + ")", "DEFAULT (" + dflt + ")"));
+            }
         }
         InvalidateCols();
+    }
+
+    /// <summary>Changes the stored CREATE TABLE text (what SQLite's ALTER TABLE can't); read again on reopen.</summary>
+    void RewriteTableSql(string tbl, Func<string, string> change)
+    {
+        var sql = Conv.Str(Scalar("SELECT sql FROM sqlite_master WHERE type = 'table' AND name = $n COLLATE NOCASE", new() { ["$n"] = tbl }));
+        if (sql == null) throw new SqlErr(4902, $"Cannot find the object \"{tbl}\" because it does not exist or you do not have permissions.", 16);
+        var newSql = change(sql);
+        if (newSql == sql) return;
+        Run("PRAGMA writable_schema = ON", null);
+        try
+        {
+            Run("UPDATE sqlite_master SET sql = $s WHERE type = 'table' AND name = $n COLLATE NOCASE", new() { ["$s"] = newSql, ["$n"] = tbl });
+            long v = Conv.ToLong(Scalar("PRAGMA schema_version", null)) ?? 0;
+            Run($"PRAGMA schema_version = {v + 1}", null);
+        }
+        finally { Run("PRAGMA writable_schema = OFF", null); }
+        InvalidateCols();
+    }
+
+    void IdentityTrigger(string name, string identCol, bool temp)
+    {
+        string key = name.ToUpperInvariant().Replace("'", "''");
+        string meta = temp ? "__tidentity" : "__identity";
+        string ic = Tr.Q(identCol), qt = Tr.Q(name);
+        Run($"DROP TRIGGER IF EXISTS {(temp ? "temp." : "")}{Tr.Q("__ident_" + name)}", null);
+        Run($"CREATE {(temp ? "TEMP " : "")}TRIGGER {Tr.Q("__ident_" + name)} AFTER INSERT ON {qt} BEGIN " +
+            $"UPDATE {meta} SET cur = CASE WHEN NEW.{ic} IS NULL THEN cur + incr WHEN (NEW.{ic} - cur) * incr > 0 THEN NEW.{ic} ELSE cur END WHERE tbl = '{key}'; " +
+            $"UPDATE {qt} SET {ic} = (SELECT cur FROM {meta} WHERE tbl = '{key}') WHERE rowid = NEW.rowid AND NEW.{ic} IS NULL; END", null);
     }
 
     void AlterColumn(AlterTableAlterColumnStatement ac, Frame f)
@@ -1486,16 +1521,7 @@ public sealed partial class Session
         if (ac.DataType == null) return;
         string tbl = ac.SchemaObjectName.BaseIdentifier.Value, col = ac.ColumnIdentifier.Value;
         var t = Tr.DataType(ac.DataType);
-        var sql = Conv.Str(Scalar("SELECT sql FROM sqlite_master WHERE type = 'table' AND name = $n COLLATE NOCASE", new() { ["$n"] = tbl }));
-        if (sql == null) throw new SqlErr(4902, $"Cannot find the object \"{tbl}\" because it does not exist or you do not have permissions.", 16);
         var rx = new Regex("(\"" + Regex.Escape(col) + "\"\\s+)([A-Z]+(?:\\([^)]*\\))?)", RegexOptions.IgnoreCase);
-        var newSql = rx.Replace(sql, m => m.Groups[1].Value + (t?.ToString() ?? Tr.TypeText(ac.DataType)), 1);
-        if (newSql == sql) return;
-        Run("PRAGMA writable_schema = ON", null);
-        try { Run("UPDATE sqlite_master SET sql = $s WHERE type = 'table' AND name = $n COLLATE NOCASE", new() { ["$s"] = newSql, ["$n"] = tbl }); }
-        finally { Run("PRAGMA writable_schema = OFF", null); }
-        // the new schema text is read when the connection reopens
-        CloseDb(Db);
-        InvalidateCols();
+        RewriteTableSql(tbl, sql => rx.Replace(sql, m => m.Groups[1].Value + (t?.ToString() ?? Tr.TypeText(ac.DataType)), 1));
     }
 }

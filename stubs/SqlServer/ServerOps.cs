@@ -1055,6 +1055,8 @@ public sealed partial class Session
                                 if (via != null) { Run($"ALTER TABLE {Tr.Q(old)} RENAME TO {Tr.Q(via)}", null); old = via; }
                                 Run($"ALTER TABLE {Tr.Q(old)} RENAME TO {Tr.Q(newName)}", null);
                                 Run("UPDATE __identity SET tbl = $n WHERE tbl = $o", new() { ["$n"] = newName.ToUpperInvariant(), ["$o"] = parts[^1].ToUpperInvariant() });
+                                Run($"DROP TRIGGER IF EXISTS {Tr.Q("__ident_" + parts[^1])}", null);
+                                if (IdentityCol(newName) is string ic) IdentityTrigger(newName, ic, false);
                             }
                         }
                         else if (Run("UPDATE __modules SET name = $n WHERE name = $o", new() { ["$n"] = newName, ["$o"] = old }) == 0)
