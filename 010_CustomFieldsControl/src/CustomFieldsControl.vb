@@ -898,8 +898,6 @@ Public Class CustomFieldsControl
                         .SortColumnIndex = 3
 
                     End With
-                    ' Adds the handler to the lookup item created just above.
-                    AddHandler repLkpupEdit.ProcessNewValue, AddressOf repLkpupEdit_ProcessNewValue
 
                 End If
                 If gv.GetRowCellValue(e.RowHandle, gv.Columns("CFDATATYPE")).ToString.ToUpper(Cl_En) = "DATE" Then
