@@ -146,27 +146,10 @@ namespace DevExpress.XtraGrid
     /// <summary>Late-bound access to members of the editor types (the other half of the stand-in).</summary>
     internal static class Late
     {
-        const BindingFlags All = BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.Instance;
         public static object Get(object o, string name)
         {
             var p = o?.GetType().GetProperty(name, BindingFlags.Public | BindingFlags.Instance);
             try { return p?.GetValue(o); } catch { return null; }
-        }
-        public static void Set(object o, string name, object value)
-        {
-            var p = o?.GetType().GetProperty(name, BindingFlags.Public | BindingFlags.Instance);
-            if (p != null && p.CanWrite) try { p.SetValue(o, value); } catch { }
-        }
-        /// <summary>Raises event <paramref name="name"/> of <paramref name="o"/>: through its On... method or its delegate field.</summary>
-        public static void Raise(object o, string name, EventArgs e)
-        {
-            for (var t = o?.GetType(); t != null; t = t.BaseType)
-            {
-                var m = t.GetMethod("On" + name, All, null, new[] { e.GetType() }, null) ?? t.GetMethod("On" + name, All, null, new[] { typeof(EventArgs) }, null);
-                if (m != null) { m.Invoke(o, new object[] { e }); return; }
-                var f = t.GetField(name, All | BindingFlags.DeclaredOnly);
-                if (f != null && typeof(Delegate).IsAssignableFrom(f.FieldType)) { (f.GetValue(o) as Delegate)?.DynamicInvoke(o, e); return; }
-            }
         }
         public static bool Is(object o, string typeName) { for (var t = o?.GetType(); t != null; t = t.BaseType) if (t.Name == typeName) return true; return false; }
     }

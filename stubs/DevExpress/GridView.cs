@@ -607,7 +607,9 @@ namespace DevExpress.XtraGrid.Views.Base
                 ApplyOptions(g);
                 foreach (var c in Ordered())
                 {
-                    var gc = c.ColumnEdit == null && (FieldType(c.FieldName) == typeof(bool)) ? new DataGridViewCheckBoxColumn() : MakeColumn(c.ColumnEdit);
+                    var ft = FieldType(c.FieldName);
+                    var gc = c.ColumnEdit != null ? MakeColumn(c.ColumnEdit) : ft == typeof(bool) ? new DataGridViewCheckBoxColumn()
+                        : ft == typeof(byte[]) || typeof(Image).IsAssignableFrom(ft ?? typeof(object)) ? new DataGridViewImageColumn { ImageLayout = DataGridViewImageCellLayout.Zoom } : MakeColumn(null);
                     gc.DataPropertyName = c.FieldName;
                     gc.Name = string.IsNullOrEmpty(c.Name) ? c.FieldName : c.Name;
                     gc.HeaderText = c.OptionsColumn.ShowCaption ? c.Caption : "";
@@ -876,7 +878,7 @@ namespace DevExpress.XtraGrid.Views.Base
                 if (g.CurrentCell is DataGridViewCheckBoxCell cb && g.IsCurrentCellInEditMode) { cb.Value = !(cb.EditedFormattedValue is bool v && v); g.CommitEdit(DataGridViewDataErrorContexts.Commit); g.EndEdit(); }
             }
             var item = CellItem(g.Rows[e.RowIndex].Cells[e.ColumnIndex]);
-            if (item != null && Late.Is(item, "RepositoryItemPictureEdit")) Late.Raise(item, "Click", EventArgs.Empty);
+            if (item != null && Late.Is(item, "RepositoryItemPictureEdit")) item.RaiseClick(item, EventArgs.Empty);
         }
         static MouseEventArgs Dx(MouseEventArgs e) => new DXMouseEventArgs(e.Button, e.Clicks, e.X, e.Y, e.Delta);
         void G_MouseDown(object s, MouseEventArgs e) => RaiseMouse("Down", Dx(e));
