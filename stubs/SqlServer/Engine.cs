@@ -836,8 +836,8 @@ public sealed partial class Session
                         string c = $"_s.\"_c{i}\"";
                         sel.Add(NeedsConv(target[i].T) ? $"tsql_convert('{target[i].T}', {c}, -1)" : c);
                     }
-                    var renamed = $"SELECT * FROM (SELECT {string.Join(", ", Enumerable.Range(0, target.Count).Select(i => $"column{i + 1} AS \"_c{i}\""))} FROM (VALUES({string.Join(",", Enumerable.Range(0, target.Count).Select(_ => "NULL"))})) WHERE 0 UNION ALL {q})";
-                    sql = $"INSERT INTO {tbl} {colList} SELECT {string.Join(", ", sel)} FROM ({renamed}) AS _s";
+                    string cte = $"WITH _s({string.Join(", ", Enumerable.Range(0, target.Count).Select(i => $"\"_c{i}\""))}) AS ({q}) ";
+                    sql = $"{cte}INSERT INTO {tbl} {colList} SELECT {string.Join(", ", sel)} FROM _s";
                     break;
                 }
             case ExecuteInsertSource es:
@@ -1045,6 +1045,7 @@ public sealed partial class Session
     {
         var info = Server.FindDb(db) ?? throw new SqlErr(911, $"Database '{db}' does not exist. Make sure that the name is entered correctly.", 16);
         if (info.State != "ONLINE") throw new SqlErr(942, $"Database '{info.Name}' cannot be opened because it is offline.", 14);
+        if (Server.SingleUserTaken(info, this)) throw new SqlErr(924, $"Database '{info.Name}' is already open and can only have one user at a time.", 14);
         if (!Server.HasDbAccess(Login, info)) throw new SqlErr(916, $"The server principal \"{Login}\" is not able to access the database \"{info.Name}\" under the current security context.", 14);
         GetConn(info.Name);
         string old = Db; Db = info.Name;

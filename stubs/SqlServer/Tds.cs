@@ -360,6 +360,14 @@ public sealed class TdsConnection
             o.Done(0xFD, 0x02, 0, 0); o.Send(ns, 0x04, packetSize);
             client.Close(); return false;
         }
+        if (Server.SingleUserTaken(dbi, null))
+        {
+            o.Message(true, 924, $"Database '{dbi.Name}' is already open and can only have one user at a time.", 14, 1, "", 1);
+            o.Message(true, 4060, $"Cannot open database \"{db}\" requested by the login. The login failed.", 11, 1, "", 1);
+            o.Message(true, 18456, $"Login failed for user '{user}'.", 14, 1, "", 1);
+            o.Done(0xFD, 0x02, 0, 0); o.Send(ns, 0x04, packetSize);
+            client.Close(); return false;
+        }
         session = new Session(this, login.Name, host, app);
         session.Db = dbi.Name; session.InitialDb = dbi.Name;
         o.EnvChange(1, dbi.Name, "master");

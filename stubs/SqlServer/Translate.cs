@@ -341,6 +341,11 @@ public sealed partial class Tr
             case "SUM": case "MAX": case "MIN": case "AVG": case "ABS": case "ROUND": case "CEILING": case "FLOOR":
                 return fc.Parameters.Count > 0 ? T(fc.Parameters[0], sc) : null;
             case "ISNULL": return fc.Parameters.Count > 0 ? T(fc.Parameters[0], sc) ?? T(fc.Parameters[1], sc) : null;
+            case "SUBSTRING":
+                {
+                    var t0 = fc.Parameters.Count > 0 ? T(fc.Parameters[0], sc) : null;
+                    return t0 != null && t0.IsBinary ? TypeInfo.VarBinaryMax : TypeInfo.NVarChar;
+                }
             case "RAND": case "POWER": case "SQRT": case "LOG": case "EXP": case "PI": return TypeInfo.Float;
             case "SERVERPROPERTY": case "DATABASEPROPERTYEX": return null;
             default: return n.StartsWith("ERROR_") || n.EndsWith("NAME") ? TypeInfo.NVarChar : (S.IsUserFunction(n) ? S.FunctionReturnType(n) : TypeInfo.NVarChar);
