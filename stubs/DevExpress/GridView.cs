@@ -494,11 +494,9 @@ namespace DevExpress.XtraGrid.Views.Base
 
         /// <summary>Opens the item's editor over the cell; it uses the item itself as its Properties,
         /// so the item's events (EditValueChanged, ProcessNewValue ...) fire from it.</summary>
-        void ShowInPlace(int row, int ci, GridColumn col, RepositoryItem item)
+        void ShowInPlace(int row, int ci, GridColumn col, RepositoryItem item, BaseEdit ed)
         {
             var g = GridControl.Grid;
-            BaseEdit ed;
-            try { ed = item.CreateEditor(); } catch (Exception) { return; }
             var field = typeof(BaseEdit).GetField("props", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
             if (field != null && field.FieldType.IsInstanceOfType(item)) { field.SetValue(ed, item); item.owner = ed; ed.OnPropertiesChanged(); }
             else ed.Properties.Assign(item);
@@ -823,7 +821,9 @@ namespace DevExpress.XtraGrid.Views.Base
             var cell = g.Rows[e.RowIndex].Cells[e.ColumnIndex];
             var item = CellItem(cell);
             if (!reentering && this is GridView gv && gv.HasCustomRowCellEditForEditing) item = gv.RaiseCustomRowCellEdit(e.RowIndex, col, item, true);
-            if (InPlace(item)) { e.Cancel = true; int r0 = e.RowIndex, c0 = e.ColumnIndex; g.BeginInvoke((Action)(() => ShowInPlace(r0, c0, col, item))); return; }
+            BaseEdit ed = null;
+            if (InPlace(item)) try { ed = item.CreateEditor(); } catch (Exception) { }   // no editor: the cell's own text editor is used
+            if (ed != null) { e.Cancel = true; int r0 = e.RowIndex, c0 = e.ColumnIndex; g.BeginInvoke((Action)(() => ShowInPlace(r0, c0, col, item, ed))); return; }
             if (item == null || item == CellItem(cell)) return;
             // A different editor for this edit: the cell takes the matching kind, then editing starts again.
             e.Cancel = true;
