@@ -37,7 +37,7 @@ public static class Program
         var listener = new TcpListener(IPAddress.Loopback, port);
         listener.Start();
         Console.Error.WriteLine($"[server] SQL Server stand-in {Server.Name} listening on 127.0.0.1:{port}, data in {Server.DataDir}");
-        if (browserPort > 0) new Thread(() => Server.RunBrowser(browserPort)) { IsBackground = true }.Start();
+        if (browserPort > 0) { Server.RegisterInstance(); new Thread(() => Server.RunBrowser(browserPort)) { IsBackground = true }.Start(); }
         while (true)
         {
             var client = listener.AcceptTcpClient();

@@ -229,32 +229,76 @@ public static class Server
     public static string MessageText(int n) => null;
 
     // ---------------- SQL Browser (SSRP) ----------------
-    public static void RunBrowser(int udpPort)
+    // Every running stand-in notes its instance and port in a shared folder; whichever holds UDP 1434
+    // answers with the newest live instance of the asked name (several stand-ins may run at once).
+    static string BrowserDir => Path.Combine(Path.GetTempPath(), "sqlserver-standin-browser");
+
+    static readonly List<IDisposable> signals = new();
+
+    public static void RegisterInstance()
     {
         try
         {
-            using var udp = new System.Net.Sockets.UdpClient(new System.Net.IPEndPoint(System.Net.IPAddress.Loopback, udpPort));
-            Console.Error.WriteLine($"[browser] answering SQL Browser requests on udp 127.0.0.1:{udpPort} for instance {Instance}");
-            while (true)
+            Directory.CreateDirectory(BrowserDir);
+            string f = Path.Combine(BrowserDir, Instance.ToUpperInvariant() + "." + Environment.ProcessId);
+            foreach (var old in Directory.GetFiles(BrowserDir))
+                if (int.TryParse(Path.GetExtension(old).TrimStart('.'), out var pid) && !Directory.Exists("/proc/" + pid)) File.Delete(old);
+            File.WriteAllText(f, Port.ToString());
+            void Remove() { try { File.Delete(f); } catch { } }
+            AppDomain.CurrentDomain.ProcessExit += (_, _) => Remove();
+            signals.Add(System.Runtime.InteropServices.PosixSignalRegistration.Create(System.Runtime.InteropServices.PosixSignal.SIGTERM, _ => Remove()));
+            signals.Add(System.Runtime.InteropServices.PosixSignalRegistration.Create(System.Runtime.InteropServices.PosixSignal.SIGINT, _ => Remove()));
+        }
+        catch (Exception ex) { Console.Error.WriteLine("[browser] cannot note the instance: " + ex.Message); }
+    }
+
+    static int? PortOf(string instance)
+    {
+        if (instance.Equals(Instance, StringComparison.OrdinalIgnoreCase) && !Directory.Exists(BrowserDir)) return Port;
+        try
+        {
+            var best = Directory.GetFiles(BrowserDir, instance.ToUpperInvariant() + ".*")
+                .Where(f => int.TryParse(Path.GetExtension(f).TrimStart('.'), out var pid) && Directory.Exists("/proc/" + pid))
+                .OrderByDescending(File.GetLastWriteTimeUtc).FirstOrDefault();
+            if (best != null && int.TryParse(File.ReadAllText(best).Trim(), out var p)) return p;
+        }
+        catch { }
+        return instance.Equals(Instance, StringComparison.OrdinalIgnoreCase) ? Port : null;
+    }
+
+    public static void RunBrowser(int udpPort)
+    {
+        bool told = false;
+        while (true)
+        {
+            try
             {
-                var ep = new System.Net.IPEndPoint(System.Net.IPAddress.Any, 0);
-                var req = udp.Receive(ref ep);
-                if (req.Length == 0) continue;
-                bool answer = req[0] is 0x02 or 0x03;
-                if (req[0] == 0x04)
+                using var udp = new System.Net.Sockets.UdpClient(new System.Net.IPEndPoint(System.Net.IPAddress.Loopback, udpPort));
+                Console.Error.WriteLine($"[browser] answering SQL Browser requests on udp 127.0.0.1:{udpPort}");
+                while (true)
                 {
-                    var inst = System.Text.Encoding.ASCII.GetString(req, 1, req.Length - 1).TrimEnd('\0');
-                    answer = inst.Equals(Instance, StringComparison.OrdinalIgnoreCase);
+                    var ep = new System.Net.IPEndPoint(System.Net.IPAddress.Any, 0);
+                    var req = udp.Receive(ref ep);
+                    if (req.Length == 0) continue;
+                    string inst = Instance;
+                    if (req[0] == 0x04) inst = System.Text.Encoding.ASCII.GetString(req, 1, req.Length - 1).TrimEnd('\0');
+                    else if (req[0] is not (0x02 or 0x03)) continue;
+                    var port = PortOf(inst);
+                    if (port == null) continue;
+                    string text = $"ServerName;{Machine};InstanceName;{inst.ToUpperInvariant()};IsClustered;No;Version;{Version};tcp;{port};;";
+                    var body = System.Text.Encoding.ASCII.GetBytes(text);
+                    var resp = new byte[3 + body.Length];
+                    resp[0] = 0x05; resp[1] = (byte)body.Length; resp[2] = (byte)(body.Length >> 8);
+                    body.CopyTo(resp, 3);
+                    udp.Send(resp, resp.Length, ep);
                 }
-                if (!answer) continue;
-                string text = $"ServerName;{Machine};InstanceName;{Instance};IsClustered;No;Version;{Version};tcp;{Port};;";
-                var body = System.Text.Encoding.ASCII.GetBytes(text);
-                var resp = new byte[3 + body.Length];
-                resp[0] = 0x05; resp[1] = (byte)body.Length; resp[2] = (byte)(body.Length >> 8);
-                body.CopyTo(resp, 3);
-                udp.Send(resp, resp.Length, ep);
+            }
+            catch (System.Net.Sockets.SocketException ex)
+            {
+                if (!told) Console.Error.WriteLine($"[browser] udp {udpPort} is taken ({ex.Message}); the stand-in holding it answers for this one");
+                told = true;
+                Thread.Sleep(1000);
             }
         }
-        catch (Exception ex) { Console.Error.WriteLine($"[browser] not answering on udp {udpPort}: {ex.Message}"); }
     }
 }
