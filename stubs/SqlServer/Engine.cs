@@ -8,6 +8,12 @@ using Microsoft.SqlServer.TransactSql.ScriptDom;
 
 namespace SqlServerStandIn;
 
+sealed class VarRefs : TSqlFragmentVisitor
+{
+    public HashSet<string> Names = new(StringComparer.OrdinalIgnoreCase);
+    public override void Visit(VariableReference node) => Names.Add(node.Name);
+}
+
 public sealed class Var { public TypeInfo Type; public object Value; public string Table; }
 
 public sealed class Cursor { public string Name; public SelectStatement Select; public List<object[]> Rows; public int Pos; }
@@ -722,6 +728,28 @@ public sealed partial class Session
         var qs = qe as QuerySpecification;
         if (qs != null && qs.SelectElements.Any(e => e is SelectSetVariable))
         {
+            var sets = qs.SelectElements.OfType<SelectSetVariable>().ToList();
+            var names = new HashSet<string>(sets.Select(x => x.Variable.Name), StringComparer.OrdinalIgnoreCase);
+            var refs = new VarRefs(); foreach (var x in sets) x.Expression.Accept(refs);
+            if (!refs.Names.Overlaps(names) && sets.All(x => x.AssignmentKind == AssignmentKind.Equals))
+            {
+                // plain assignment: the values of the last row (after ORDER BY / TOP) are kept
+                var tr0 = new Tr(this, f);
+                var cols = sets.Select(x => new SelectScalarExpression { Expression = x.Expression }).ToList();
+                var savedEls = qs.SelectElements.ToList();
+                qs.SelectElements.Clear(); foreach (var c in cols) qs.SelectElements.Add(c);
+                string sql0;
+                try { sql0 = tr0.Query(qe, null, out _); }
+                finally { qs.SelectElements.Clear(); foreach (var c in savedEls) qs.SelectElements.Add(c); }
+                var rs0 = ReadResult(sql0, tr0.Params, null, f);
+                if (rs0.Rows.Count > 0)
+                {
+                    var last = rs0.Rows[^1];
+                    for (int i = 0; i < sets.Count; i++) { var v = f.Get(sets[i].Variable.Name); v.Value = Conv.To(v.Type, last[i]); }
+                }
+                RowCount = rs0.Rows.Count;
+                return;
+            }
             var tr = new Tr(this, f) { AssignMode = true };
             string sql = tr.Query(qe, null, out _);
             using var cmd = Cmd(sql, tr.Params);
