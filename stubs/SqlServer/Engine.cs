@@ -734,13 +734,8 @@ public sealed partial class Session
             if (!refs.Names.Overlaps(names) && sets.All(x => x.AssignmentKind == AssignmentKind.Equals))
             {
                 // plain assignment: the values of the last row (after ORDER BY / TOP) are kept
-                var tr0 = new Tr(this, f);
-                var cols = sets.Select(x => new SelectScalarExpression { Expression = x.Expression }).ToList();
-                var savedEls = qs.SelectElements.ToList();
-                qs.SelectElements.Clear(); foreach (var c in cols) qs.SelectElements.Add(c);
-                string sql0;
-                try { sql0 = tr0.Query(qe, null, out _); }
-                finally { qs.SelectElements.Clear(); foreach (var c in savedEls) qs.SelectElements.Add(c); }
+                var tr0 = new Tr(this, f) { AssignAsColumns = true };
+                string sql0 = tr0.Query(qe, null, out _);
                 var rs0 = ReadResult(sql0, tr0.Params, null, f);
                 if (rs0.Rows.Count > 0)
                 {
@@ -1155,7 +1150,7 @@ public sealed partial class Session
             BindParams(pb.Parameters, args, f, name, true);
             object ret = null;
             bool savedNoCount = NoCount;
-            try { ExecList(pb.StatementList?.Statements ?? new List<TSqlStatement>(), f); }
+            try { ExecModule(pb, pb.StatementList?.Statements ?? new List<TSqlStatement>(), f); }
             catch (ReturnSignal rsig) { ret = rsig.Value; }
             finally { NoCount = savedNoCount; }
             for (int i = 0; i < args.Count; i++)
@@ -1223,6 +1218,16 @@ public sealed partial class Session
 
     // ---------------- modules (procedures and functions) ----------------
     static readonly Dictionary<string, TSqlFragment> parsedModules = new();
+    static readonly System.Runtime.CompilerServices.ConditionalWeakTable<TSqlFragment, string> moduleText = new();
+
+    /// <summary>Runs a module's statements with its own text as the source (offsets point into it).</summary>
+    void ExecModule(TSqlFragment mod, IList<TSqlStatement> stmts, Frame f)
+    {
+        var saved = Source;
+        if (moduleText.TryGetValue(mod, out var text)) Source = text;
+        try { ExecList(stmts, f); }
+        finally { Source = saved; }
+    }
 
     void SaveModule(string name, string type, TSqlStatement st, bool create)
     {
@@ -1259,6 +1264,7 @@ public sealed partial class Session
             if (errors.Count > 0) throw new SqlErr(102, $"Stored module '{name}' does not parse: {errors[0].Message}", 16);
             frag = script.Batches[0].Statements[0];
             parsedModules[text] = frag;
+            moduleText.AddOrUpdate(frag, text);
             return frag;
         }
     }
@@ -1306,7 +1312,7 @@ public sealed partial class Session
             BindParams(fb.Parameters, args.Select(a => new Arg { Value = a }).ToList(), f, f.ProcName, false);
             if (fb.ReturnType is ScalarFunctionReturnType srt)
             {
-                try { ExecList(fb.StatementList.Statements, f); }
+                try { ExecModule(fb, fb.StatementList.Statements, f); }
                 catch (ReturnSignal r) { return Conv.To(Tr.DataType(srt.DataType), r.Value); }
                 return null;
             }
@@ -1337,7 +1343,7 @@ public sealed partial class Session
                 {
                     CreateTable("temp." + Tr.Q(tmp), tmp, tv.DeclareTableVariableBody.Definition, f, true);
                     f.Vars[tv.DeclareTableVariableBody.VariableName.Value] = new Var { Table = tmp };
-                    try { ExecList(fb.StatementList.Statements, f); } catch (ReturnSignal) { }
+                    try { ExecModule(fb, fb.StatementList.Statements, f); } catch (ReturnSignal) { }
                     break;
                 }
             default: throw new SqlErr(208, $"Invalid object name '{name}'.", 16);

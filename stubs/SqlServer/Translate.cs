@@ -13,7 +13,7 @@ public sealed class OutCol { public string Name; public TypeInfo T; }
 public sealed partial class Tr
 {
     readonly Session S; readonly Frame F;
-    public bool AssignMode;
+    public bool AssignMode, AssignAsColumns;
     public Dictionary<string, object> Params = new();
     int pn;
     public Tr(Session s, Frame f) { S = s; F = f; }
@@ -170,6 +170,12 @@ public sealed partial class Tr
                         string name = se.ColumnName?.Value ?? (se.Expression is ColumnReferenceExpression cr && cr.MultiPartIdentifier != null ? cr.MultiPartIdentifier.Identifiers.Last().Value : "");
                         items.Add(x + " AS " + Q(name.Length == 0 ? "_c" + items.Count : name));
                         cols.Add(new OutCol { Name = name, T = T(se.Expression, sc) });
+                        break;
+                    }
+                case SelectSetVariable sv when AssignAsColumns:
+                    {
+                        items.Add(E(sv.Expression, sc) + " AS " + Q("_c" + items.Count));
+                        cols.Add(new OutCol { Name = sv.Variable.Name, T = T(sv.Expression, sc) });
                         break;
                     }
                 case SelectSetVariable sv:
