@@ -103,7 +103,7 @@ Partial Public Class frmServer
 
     Private Sub btnAuditBrowse_Click(sender As System.Object, e As System.EventArgs) Handles btnAuditBrowse.Click
         Try
-            objopenvault = New OpenVault.frmOpenvault(strUserId, "QSEARCH", "", False, "*.msg", "DV", False, OpenVault.frmOpenvault.OpenVaultCallFrom.CalledFromSearch)
+            objopenvault = New OpenVault.frmOpenvault(strUserId, "QSEARCH", "", False, "*.msg", "DV", False, OpenVault.frmOpenvault.OpenVaultCallFrom.Server)
             objopenvault.DefaultLocation = "Melranex"
             If objopenvault.ShowDialog() = DialogResult.OK Then
                 ' An ID of "DV" means the repository root was picked, so the folder ID is cleared

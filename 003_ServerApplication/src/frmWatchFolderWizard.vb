@@ -955,7 +955,7 @@ Public Class frmWatchFolderWizard
     ''' </summary>
     Private Sub cmdBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBrowse.Click
         Try
-            frmOV = New OpenVault.frmOpenvault(strUserId, "SEARCH", "", False, "*.msg", "DV", False, OpenVault.frmOpenvault.OpenVaultCallFrom.ServerApplication)
+            frmOV = New OpenVault.frmOpenvault(strUserId, "SEARCH", "", False, "*.msg", "DV", False, OpenVault.frmOpenvault.OpenVaultCallFrom.Server)
             frmOV.DefaultLocation = "DV"
             frmOV.TopMost = True
             If frmOV.ShowDialog() = Windows.Forms.DialogResult.OK Then

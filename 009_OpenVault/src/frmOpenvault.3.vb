@@ -355,7 +355,7 @@ Partial Public Class frmOpenvault
             Dim itmList As New List(Of System.Windows.Forms.ListViewItem)
             For i As Int32 = 0 To dsDrawer.Tables(0).Rows.Count - 1
                 ' Only drawers the user may list are shown.
-                If FileFolderRight(dsDrawer.Tables(0).Rows(i).Item("FOLDERID").ToString, RIGHT.LIST, Nothing) Then
+                If FileFolderRight(dsDrawer.Tables(0).Rows(i).Item("FOLDERID").ToString, modOpenvault.RIGHT.LIST, Nothing) Then
                     ListItem = New System.Windows.Forms.ListViewItem(dsDrawer.Tables(0).Rows(i).Item("DFNAME").ToString)
                     'adding icon images
                     ListItem.ImageIndex = IconArrayMain.IndexOf("AUM" & dsDrawer.Tables(0).Rows(i).Item("ICONID"))

@@ -14,7 +14,7 @@ Partial Public Class frmOpenvault
             If Me.lvdrfl.SelectedItems(0).Selected = True Then
                 Dim strIDPath As String = ""
                 If strIDPath.Length <> 0 AndAlso strIDPath.ToString <> "-1" Then
-                    If Not FileFolderRight(strIDPath, RIGHT.LIST, Nothing) Then
+                    If Not FileFolderRight(strIDPath, modOpenvault.RIGHT.LIST, Nothing) Then
                         XtraMessageBox.Show(Me, Message("A10"), strDVTitleClient, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         blnPath = False
                         Exit Sub
@@ -22,7 +22,7 @@ Partial Public Class frmOpenvault
                 Else
                     ' LIST right is checked on the clicked item. On failure blnPath is reset, so
                     ' the next OK click only records the marker.
-                    If Not FileFolderRight(Me.lvdrfl.SelectedItems(0).Tag, RIGHT.LIST, Nothing) Then
+                    If Not FileFolderRight(Me.lvdrfl.SelectedItems(0).Tag, modOpenvault.RIGHT.LIST, Nothing) Then
                         XtraMessageBox.Show(Me, Message("A10"), strDVTitleClient, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         blnPath = False
                         Exit Sub
@@ -140,7 +140,7 @@ Partial Public Class frmOpenvault
                 If trvDir.FocusedNode.Item(0).ToString = "Melranex" Then
                     'No need to check for Save rights as image can be saved to drawer level independent of right
                     If Me.lvdrfl.SelectedItems.Count > 0 Then
-                        If Not FileFolderRight(Me.lvdrfl.SelectedItems(0).Tag.ToString, RIGHT.NEWFILE, Nothing) Then
+                        If Not FileFolderRight(Me.lvdrfl.SelectedItems(0).Tag.ToString, modOpenvault.RIGHT.NEWFILE, Nothing) Then
                             XtraMessageBox.Show(Me, Message("A10"), strDVTitleClient, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                             Exit Sub
                         Else
@@ -148,7 +148,7 @@ Partial Public Class frmOpenvault
                         End If
                     End If
                 ElseIf (trvDir.FocusedNode.Tag).ToString.StartsWith("FD") Then
-                    If Not FileFolderRight(trvDir.FocusedNode.Tag.ToString, RIGHT.NEWFILE, Nothing) Then
+                    If Not FileFolderRight(trvDir.FocusedNode.Tag.ToString, modOpenvault.RIGHT.NEWFILE, Nothing) Then
                         XtraMessageBox.Show(Me, Message("A10"), strDVTitleClient, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         Exit Sub
                     Else

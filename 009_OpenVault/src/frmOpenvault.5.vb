@@ -356,7 +356,7 @@ Partial Public Class frmOpenvault
 
     End Sub
 
-    Private Sub txtPath_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtPath_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtPath.Click
         Me.trvDir.Visible = False
     End Sub
 

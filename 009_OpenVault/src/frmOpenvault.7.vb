@@ -255,7 +255,7 @@ Partial Public Class frmOpenvault
                 ' them. File items ("FL") just disable the button.
                 If lvdrfl.SelectedItems(0).Tag.ToString.StartsWith("FD") Then
                     If lvdrfl.SelectedItems(0).Selected Then
-                        If Not FileFolderRight(CStr(lvdrfl.SelectedItems(0).Tag), RIGHT.READ, Nothing) Then
+                        If Not FileFolderRight(CStr(lvdrfl.SelectedItems(0).Tag), modOpenvault.RIGHT.READ, Nothing) Then
                             DevExpress.XtraEditors.XtraMessageBox.Show(Me, Message("A10"), strDVTitleClient, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                             blnPath = False
                             Exit Sub
@@ -367,7 +367,7 @@ Partial Public Class frmOpenvault
         End Try
     End Sub
 
-    Private Sub txtPath_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub txtPath_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtPath.MouseMove
         Try
             If Not strnamepath Is Nothing Then
                 txtPath.ToolTip = strnamepath

@@ -252,7 +252,7 @@ Partial Public Class frmOpenvault
 
             ' Without list right on the last folder, the root is returned without checking
             ' existence.
-            If FileFolderRight(strSplitPath1(strSplitPath1.Length - 1), RIGHT.LIST, Nothing) = False Then
+            If FileFolderRight(strSplitPath1(strSplitPath1.Length - 1), modOpenvault.RIGHT.LIST, Nothing) = False Then
                 GetPathFromRegistry = "Melranex"
                 Exit Function
             End If
