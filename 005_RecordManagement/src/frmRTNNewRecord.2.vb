@@ -25,7 +25,7 @@ Partial Public Class frmRTNNewRecord
     ''' <summary>
     ''' Each instance of this form creates its own frmOpenvault through this initializer.
     ''' </summary>
-    Private Property frmOpVault As OpenVault.frmOpenvault = New OpenVault.frmOpenvault
+    ' Left out: frmOpVault is the WithEvents field in frmRTNNewRecord.vb. Private Property frmOpVault As OpenVault.frmOpenvault = New OpenVault.frmOpenvault
 
     Public Property getRefresh As Boolean
         Get
@@ -36,15 +36,16 @@ Partial Public Class frmRTNNewRecord
         End Set
     End Property
     Private strAuditString As String = "00000000"
-    Public Property AutoSeriesRecordID As String
-        Get
-            Return m_AutoSeriesRecordID
-        End Get
-        Set(value As String)
-            m_AutoSeriesRecordID = value
-        End Set
-    End Property
-    Private m_AutoSeriesRecordID As String = ""
+    ' Left out below: AutoSeriesRecordID is defined in frmRTNNewRecord.3.vb (field _AutoSeriesRecordID).
+'     Public Property AutoSeriesRecordID As String
+'         Get
+'             Return m_AutoSeriesRecordID
+'         End Get
+'         Set(value As String)
+'             m_AutoSeriesRecordID = value
+'         End Set
+'     End Property
+'     Private m_AutoSeriesRecordID As String = ""
     Private IsRecordEdit As Boolean = False
 
     Public Sub New()

@@ -130,7 +130,7 @@ Partial Public Class frmRTNNewRecord
                 Dim FolderName As String = frmOpVault.arrIDPath(0)
                 FolderName = FolderName.Substring(FolderName.LastIndexOf("\") + 1)
                 If IsFileFolderExist(FolderName) Then
-                    If FileFolderRight(FolderName, RIGHT.NEWFILE, Nothing) Then
+                    If FileFolderRight(FolderName, ModRecordMgmt.RIGHT.NEWFILE, Nothing) Then
                         Dim strFolderName As String
                         ' Display text is the name path with its first segment removed.
                         strFolderName = frmOpVault.arrNamePath(0).ToString.Substring(frmOpVault.arrNamePath(0).ToString.IndexOf("\") + 1)

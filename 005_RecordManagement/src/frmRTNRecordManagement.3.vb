@@ -66,7 +66,7 @@ Partial Public Class frmRTNRecordManagement
                     ' gives "34". With no "\" at all, -1 + 1 = 0 and the whole string is kept.
                     strFolderName = strFolderName.Substring(strFolderName.LastIndexOf("\") + 1)
                     If IsFileFolderExist(strFolderName) = True Then
-                        If FileFolderRight(strFolderName, RIGHT.NEWFILE, Nothing) = True Then
+                        If FileFolderRight(strFolderName, ModRecordMgmt.RIGHT.NEWFILE, Nothing) = True Then
                             ' This drops everything up to and including the first "\", e.g.
                             ' "Root\Sub\Doc" gives "Sub\Doc".
                             Dim strfilepath As String = frmOpVault.arrNamePath(0).ToString.Substring(frmOpVault.arrNamePath(0).ToString.IndexOf("\") + 1)
