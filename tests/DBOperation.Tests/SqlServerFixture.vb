@@ -5,8 +5,9 @@ Imports System.Text
 
 ''' <summary>
 ''' Starts the SQL Server stand-in (stubs/SqlServer, built with the solution) on a free loopback
-''' port with a temp data folder, makes the test database with a table, procedures and a scalar
-''' function, and stops the stand-in at the end.
+''' port with a temp data folder (without SQL Browser answers, so it takes no instance name from
+''' other runs), makes the test database with a table, procedures and a scalar function, and stops
+''' the stand-in at the end.
 ''' </summary>
 Public Class SqlServerFixture
     Implements IDisposable
@@ -26,7 +27,7 @@ Public Class SqlServerFixture
         Port = CType(listener.LocalEndpoint, IPEndPoint).Port
         listener.Stop()
 
-        Dim psi As New ProcessStartInfo("dotnet", String.Format("""{0}"" --port {1} --data ""{2}"" --sa-password {3}", FindServer(), Port, DataDir, SaPassword))
+        Dim psi As New ProcessStartInfo("dotnet", String.Format("""{0}"" --port {1} --data ""{2}"" --sa-password {3} --browser-port 0", FindServer(), Port, DataDir, SaPassword))
         psi.UseShellExecute = False
         psi.RedirectStandardOutput = True
         psi.RedirectStandardError = True
