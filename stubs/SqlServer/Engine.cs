@@ -602,7 +602,7 @@ public sealed partial class Session
         var c = DbConn.CreateCommand();
         c.CommandText = sql;
         if (Trace) Console.Error.WriteLine("[trace] " + sql);
-        c.CommandTimeout = 0;
+        c.CommandTimeout = 120;
         if (ps != null) foreach (var kv in ps) c.Parameters.AddWithValue(kv.Key, kv.Value ?? DBNull.Value);
         return c;
     }
@@ -1036,7 +1036,8 @@ public sealed partial class Session
         if (TranCount == 1)
         {
             tranConn = DbConn;
-            using var c = tranConn.CreateCommand(); c.CommandText = "BEGIN"; c.ExecuteNonQuery();
+            using var c = tranConn.CreateCommand(); c.CommandText = "BEGIN IMMEDIATE"; c.CommandTimeout = 120;
+            try { c.ExecuteNonQuery(); } catch (SqliteException ex) { TranCount = 0; tranConn = null; throw Map(ex, "BEGIN"); }
             TranId = Server.NextTranId();
         }
     }

@@ -783,7 +783,6 @@ public sealed partial class Session
         var dir = Path.GetDirectoryName(path);
         if (!string.IsNullOrEmpty(dir) && !Directory.Exists(dir)) throw new SqlErr(3201, $"Cannot open backup device '{path}'. Operating system error 3(The system cannot find the path specified.).", 16);
         var start = DateTime.Now;
-        WriteDbInfo(d);
         string tmp = Path.Combine(Server.DataDir, "backup-" + Guid.NewGuid().ToString("N") + ".tmp");
         try
         {

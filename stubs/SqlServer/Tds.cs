@@ -297,9 +297,9 @@ public sealed class TdsConnection
                 }
             }
         }
-        catch (IOException) { }
+        catch (IOException ex) when (session == null || session.Killed || ex.InnerException is System.Net.Sockets.SocketException) { }
         catch (ObjectDisposedException) { }
-        catch (Exception ex) { Console.Error.WriteLine("[tds] " + ex); }
+        catch (Exception ex) { Console.Error.WriteLine("[tds] connection dropped: " + ex); }
         finally
         {
             session?.Close();
