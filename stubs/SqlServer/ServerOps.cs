@@ -716,7 +716,7 @@ public sealed partial class Session
 
     void KillUsers(string db)
     {
-        foreach (var s in Users(db)) { s.RollbackSilently(); s.Killed = true; s.Conn.Kill(); s.CloseDb(db); }
+        foreach (var s in Users(db)) { s.Killed = true; s.Conn.Kill(); s.CloseDb(db); }
     }
 
     public void RollbackSilently() { try { if (TranCount > 0) RollbackTran(); } catch { } }
@@ -727,7 +727,7 @@ public sealed partial class Session
         var s = Server.SessionById(spid) ?? throw new SqlErr(6106, $"Process ID {spid} is not an active process ID.", 16);
         if (Server.IsSrvRoleMember(Login, "sysadmin") != 1L && Server.IsSrvRoleMember(Login, "processadmin") != 1L)
             throw new SqlErr(6102, "User does not have permission to use the KILL statement.", 14);
-        s.Killed = true; s.RollbackSilently(); s.Conn.Kill();
+        s.Killed = true; s.Conn.Kill();
     }
 
     int DetachDb(string name)
