@@ -39,11 +39,11 @@ namespace Microsoft.SqlServer.Management.Smo
                 ConnectionContext.ExecuteNonQuery("KILL " + spid);
         }
 
-        /// <summary>Ends the database's sessions and drops it.</summary>
+        /// <summary>Ends the database's sessions (rolling their work back) and drops it.</summary>
         public void KillDatabase(string database)
         {
-            KillAllProcesses(database);
-            ConnectionContext.ExecuteNonQuery("DROP DATABASE " + Bracket(database));
+            // ALTER/DROP DATABASE take no variables, so the name is quoted here.
+            ConnectionContext.ExecuteNonQuery("ALTER DATABASE " + Bracket(database) + " SET SINGLE_USER WITH ROLLBACK IMMEDIATE DROP DATABASE " + Bracket(database));
         }
 
         /// <summary>CREATE DATABASE ... FOR ATTACH (or ATTACH_REBUILD_LOG) on the given files.</summary>
