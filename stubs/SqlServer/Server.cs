@@ -151,7 +151,7 @@ public static class Server
 
     /// <summary>SINGLE_USER: nobody else may be in the database.</summary>
     public static bool SingleUserTaken(DbInfo db, Session me)
-        => db.UserAccess == "SINGLE_USER" && Sessions().Any(s => s != me && s.Db != null && s.Db.Equals(db.Name, StringComparison.OrdinalIgnoreCase));
+        => db.UserAccess == "SINGLE_USER" && Sessions().Any(s => s != me && !s.Killed && s.Db != null && s.Db.Equals(db.Name, StringComparison.OrdinalIgnoreCase));
 
     public static bool HasDbAccess(string login, DbInfo db)
     {

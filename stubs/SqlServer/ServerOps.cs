@@ -656,7 +656,7 @@ public sealed partial class Session
         catch (Exception) { return null; }
     }
 
-    List<Session> Users(string db) => Server.Sessions().Where(s => s != this && s.Db.Equals(db, StringComparison.OrdinalIgnoreCase)).ToList();
+    List<Session> Users(string db) => Server.Sessions().Where(s => s != this && !s.Killed && s.Db.Equals(db, StringComparison.OrdinalIgnoreCase)).ToList();
 
     void CloseEverywhere(string db) { foreach (var s in Server.Sessions()) s.CloseDb(db); SqliteConnection.ClearAllPools(); }
 
