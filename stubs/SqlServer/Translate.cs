@@ -415,6 +415,8 @@ public sealed partial class Tr
                 if (cr.MultiPartIdentifier == null) return "NULL";
                 return Column(cr, sc);
             case ParenthesisExpression p: return "(" + E(p.Expression, sc) + ")";
+            case UnaryExpression u when u.UnaryExpressionType == UnaryExpressionType.BitwiseNot && T(u.Expression, sc)?.T == SqlT.Bit:
+                return $"(CASE WHEN {E(u.Expression, sc)} IS NULL THEN NULL WHEN {E(u.Expression, sc)} = 0 THEN 1 ELSE 0 END)";
             case UnaryExpression u:
                 return u.UnaryExpressionType switch { UnaryExpressionType.Negative => "(-" + E(u.Expression, sc) + ")", UnaryExpressionType.BitwiseNot => "(~" + E(u.Expression, sc) + ")", _ => E(u.Expression, sc) };
             case BinaryExpression b:
