@@ -1146,6 +1146,19 @@ public sealed partial class Session
                 return val is long l ? (int)l : 0;
             }
             var pb = (ProcedureStatementBody)mod;
+            if (procDepth >= 32) throw new SqlErr(217, "Maximum stored procedure, function, trigger, or view nesting level exceeded (limit 32).", 16);
+            procDepth++;
+            try { return RunProcedure(pb, name, args, frame); }
+            finally { procDepth--; }
+        }
+        finally { if (savedDb != null) Db = savedDb; }
+    }
+
+    int procDepth;
+
+    int RunProcedure(ProcedureStatementBody pb, string name, List<Arg> args, Frame frame)
+    {
+        {
             var f = frame;
             f.ProcName = name; f.InProc = true;
             BindParams(pb.Parameters, args, f, name, true);
@@ -1162,7 +1175,6 @@ public sealed partial class Session
                 }
             return ret == null ? 0 : (int)(Conv.ToLong(ret) ?? 0);
         }
-        finally { if (savedDb != null) Db = savedDb; }
     }
 
     int SpExecuteSql(List<Arg> args, Frame frame, Frame caller)
@@ -1305,7 +1317,8 @@ public sealed partial class Session
 
     object CallFunctionBody(FunctionStatementBody fb, List<object> args)
     {
-        if (++fnDepth > 32) { fnDepth = 0; throw new SqlErr(217, "Maximum stored procedure, function, trigger, or view nesting level exceeded (limit 32).", 16); }
+        if (fnDepth + procDepth >= 32) throw new SqlErr(217, "Maximum stored procedure, function, trigger, or view nesting level exceeded (limit 32).", 16);
+        fnDepth++;
         var f = new Frame { ProcName = fb.Name.BaseIdentifier.Value, InProc = true };
         var savedFrame = CurFrame; var savedRc = RowCount;
         try
