@@ -493,7 +493,13 @@ public sealed partial class Session
             case AlterTableAlterColumnStatement ac: AlterColumn(ac, f); return;
             case AlterTableConstraintModificationStatement: return;
             case AlterTableStatement: return;
-            case TruncateTableStatement tt: Run("DELETE FROM " + Tr.Q(tt.TableName.BaseIdentifier.Value), null); return;
+            case TruncateTableStatement tt:
+                {
+                    string tn = tt.TableName.BaseIdentifier.Value;
+                    Run("DELETE FROM " + (tn.StartsWith("#") ? "temp." : "") + Tr.Q(tn), null);
+                    if (!tn.StartsWith("#")) { EnsureMeta(); Run("UPDATE __identity SET cur = seed - incr WHERE tbl = $t", new() { ["$t"] = tn.ToUpperInvariant() }); }
+                    return;
+                }
             case GrantStatement or DenyStatement or RevokeStatement: return;
             case WaitForStatement: return;
             case CheckpointStatement: return;
