@@ -781,7 +781,15 @@ public sealed partial class Session
             RowCount = n; Done(f, 0xC1, n);
             return;
         }
-        var rs = Query(qe, f);
+        ResultSet rs;
+        if (sel.WithCtesAndXmlNamespaces != null)
+        {
+            var trw = new Tr(this, f);
+            string with = trw.With(sel.WithCtesAndXmlNamespaces);
+            string q = trw.Query(qe, null, out var wcols);
+            rs = ReadResult(with + q, trw.Params, wcols, f);
+        }
+        else rs = Query(qe, f);
         RowCount = rs.Rows.Count;
         if (f.Capture != null) { f.Capture.Add(rs); return; }
         Out.ResultSet(rs);

@@ -23,9 +23,32 @@ public sealed partial class Tr
     static string Lit(string s) => "'" + s.Replace("'", "''") + "'";
 
     // ---------------- tables ----------------
+    readonly Dictionary<string, List<(string Name, TypeInfo T)>> ctes = new(StringComparer.OrdinalIgnoreCase);
+
+    /// <summary>WITH name (cols) AS (query), ...: SQLite's own WITH, the names known as tables.</summary>
+    public string With(WithCtesAndXmlNamespaces w)
+    {
+        if (w == null || w.CommonTableExpressions.Count == 0) return "";
+        var parts = new List<string>();
+        foreach (var cte in w.CommonTableExpressions)
+        {
+            string name = cte.ExpressionName.Value;
+            // recursive CTEs see their own columns while the body is translated
+            if (cte.Columns.Count > 0) ctes[name] = cte.Columns.Select(c => (c.Value, (TypeInfo)null)).ToList();
+            string q = Query(cte.QueryExpression, null, out var cols);
+            var names = cte.Columns.Count > 0 ? cte.Columns.Select(c => c.Value).ToList() : cols.Select((c, i) => string.IsNullOrEmpty(c.Name) ? "Column" + i : c.Name).ToList();
+            ctes[name] = names.Select((n, i) => (n, i < cols.Count ? cols[i].T : null)).ToList();
+            parts.Add(Q(name) + "(" + string.Join(", ", names.Select(Q)) + ") AS (" + q + ")");
+        }
+        bool recursive = w.CommonTableExpressions.Any(c => c.QueryExpression is BinaryQueryExpression);
+        return "WITH " + (recursive ? "RECURSIVE " : "") + string.Join(", ", parts) + " ";
+    }
+
     public Src Table(SchemaObjectName so, string alias)
     {
         string name = so.BaseIdentifier.Value;
+        if (so.SchemaIdentifier == null && ctes.TryGetValue(name, out var cteCols))
+            return new Src { Alias = alias ?? name, Table = name, Sql = Q(name), Cols = cteCols };
         string schema = so.SchemaIdentifier?.Value, db = so.DatabaseIdentifier?.Value;
         var src = new Src { Alias = alias ?? name, Table = name };
         var sys = S.SysView(schema, name);
@@ -114,7 +137,8 @@ public sealed partial class Tr
                     string c = Query(b.SecondQueryExpression, outer, out var cols2);
                     for (int i = 0; i < cols.Count && i < cols2.Count; i++) cols[i].T ??= cols2[i].T;
                     string op = b.BinaryQueryExpressionType switch { BinaryQueryExpressionType.Except => " EXCEPT ", BinaryQueryExpressionType.Intersect => " INTERSECT ", _ => b.All ? " UNION ALL " : " UNION " };
-                    string s = "SELECT * FROM (" + a + ")" + op + "SELECT * FROM (" + c + ")";
+                    static bool Plain(QueryExpression x) => x is QuerySpecification qx && qx.OrderByClause == null && qx.TopRowFilter == null && qx.OffsetClause == null;
+                    string s = (Plain(b.FirstQueryExpression) ? a : "SELECT * FROM (" + a + ")") + op + (Plain(b.SecondQueryExpression) ? c : "SELECT * FROM (" + c + ")");
                     return Wrap(s, b.OrderByClause, cols, null);
                 }
             default: throw new SqlErr(102, "Unsupported query " + q.GetType().Name, 15);
