@@ -103,15 +103,14 @@ Public Class SqlServerFixture
         Loop
     End Sub
 
-    ''' <summary>stubs/SqlServer/bin/**/SqlServer.dll, found upwards from the test assembly.</summary>
+    ''' <summary>The newest stubs/SqlServer/bin/**/SqlServer.dll, found upwards from the test assembly.</summary>
     Private Shared Function FindServer() As String
         Dim dir As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
         Do While dir IsNot Nothing
             Dim bin As String = Path.Combine(dir.FullName, "stubs", "SqlServer", "bin")
             If Directory.Exists(bin) Then
-                For Each dll As String In Directory.GetFiles(bin, "SqlServer.dll", SearchOption.AllDirectories)
-                    Return dll
-                Next
+                Dim dlls As String() = Directory.GetFiles(bin, "SqlServer.dll", SearchOption.AllDirectories)
+                If dlls.Length > 0 Then Return dlls.OrderByDescending(Function(f) File.GetLastWriteTimeUtc(f)).First()
             End If
             dir = dir.Parent
         Loop
