@@ -437,8 +437,20 @@ public sealed class TdsConnection
     // ---------------- RPC ----------------
     void Rpc(byte[] d)
     {
-        int p = SkipAllHeaders(d);
         var o = session.TakeOut();
+        try { RpcCalls(d); }
+        catch (Exception ex) when (ex is InvalidDataException or ArgumentException or IndexOutOfRangeException)
+        {
+            Console.Error.WriteLine("[tds] bad RPC request: " + ex.Message);
+            o.Message(true, 8016, "The incoming tabular data stream (TDS) remote procedure call (RPC) protocol stream is incorrect. " + ex.Message, 16);
+            o.Done(0xFE, 0x02, 0, 0);
+        }
+        o.Send(ns, 0x04, packetSize);
+    }
+
+    void RpcCalls(byte[] d)
+    {
+        int p = SkipAllHeaders(d);
         while (p < d.Length)
         {
             string name; int procId = 0;
@@ -459,7 +471,6 @@ public sealed class TdsConnection
             session.ExecRpc(name, pars);
             if (p < d.Length) p++; // batch separator
         }
-        o.Send(ns, 0x04, packetSize);
     }
 
     static TypeInfo ReadTypeInfo(byte[] d, ref int p, out byte tok, out bool plp)
