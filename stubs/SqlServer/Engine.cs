@@ -615,6 +615,7 @@ public sealed partial class Session
 
     public int Run(string sql, Dictionary<string, object> ps, Frame f = null)
     {
+        EnsureTran();
         using var cmd = Cmd(sql, ps);
         var saved = CurFrame; if (f != null) CurFrame = f;
         try { return cmd.ExecuteNonQuery(); }
@@ -1044,22 +1045,29 @@ public sealed partial class Session
     }
 
     // ---------------- transactions ----------------
+    // A transaction takes SQLite's write lock at its first change (reads before it take no lock).
+    bool tranPending;
+
     public void BeginTran()
     {
         TranCount++;
-        if (TranCount == 1)
-        {
-            tranConn = DbConn;
-            using var c = tranConn.CreateCommand(); c.CommandText = "BEGIN IMMEDIATE"; c.CommandTimeout = 120;
-            try { c.ExecuteNonQuery(); } catch (SqliteException ex) { TranCount = 0; tranConn = null; throw Map(ex, "BEGIN"); }
-            TranId = Server.NextTranId();
-        }
+        if (TranCount == 1) { tranPending = true; tranConn = null; TranId = Server.NextTranId(); }
+    }
+
+    void EnsureTran()
+    {
+        if (!tranPending || TranCount == 0) return;
+        var conn = DbConn;
+        using var c = conn.CreateCommand(); c.CommandText = "BEGIN IMMEDIATE"; c.CommandTimeout = 120;
+        try { c.ExecuteNonQuery(); } catch (SqliteException ex) { throw Map(ex, "BEGIN"); }
+        tranConn = conn; tranPending = false;
     }
 
     public void CommitTran(bool all)
     {
         if (TranCount == 0) { if (!all) throw new SqlErr(3902, "The COMMIT TRANSACTION request has no corresponding BEGIN TRANSACTION.", 16); return; }
         TranCount = all ? 0 : TranCount - 1;
+        if (TranCount == 0) tranPending = false;
         if (TranCount == 0 && tranConn != null)
         {
             try { using var c = tranConn.CreateCommand(); c.CommandText = "COMMIT"; c.ExecuteNonQuery(); }
@@ -1071,7 +1079,7 @@ public sealed partial class Session
     public void RollbackTran()
     {
         if (TranCount == 0) throw new SqlErr(3903, "The ROLLBACK TRANSACTION request has no corresponding BEGIN TRANSACTION.", 16);
-        TranCount = 0;
+        TranCount = 0; tranPending = false;
         if (tranConn != null)
         {
             try { using var c = tranConn.CreateCommand(); c.CommandText = "ROLLBACK"; c.ExecuteNonQuery(); } catch (SqliteException) { }
