@@ -94,7 +94,13 @@ public static class Funcs
         F2(c, "tsql_patindex", (p, a) =>
         {
             if (p == null || a == null) return null;
-            var rx = LikeRegex(S(p), null, false); var m = rx.Match(S(a));
+            // '%core%' finds core anywhere; without a leading/trailing % the core is tied to that end
+            string pat = S(p); bool lead = pat.StartsWith("%"), trail = pat.EndsWith("%") && pat.Length > 1;
+            string core = pat.Substring(lead ? 1 : 0, pat.Length - (lead ? 1 : 0) - (trail ? 1 : 0));
+            var rx = LikeRegex(core, null, false);
+            var body = rx.ToString();
+            var full = new Regex((lead ? "" : "^") + body + (trail ? "" : @"\s*$"), rx.Options);
+            var m = full.Match(S(a));
             return m.Success ? m.Index + 1L : 0L;
         });
         F3(c, "tsql_replace", (a, f, r) => a == null || f == null || r == null ? null : (S(f).Length == 0 ? S(a) : Regex.Replace(S(a), Regex.Escape(S(f)), S(r).Replace("$", "$$"), RegexOptions.IgnoreCase)));

@@ -362,6 +362,7 @@ public sealed partial class Tr
         switch (n)
         {
             case "GETDATE": case "GETUTCDATE": case "SYSDATETIME": case "DATEADD": case "EOMONTH": case "SYSUTCDATETIME": return TypeInfo.DateTime;
+            case "DATEFROMPARTS": return TypeInfo.Date;
             case "DATEDIFF": case "DATEPART": case "YEAR": case "MONTH": case "DAY": case "LEN": case "CHARINDEX": case "PATINDEX": case "COUNT": case "ISNUMERIC": case "ISDATE":
             case "DB_ID": case "OBJECT_ID": case "OBJECTPROPERTY": case "DATALENGTH": case "ASCII": case "UNICODE": case "SIGN": case "@@ROWCOUNT": case "ERROR_NUMBER": case "ERROR_SEVERITY": case "ERROR_STATE": case "ERROR_LINE": case "FULLTEXTSERVICEPROPERTY": case "IS_SRVROLEMEMBER": case "IS_MEMBER": case "HAS_DBACCESS":
                 return TypeInfo.Int;
@@ -376,7 +377,7 @@ public sealed partial class Tr
                     var t0 = fc.Parameters.Count > 0 ? T(fc.Parameters[0], sc) : null;
                     return t0 != null && t0.IsBinary ? TypeInfo.VarBinaryMax : TypeInfo.NVarChar;
                 }
-            case "RAND": case "POWER": case "SQRT": case "LOG": case "EXP": case "PI": return TypeInfo.Float;
+            case "RAND": case "POWER": case "SQRT": case "LOG": case "EXP": case "PI": case "SQUARE": return TypeInfo.Float;
             case "SERVERPROPERTY": case "DATABASEPROPERTYEX": return null;
             default: return n.StartsWith("ERROR_") || n.EndsWith("NAME") ? TypeInfo.NVarChar : (S.IsUserFunction(n) ? S.FunctionReturnType(n) : TypeInfo.NVarChar);
         }
