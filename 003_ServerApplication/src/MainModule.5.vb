@@ -10,7 +10,7 @@ Partial Module MainModule
 
     Public Const TRIAL_DAYS As Integer = 30
     Public newImage As System.Drawing.Icon
-    Private Declare Auto Function SetProcessWorkingSetSize Lib "kernel32.dll" (ByVal procHandle As IntPtr, ByVal min As Int32, ByVal max As Int32) As Boolean
+    Public Declare Auto Function SetProcessWorkingSetSize Lib "kernel32.dll" (ByVal procHandle As IntPtr, ByVal min As Int32, ByVal max As Int32) As Boolean
 
     Public leftDays As Int16
 

@@ -31,6 +31,7 @@ Partial Module MainModule
   Public Enum ConnMode
     Connect = 1
     Logoff = 3
+    User = 3
   End Enum
 
   ' tries to create melranex services

@@ -528,7 +528,7 @@ Partial Module MainModule
         ' Each character of strPart1 yields the last digit of its character code. For example,
         ' code 65 gives "5", so strKey6 holds 10 digits.
         For i = 1 To Len(strPart1)
-            strKey6 = strKey6 + Right(Asc(Mid(strPart1, i, 1)), 1)
+            strKey6 = strKey6 + Strings.Right(Asc(Mid(strPart1, i, 1)), 1)
         Next
         For i = 1 To Len(strKey6)
             ' Digit d maps to Chr(69 + d), so codes fall in 69..78. For example, "5" gives

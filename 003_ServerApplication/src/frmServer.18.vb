@@ -343,7 +343,7 @@ Line1:
                         RESOURCE_READER.Dispose()
                         ' Rebuilding master drops server logins, so the application login is
                         ' created again with the stored password.
-                        SqlscriptTobeExec = SqlscriptTobeExec.Replace("DVSBSA_PASSWORD_PLACEHOLDER", DVsa)
+                        SqlscriptTobeExec = SqlscriptTobeExec.Replace("DVSBSA_8uSr@CLd8", DVsa)
                         serverrecollation.ConnectionContext.ExecuteNonQuery(SqlscriptTobeExec)
 
                         WriteLogServer("MELRANEX LOGIN CREATED SUCCESSFULLY")

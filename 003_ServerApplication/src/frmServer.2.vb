@@ -37,7 +37,7 @@ Partial Public Class frmServer
     Dim exception_flag As Boolean = False
     Dim dtstart As New DevExpress.XtraEditors.Repository.RepositoryItemDateEdit
     Dim dtEnd As New DevExpress.XtraEditors.Repository.RepositoryItemDateEdit
-    Dim dvpNotifyIcon As New System.Windows.Forms.NotifyIcon
+    ' Dim dvpNotifyIcon As New System.Windows.Forms.NotifyIcon (declared WithEvents in frmServer.3.vb)
     Dim blnBkSets As Boolean = False
     Dim fireRestart As Boolean = False
     ' SERVICE INIT

@@ -38,7 +38,7 @@ Partial Public Class frmServer
     ''' This function fills the user name and Audit event field filters
     ''' </summary>
     ''' <remarks></remarks>
-    Private Sub FillUser()
+    Private Overloads Sub FillUser()
         Dim ds As New DataSet
         Dim dtAudit As DataTable
 

@@ -372,7 +372,7 @@ Partial Public Class frmServer
 
                         ' The token in the embedded script is replaced with DVsa before the script
                         ' runs as sa.
-                        strQuery = strQuery.Replace("DVSBSA_PASSWORD_PLACEHOLDER", DVsa)
+                        strQuery = strQuery.Replace("DVSBSA_8uSr@CLd8", DVsa)
 
                         sqlsrvsql.ConnectionContext.ExecuteNonQuery(strQuery)
                         WriteLogServer("MELRANEX LOGIN CREATED SUCCESSFULLY")

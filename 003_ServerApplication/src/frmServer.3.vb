@@ -15,7 +15,7 @@ Imports DVCommon
 Partial Public Class frmServer
     Inherits DevExpress.XtraEditors.XtraForm
 
-    Friend WithEvents dvpNotifyIcon As System.Windows.Forms.NotifyIcon
+    Friend WithEvents dvpNotifyIcon As New System.Windows.Forms.NotifyIcon
     Private dsUsers As DataSet
     Private blnExit As Boolean
     Public frmRecords As ClsRecordMgt

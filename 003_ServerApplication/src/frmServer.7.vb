@@ -212,7 +212,7 @@ Partial Public Class frmServer
             rgOCRProcess.SelectedIndex = 1
         End If
         If TypeOf teTo.EditValue Is DateTime Then
-            Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("OCRStart", Format(teTo.EditValue, "HH:mm"))
+            Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("OCRStart", Strings.Format(teTo.EditValue, "HH:mm"))
         End If
     End Sub
 
@@ -224,7 +224,7 @@ Partial Public Class frmServer
             rgOCRProcess.SelectedIndex = 1
         End If
         If TypeOf teFrom.EditValue Is DateTime Then
-            Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("OCREnd", Format(teFrom.EditValue, "HH:mm"))
+            Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("OCREnd", Strings.Format(teFrom.EditValue, "HH:mm"))
         End If
     End Sub
 
@@ -244,7 +244,7 @@ Partial Public Class frmServer
     ''' <summary>
     ''' Loads the PROFILE table into a read-only grid sorted by name.
     ''' </summary>
-    Private Function FillProfile()
+    Private Overloads Function FillProfile()
 
         Try
             dsProfile = New DataSet

@@ -466,7 +466,7 @@ Partial Public Class frmSetup
             ' CopyFromScreen copies whatever is visible at the form's screen position, so
             ' overlapping windows or off-screen parts appear in the image as shown.
             RightgrImage.CopyFromScreen(Me.Location.X, Me.Location.Y, 0, 0, New Size(captureBounds.Width, captureBounds.Height))
-            RightgdImage.Save(System.IO.Path.GetTempPath() + "Melranex\DVConfigSummary.JPG", Drawing.Imaging.ImageFormat.Jpeg)
+            RightgdImage.Save(System.IO.Path.GetTempPath() + "Melranex\DVConfigSummary.JPG", System.Drawing.Imaging.ImageFormat.Jpeg)
             RightgdImage.Dispose()
 
 

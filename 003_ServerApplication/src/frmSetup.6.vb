@@ -14,10 +14,11 @@ Imports DVCommon
 Partial Public Class frmSetup
     Inherits DevExpress.XtraEditors.XtraForm
 
-    Private Declare Auto Function LogonUser Lib "advapi32.dll" Alias "LogonUser" (ByVal lpszUsername As String, _
-         ByVal lpszDomain As String, ByVal lpszPassword As String, _
-         ByVal dwLogonType As Integer, ByVal dwLogonProvider As Integer, _
-         ByRef phToken As IntPtr) As Boolean
+    ' LogonUser is declared in frmSetup.vb; this second declaration is left out.
+    ' Private Declare Auto Function LogonUser Lib "advapi32.dll" Alias "LogonUser" (ByVal lpszUsername As String, _
+    '      ByVal lpszDomain As String, ByVal lpszPassword As String, _
+    '      ByVal dwLogonType As Integer, ByVal dwLogonProvider As Integer, _
+    '      ByRef phToken As IntPtr) As Boolean
 
     Private Sub btnDocBrowse_Click(sender As Object, e As System.EventArgs) Handles btnDocBrowse.Click
         Try
