@@ -386,9 +386,11 @@ public sealed partial class Session
                 }
             case AlterDatabaseCollateStatement ac: { var d = DbOf(ac.DatabaseName, ac.UseCurrent); d.Collation = ac.Collation.Value; Server.Save(); return true; }
             case AlterDatabaseStatement: return true;
-            case BackupDatabaseStatement bk: Backup(bk, f); return true;
+            case BackupDatabaseStatement bk: Abnormally("BACKUP DATABASE", f, () => Backup(bk, f)); return true;
             case BackupTransactionLogStatement: Out.Message(false, 3014, "BACKUP LOG successfully processed 0 pages in 0.001 seconds (0.000 MB/sec).", 0); return true;
-            case RestoreStatement rs: Restore(rs, f); return true;
+            case RestoreStatement rs:
+                Abnormally(rs.Kind switch { RestoreStatementKind.VerifyOnly => "VERIFY DATABASE", RestoreStatementKind.FileListOnly => "RESTORE FILELIST", RestoreStatementKind.HeaderOnly => "RESTORE HEADERONLY", _ => "RESTORE DATABASE" }, f, () => Restore(rs, f));
+                return true;
             case KillStatement k: Kill((int)(Conv.ToLong(Eval(k.Parameter, f)) ?? 0)); return true;
             case CreateLoginStatement cl:
                 {
@@ -768,6 +770,17 @@ public sealed partial class Session
         return res;
     }
 
+    /// <summary>A failed BACKUP/RESTORE sends its own error, then 3013 "... is terminating abnormally." (as SQL Server does).</summary>
+    void Abnormally(string what, Frame f, Action work)
+    {
+        try { work(); }
+        catch (SqlErr e) when (e.Number != 3013 && !e.AbortBatch)
+        {
+            if (f.TryDepth == 0) { LastError = e.Number; Out.Message(true, e.Number, e.Message, e.Class, e.State, f.ProcName ?? ""); }
+            throw new SqlErr(3013, what + " is terminating abnormally.", 16);
+        }
+    }
+
     void Backup(BackupDatabaseStatement bk, Frame f)
     {
         string dbName = IdOrValue(bk.DatabaseName, f);
@@ -822,7 +835,7 @@ public sealed partial class Session
             case RestoreStatementKind.VerifyOnly:
                 {
                     var sets = ReadSets(path);
-                    if (fileNo > sets.Count) throw new SqlErr(3013, "VERIFY DATABASE is terminating abnormally.", 16);
+                    if (fileNo < 1 || fileNo > sets.Count) throw new SqlErr(4038, $"Cannot find file ID {fileNo} on device '{path}'.", 16);
                     using (var fs = File.OpenRead(path)) if (fs.Length < sets[fileNo - 1].offset + sets[fileNo - 1].set.Size) throw new SqlErr(3203, $"Read on \"{path}\" failed: 38(Reached the end of the file.)", 16);
                     Out.Message(false, 3262, $"The backup set on file {fileNo} is valid.", 0);
                     return;
@@ -830,7 +843,8 @@ public sealed partial class Session
             case RestoreStatementKind.FileListOnly:
                 {
                     var sets = ReadSets(path);
-                    var set = sets[Math.Min(fileNo, sets.Count) - 1].set;
+                    if (fileNo < 1 || fileNo > sets.Count) throw new SqlErr(4038, $"Cannot find file ID {fileNo} on device '{path}'.", 16);
+                    var set = sets[fileNo - 1].set;
                     var r = new ResultSet();
                     foreach (var (n, t) in new[] { ("LogicalName", TypeInfo.NVarChar), ("PhysicalName", TypeInfo.NVarChar), ("Type", new TypeInfo(SqlT.Char, 1)), ("FileGroupName", TypeInfo.NVarChar), ("Size", new TypeInfo(SqlT.Decimal, 0, 20, 0)), ("MaxSize", new TypeInfo(SqlT.Decimal, 0, 20, 0)), ("FileId", TypeInfo.BigInt), ("BackupSizeInBytes", TypeInfo.BigInt), ("IsReadOnly", TypeInfo.Bit), ("IsPresent", TypeInfo.Bit) })
                     { r.Names.Add(n); r.Types.Add(t); }
@@ -877,7 +891,7 @@ public sealed partial class Session
             return;
         }
         var sets = ReadSets(path);
-        if (fileNo > sets.Count) throw new SqlErr(3013, "RESTORE DATABASE is terminating abnormally.", 16);
+        if (fileNo < 1 || fileNo > sets.Count) throw new SqlErr(4038, $"Cannot find file ID {fileNo} on device '{path}'.", 16);
         var (set, offset) = sets[fileNo - 1];
         if (existing != null && existing.System) throw new SqlErr(3108, "To restore the master database, the server must be running in single-user mode.", 16);
         if (set.Type == 5)
