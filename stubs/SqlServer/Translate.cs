@@ -366,7 +366,7 @@ public sealed partial class Tr
             case "DATEDIFF": case "DATEPART": case "YEAR": case "MONTH": case "DAY": case "LEN": case "CHARINDEX": case "PATINDEX": case "COUNT": case "ISNUMERIC": case "ISDATE":
             case "DB_ID": case "OBJECT_ID": case "OBJECTPROPERTY": case "DATALENGTH": case "ASCII": case "UNICODE": case "SIGN": case "@@ROWCOUNT": case "ERROR_NUMBER": case "ERROR_SEVERITY": case "ERROR_STATE": case "ERROR_LINE": case "FULLTEXTSERVICEPROPERTY": case "IS_SRVROLEMEMBER": case "IS_MEMBER": case "HAS_DBACCESS":
                 return TypeInfo.Int;
-            case "COUNT_BIG": return TypeInfo.BigInt;
+            case "COUNT_BIG": case "ROW_NUMBER": case "RANK": case "DENSE_RANK": case "NTILE": return TypeInfo.BigInt;
             case "NEWID": return TypeInfo.Guid;
             case "SCOPE_IDENTITY": case "IDENT_CURRENT": return new TypeInfo(SqlT.Decimal, 0, 38, 0);
             case "SUM": case "MAX": case "MIN": case "AVG": case "ABS": case "ROUND": case "CEILING": case "FLOOR":
@@ -539,6 +539,7 @@ public sealed partial class Tr
             return Udf(n, ps, sc);
         string A(int i) => E(ps[i], sc);
         string All() => string.Join(", ", ps.Select(p => E(p, sc)));
+        if (fc.OverClause != null) return Window(fc, sc);
         if (DatePartFuncs.Contains(N))
         {
             string part = ps[0] switch { ColumnReferenceExpression c => c.MultiPartIdentifier.Identifiers[^1].Value, StringLiteral sl => sl.Value, IdentifierLiteral il => il.Value, Literal l => l.Value, _ => "day" };
@@ -585,6 +586,26 @@ public sealed partial class Tr
         if (S.IsUserFunction(n) && !Funcs.Known.Contains(N)) return Udf(n, ps, sc);
         if (!Funcs.Known.Contains(N)) throw new SqlErr(195, $"'{n}' is not a recognized built-in function name.", 15);
         return "tsql_" + N.ToLowerInvariant() + "(" + All() + ")";
+    }
+
+    static readonly HashSet<string> WindowFuncs = new(StringComparer.OrdinalIgnoreCase) { "ROW_NUMBER", "RANK", "DENSE_RANK", "NTILE", "COUNT", "COUNT_BIG", "SUM", "AVG", "MIN", "MAX" };
+
+    /// <summary>ROW_NUMBER()/RANK()/aggregates OVER (PARTITION BY ... ORDER BY ...): SQLite's own window functions.</summary>
+    string Window(FunctionCall fc, Scope sc)
+    {
+        string n = fc.FunctionName.Value.ToUpperInvariant();
+        if (!WindowFuncs.Contains(n)) throw new SqlErr(195, $"'{fc.FunctionName.Value}' is not a recognized built-in function name.", 15);
+        var ov = fc.OverClause;
+        if (n is "ROW_NUMBER" or "RANK" or "DENSE_RANK" or "NTILE" && ov.OrderByClause == null)
+            throw new SqlErr(4112, $"The function '{fc.FunctionName.Value}' must have an OVER clause with ORDER BY.", 15);
+        string call;
+        if (n is "COUNT" or "COUNT_BIG")
+            call = fc.Parameters.Count == 1 && fc.Parameters[0] is ColumnReferenceExpression c0 && c0.ColumnType == ColumnType.Wildcard ? "count(*)" : "count(" + E(fc.Parameters[0], sc) + ")";
+        else call = n.ToLowerInvariant() + "(" + string.Join(", ", fc.Parameters.Select(p => E(p, sc))) + ")";
+        var parts = new List<string>();
+        if (ov.Partitions.Count > 0) parts.Add("PARTITION BY " + string.Join(", ", ov.Partitions.Select(p => E(p, sc))));
+        if (ov.OrderByClause != null) parts.Add("ORDER BY " + string.Join(", ", ov.OrderByClause.OrderByElements.Select(o => E(o.Expression, sc) + (o.SortOrder == SortOrder.Descending ? " DESC" : ""))));
+        return call + " OVER (" + string.Join(" ", parts) + ")";
     }
 
     string Udf(string name, IList<ScalarExpression> ps, Scope sc)
