@@ -277,7 +277,7 @@ namespace DevExpress.XtraEditors.Controls
 
     public class ComboBoxItemCollection : EditorItemCollection<object>
     {
-        public void AddRange(System.Collections.ICollection items) { var l = new List<object>(); foreach (var i in items) l.Add(i); AddRange(l); }
+        public void AddRange(System.Collections.ICollection items) { var l = new List<object>(); foreach (var i in items) l.Add(i); base.AddRange(l); }
     }
 
     public class ImageComboBoxItemCollection : EditorItemCollection<ImageComboBoxItem>
@@ -289,7 +289,7 @@ namespace DevExpress.XtraEditors.Controls
 
     public class CheckedListBoxItemCollection : EditorItemCollection<CheckedListBoxItem>
     {
-        public void Add(object value) => Add(value as CheckedListBoxItem ?? new CheckedListBoxItem(value));
+        public void Add(object value) => base.Add(value as CheckedListBoxItem ?? new CheckedListBoxItem(value));
         public void Add(object value, bool isChecked) => Add(new CheckedListBoxItem(value, isChecked));
         public void Add(object value, string description) => Add(new CheckedListBoxItem(value, description));
         public void Add(object value, string description, CheckState state, bool enabled) => Add(new CheckedListBoxItem(value, description, state, enabled));
@@ -298,14 +298,14 @@ namespace DevExpress.XtraEditors.Controls
 
     public class ImageListBoxItemCollection : EditorItemCollection<ImageListBoxItem>
     {
-        public void Add(object value) => Add(value as ImageListBoxItem ?? new ImageListBoxItem(value));
+        public void Add(object value) => base.Add(value as ImageListBoxItem ?? new ImageListBoxItem(value));
         public void Add(object value, int imageIndex) => Add(new ImageListBoxItem(value, imageIndex));
         public void Add(object value, string description, int imageIndex) => Add(new ImageListBoxItem(value, description, imageIndex));
     }
 
     public class ListBoxItemCollection : EditorItemCollection<object>
     {
-        public void AddRange(System.Collections.ICollection items) { var l = new List<object>(); foreach (var i in items) l.Add(i); AddRange(l); }
+        public void AddRange(System.Collections.ICollection items) { var l = new List<object>(); foreach (var i in items) l.Add(i); base.AddRange(l); }
     }
 }
 
@@ -378,7 +378,7 @@ namespace DevExpress.XtraEditors.Repository
         public ExportMode ExportMode { get; set; }
         public bool AllowFocused { get; set; } = true;
         public bool AllowHtmlDraw { get; set; }
-        public DefaultBoolean AllowMouseWheel { get; set; }
+        public DefaultBoolean AllowMouseWheel { get; set; } = DefaultBoolean.Default;
         public bool IsLockEvents => locked > 0;
 
         public event EventHandler EditValueChanged;
@@ -452,7 +452,7 @@ namespace DevExpress.XtraEditors.Repository
         public bool NullValuePromptShowForEmptyValue { get; set; }
         public bool HideSelection { get; set; } = true;
         public bool AllowNullInput { get; set; }
-        public DefaultBoolean AllowNullInputDefault { get; set; }
+        public DefaultBoolean AllowNullInputDefault { get; set; } = DefaultBoolean.Default;
         public HorzAlignment TextAlignment { get; set; }
         public override void Assign(RepositoryItem item)
         {

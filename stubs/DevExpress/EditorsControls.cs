@@ -32,7 +32,7 @@ namespace DevExpress.XtraEditors
         public FormBorderEffect FormBorderEffect { get; set; }
         public bool AllowFormSkin { get; set; } = true;
         public bool AllowMdiBar { get; set; }
-        public DefaultBoolean AllowHtmlText { get; set; }
+        public DefaultBoolean AllowHtmlText { get; set; } = DefaultBoolean.Default;
         public FormIconOptions IconOptions { get; } = new FormIconOptions();
     }
     public class FormIconOptions { public Image Image { get; set; } public Icon Icon { get; set; } }
@@ -102,19 +102,23 @@ namespace DevExpress.XtraEditors
             set { border = value; base.BorderStyle = value == BorderStyles.NoBorder || value == BorderStyles.Default ? System.Windows.Forms.BorderStyle.None : System.Windows.Forms.BorderStyle.FixedSingle; }
         }
         BorderStyles border;
-        public bool AllowHtmlString { get => html; set { html = value; base.Text = Shown(rawText); } }
-        public DefaultBoolean AllowHtmlStringInCaption { get; set; }
+        public bool AllowHtmlString { get => html; set { html = value; base.Text = rawText; Invalidate(); } }
+        public DefaultBoolean AllowHtmlStringInCaption { get; set; } = DefaultBoolean.Default;
 
+        bool drawing;
+        /// <summary>The text as set (with markup); painting and sizing see it without markup.</summary>
         public override string Text
         {
-            get => rawText;
-            set { rawText = value ?? ""; base.Text = Shown(rawText); if (autoSizeMode == LabelAutoSizeMode.Vertical) FitHeight(); }
+            get => drawing ? Shown(rawText) : rawText;
+            set { rawText = value ?? ""; base.Text = rawText; if (autoSizeMode == LabelAutoSizeMode.Vertical) FitHeight(); }
         }
+        protected override void OnPaint(PaintEventArgs e) { drawing = true; try { base.OnPaint(e); } finally { drawing = false; } }
+        public override Size GetPreferredSize(Size proposedSize) { drawing = true; try { return base.GetPreferredSize(proposedSize); } finally { drawing = false; } }
         string Shown(string s) => html ? HtmlText.Strip(s) : s;
         void FitHeight()
         {
             if (Width <= 0) return;
-            var sz = TextRenderer.MeasureText(base.Text, Font, new Size(Width, int.MaxValue), TextFormatFlags.WordBreak);
+            var sz = TextRenderer.MeasureText(Shown(rawText), Font, new Size(Width, int.MaxValue), TextFormatFlags.WordBreak);
             Height = sz.Height + Padding.Vertical;
         }
         protected override void OnResize(EventArgs e) { base.OnResize(e); if (autoSizeMode == LabelAutoSizeMode.Vertical && !AutoSize) { var h = Height; FitHeight(); } }
@@ -187,7 +191,7 @@ namespace DevExpress.XtraEditors
         public SuperToolTip SuperTip { get; set; }
         public bool AllowFocus { get => GetStyle(ControlStyles.Selectable); set { SetStyle(ControlStyles.Selectable, value); TabStop = value; } }
         public bool AutoWidthInLayoutControl { get; set; }
-        public DefaultBoolean AllowHtmlDraw { get; set; }
+        public DefaultBoolean AllowHtmlDraw { get; set; } = DefaultBoolean.Default;
         public bool AllowGlyphSkinning { get; set; }
         public BorderStyles ButtonStyle
         {
@@ -241,7 +245,7 @@ namespace DevExpress.XtraEditors
         }
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel(null);
-        public DefaultBoolean AllowHtmlText { get; set; }
+        public DefaultBoolean AllowHtmlText { get; set; } = DefaultBoolean.Default;
         public bool AllowTouchScroll { get; set; }
         public ToolTipController ToolTipController { get; set; }
         string toolTip;

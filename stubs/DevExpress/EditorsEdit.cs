@@ -220,8 +220,8 @@ namespace DevExpress.XtraEditors.Repository
         public RepositoryItemTimeEdit VistaTimeProperties => CalendarTimeProperties;
         public DateTime MinValue { get => min; set { min = value; OnPropertiesChanged(); } }
         public DateTime MaxValue { get => max; set { max = value; OnPropertiesChanged(); } }
-        public DefaultBoolean VistaDisplayMode { get; set; }
-        public DefaultBoolean VistaEditTime { get; set; }
+        public DefaultBoolean VistaDisplayMode { get; set; } = DefaultBoolean.Default;
+        public DefaultBoolean VistaEditTime { get; set; } = DefaultBoolean.Default;
         public bool ShowToday { get; set; } = true;
         public bool ShowClear { get; set; } = true;
         public DateTime NullDate { get; set; } = DateTime.MinValue;
@@ -474,11 +474,11 @@ namespace DevExpress.XtraEditors
             {
                 if (!b.Visible) continue;
                 var eb = b;
-                var btn = new Button
+                var btn = new EditorButtonControl(b)
                 {
-                    Text = b.GetCaption(), Image = b.Image, Enabled = b.Enabled && !p.ReadOnly, Margin = Padding.Empty,
+                    Image = b.Image, Enabled = b.Enabled && !p.ReadOnly, Margin = Padding.Empty,
                     Width = b.Width > 0 ? b.Width : (b.Caption.Length > 3 ? TextRenderer.MeasureText(b.Caption, Font).Width + 10 : 20),
-                    Height = Math.Max(Height, 18), TabStop = false, FlatStyle = FlatStyle.System, Tag = b
+                    Height = Math.Max(Height, 18), TabStop = false, Tag = b
                 };
                 if (p.TextEditStyle == TextEditStyles.HideTextEditor) btn.Dock = DockStyle.Fill;
                 btn.Click += (s, e) => OnEditorButtonClick(eb);
@@ -486,6 +486,23 @@ namespace DevExpress.XtraEditors
             }
         }
         protected virtual void OnEditorButtonClick(EditorButton b) => PerformClick(b);
+
+        /// <summary>One side button: an arrow for the drop-down and spin kinds, else its caption.</summary>
+        class EditorButtonControl : Button
+        {
+            readonly EditorButton button;
+            public EditorButtonControl(EditorButton b) { button = b; Text = Arrow == 0 ? b.GetCaption() : ""; Padding = Padding.Empty; }
+            int Arrow => button.Kind == ButtonPredefines.Combo || button.Kind == ButtonPredefines.DropDown || button.Kind == ButtonPredefines.Down || button.Kind == ButtonPredefines.SpinDown ? 1 :
+                button.Kind == ButtonPredefines.SpinUp || button.Kind == ButtonPredefines.Up ? -1 : 0;
+            protected override void OnPaint(PaintEventArgs e)
+            {
+                base.OnPaint(e);
+                if (Arrow == 0 || Image != null) return;
+                int cx = Width / 2, cy = Height / 2;
+                var pts = Arrow > 0 ? new[] { new Point(cx - 4, cy - 2), new Point(cx + 4, cy - 2), new Point(cx, cy + 2) } : new[] { new Point(cx - 4, cy + 2), new Point(cx + 4, cy + 2), new Point(cx, cy - 2) };
+                e.Graphics.FillPolygon(Enabled ? SystemBrushes.ControlText : SystemBrushes.GrayText, pts);
+            }
+        }
     }
 
     /// <summary>The window a popup editor drops down: three frame parts, then the content panel
@@ -578,19 +595,18 @@ namespace DevExpress.XtraEditors
         protected override void Dispose(bool disposing) { if (disposing) popup?.Dispose(); base.Dispose(disposing); }
     }
 
-    /// <summary>A combo box: Properties.Items, SelectedIndex/SelectedItem/EditValue.</summary>
-    public class ComboBoxEdit : BaseEdit
+    /// <summary>Base of the list editors on a WinForms ComboBox: items, SelectedIndex/EditValue.</summary>
+    public abstract class ComboEditBase : BaseEdit
     {
         protected readonly ComboBox Combo = new ComboBox { IntegralHeight = false };
-        public ComboBoxEdit()
+        protected ComboEditBase()
         {
             Combo.SelectedIndexChanged += (s, e) => { if (!Updating) { Updating = true; try { SetEditValue(Combo.SelectedItem, false); } finally { Updating = false; } RaiseSelectedIndexChanged(); } };
             Combo.TextChanged += (s, e) => { if (!Updating && Combo.DropDownStyle == ComboBoxStyle.DropDown && Combo.SelectedIndex < 0) { Updating = true; try { SetEditValue(Combo.Text, false); } finally { Updating = false; } } };
             Inner = Combo;
             OnPropertiesChanged();
         }
-        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemComboBox();
-        public new RepositoryItemComboBox Properties => (RepositoryItemComboBox)PropertiesCore;
+        RepositoryItemPopupBase PopupProperties => (RepositoryItemPopupBase)PropertiesCore;
         public event EventHandler SelectedIndexChanged;
         public event EventHandler SelectedValueChanged;
         int lastIndex = -1;
@@ -598,12 +614,13 @@ namespace DevExpress.XtraEditors
         {
             if (Combo.SelectedIndex == lastIndex) return;
             lastIndex = Combo.SelectedIndex;
-            if (Properties.IsLockEvents) return;
+            if (PropertiesCore.IsLockEvents) return;
             SelectedIndexChanged?.Invoke(this, EventArgs.Empty);
             SelectedValueChanged?.Invoke(this, EventArgs.Empty);
-            Properties.RaiseSelectedIndexChanged(this);
+            (PropertiesCore as RepositoryItemComboBox)?.RaiseSelectedIndexChanged(this);
         }
-        protected virtual IList ItemList => Properties.Items;
+        protected abstract IList ItemList { get; }
+        protected virtual int DropDownRows => 7;
 
         public int SelectedIndex
         {
@@ -645,10 +662,10 @@ namespace DevExpress.XtraEditors
         protected internal override void OnPropertiesChanged()
         {
             base.OnPropertiesChanged();
-            var p = Properties;
+            var p = PopupProperties;
             Combo.DropDownStyle = p.TextEditStyle == TextEditStyles.Standard ? ComboBoxStyle.DropDown : ComboBoxStyle.DropDownList;
             Combo.Enabled = !p.ReadOnly && p.Enabled && Enabled;
-            Combo.MaxDropDownItems = Math.Max(1, p.DropDownRows);
+            Combo.MaxDropDownItems = Math.Max(1, DropDownRows);
             Combo.FlatStyle = p.BorderStyle == BorderStyles.NoBorder || p.BorderStyle == BorderStyles.Flat ? FlatStyle.Flat : FlatStyle.Standard;
             RefreshItems();
         }
@@ -672,6 +689,15 @@ namespace DevExpress.XtraEditors
         public void ClosePopup() => Combo.DroppedDown = false;
         public bool IsPopupOpen => Combo.DroppedDown;
         public override void SelectAll() => Combo.SelectAll();
+    }
+
+    /// <summary>A combo box: Properties.Items, SelectedIndex/SelectedItem/EditValue.</summary>
+    public class ComboBoxEdit : ComboEditBase
+    {
+        protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemComboBox();
+        public new RepositoryItemComboBox Properties => (RepositoryItemComboBox)PropertiesCore;
+        protected override IList ItemList => Properties.Items;
+        protected override int DropDownRows => Properties.DropDownRows;
     }
 
     /// <summary>A combo box of ImageComboBoxItems (value, description, image).</summary>
@@ -704,7 +730,7 @@ namespace DevExpress.XtraEditors
     }
 
     /// <summary>Picks a row of Properties.DataSource: shows DisplayMember, EditValue is ValueMember.</summary>
-    public class LookUpEditBase : ComboBoxEdit
+    public class LookUpEditBase : ComboEditBase
     {
         protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemLookUpEdit();
         public new RepositoryItemLookUpEditBase Properties => (RepositoryItemLookUpEditBase)PropertiesCore;
@@ -738,6 +764,7 @@ namespace DevExpress.XtraEditors
     {
         protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemLookUpEdit();
         public new RepositoryItemLookUpEdit Properties => (RepositoryItemLookUpEdit)PropertiesCore;
+        protected override int DropDownRows => Properties.DropDownRows;
         public event ProcessNewValueEventHandler ProcessNewValue { add => Properties.ProcessNewValue += value; remove => Properties.ProcessNewValue -= value; }
         protected override void OnValidating(CancelEventArgs e)
         {
@@ -843,11 +870,10 @@ namespace DevExpress.XtraEditors
             bool empty = !(EditValue is DateTime d) || d == DateTime.MinValue;
             var f = Properties.DisplayFormat.IsEmpty ? Properties.EditFormat : Properties.DisplayFormat;
             string fmt = f.FormatString;
-            if (empty) { picker.Format = DateTimePickerFormat.Custom; picker.CustomFormat = " "; }
-            else if (string.IsNullOrEmpty(fmt) || fmt == "d") picker.Format = Properties.VistaEditTime == DefaultBoolean.True ? DateTimePickerFormat.Custom : DateTimePickerFormat.Short;
-            else if (fmt == "D") picker.Format = DateTimePickerFormat.Long;
-            else { picker.Format = DateTimePickerFormat.Custom; picker.CustomFormat = fmt.Length == 1 ? CultureInfo.CurrentCulture.DateTimeFormat.GetAllDateTimePatterns(fmt[0])[0] : fmt; }
-            if (!empty && picker.Format == DateTimePickerFormat.Custom && Properties.VistaEditTime == DefaultBoolean.True && string.IsNullOrEmpty(fmt)) picker.CustomFormat = "g";
+            // Empty shows a blank; a one-letter standard format is expanded to its pattern.
+            if (string.IsNullOrEmpty(fmt)) fmt = Properties.VistaEditTime == DefaultBoolean.True ? "g" : "d";
+            picker.Format = DateTimePickerFormat.Custom;
+            picker.CustomFormat = empty ? " " : fmt.Length == 1 ? CultureInfo.CurrentCulture.DateTimeFormat.GetAllDateTimePatterns(fmt[0])[0] : fmt;
         }
         protected internal override void OnPropertiesChanged()
         {
@@ -887,7 +913,8 @@ namespace DevExpress.XtraEditors
         readonly NumericUpDown spin = new NumericUpDown();
         public SpinEdit()
         {
-            spin.ValueChanged += (s, e) => { if (!Updating) { Updating = true; try { SetEditValue(spin.Value, false); } finally { Updating = false; } } };
+            // Mono does not repaint the box's text when the value changes while another control has focus.
+            spin.ValueChanged += (s, e) => { spin.Invalidate(true); if (!Updating) { Updating = true; try { SetEditValue(spin.Value, false); } finally { Updating = false; } } };
             spin.KeyPress += (s, e) =>
             {
                 if (char.IsControl(e.KeyChar) || spin.ReadOnly) return;
@@ -931,20 +958,26 @@ namespace DevExpress.XtraEditors
             base.OnPropertiesChanged();
             var p = Properties;
             bool limited = p.MinValue != 0 || p.MaxValue != 0;
-            spin.Minimum = limited ? p.MinValue : decimal.MinValue;
-            spin.Maximum = limited ? p.MaxValue : decimal.MaxValue;
+            // Both limits 0 means no limits: the widest range the up-down box shows well.
+            spin.Minimum = limited ? p.MinValue : int.MinValue;
+            spin.Maximum = limited ? p.MaxValue : int.MaxValue;
             spin.Increment = p.Increment;
             string m = (p.Mask.EditMask ?? "").ToLowerInvariant();
             spin.DecimalPlaces = p.IsFloatValue ? (m.StartsWith("n") && m.Length > 1 && int.TryParse(m.Substring(1), out var n) ? n : 2) : 0;
             spin.ReadOnly = p.ReadOnly;
             spin.Enabled = p.Enabled && Enabled;
-            spin.TextAlign = p.Appearance.TextOptions.HAlignment == HorzAlignment.Near ? HorizontalAlignment.Left : HorizontalAlignment.Right;
+            spin.TextAlign = p.Appearance.TextOptions.HAlignment == HorzAlignment.Far ? HorizontalAlignment.Right : p.Appearance.TextOptions.HAlignment == HorzAlignment.Center ? HorizontalAlignment.Center : HorizontalAlignment.Left;
         }
     }
 
     public class MemoEdit : TextEdit
     {
-        public MemoEdit() : base(new TextBox { Multiline = true, AcceptsReturn = true, ScrollBars = ScrollBars.Vertical }) { Size = new Size(100, 96); }
+        public MemoEdit() : base(new MemoBox { Multiline = true, AcceptsReturn = true, ScrollBars = ScrollBars.Vertical }) { Size = new Size(100, 96); }
+        /// <summary>Mono sets a text box to one line's height when its handle is made; this lays it out again.</summary>
+        class MemoBox : TextBox
+        {
+            protected override void OnHandleCreated(EventArgs e) { base.OnHandleCreated(e); Parent?.PerformLayout(); }
+        }
         protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemMemoEdit();
         public new RepositoryItemMemoEdit Properties => (RepositoryItemMemoEdit)PropertiesCore;
         public string[] Lines { get => Box.Lines; set => EditValue = string.Join(Environment.NewLine, value); }
@@ -962,13 +995,16 @@ namespace DevExpress.XtraEditors
         readonly CheckBox box = new CheckBox { AutoEllipsis = true };
         public CheckEdit()
         {
-            box.CheckStateChanged += (s, e) =>
+            // Mono's CheckBox raises only CheckedChanged when Checked is set: both lead here.
+            EventHandler changed = (s, e) =>
             {
                 if (Updating) return;
                 Updating = true;
                 try { SetEditValue(Properties.GetValueByState(box.CheckState), false); } finally { Updating = false; }
                 RaiseCheckEvents();
             };
+            box.CheckStateChanged += changed;
+            box.CheckedChanged += changed;
             Inner = box;
             base.EditValue = false;
             Size = new Size(75, 19);

@@ -38,7 +38,7 @@ namespace DevExpress.XtraNavBar
         public string Hint { get; set; }
         public bool Visible { get => visible; set { visible = value; Changed(); } }
         bool visible = true;
-        public DefaultBoolean AllowHtmlString { get; set; }
+        public DefaultBoolean AllowHtmlString { get; set; } = DefaultBoolean.Default;
         public NavElementImageOptions ImageOptions { get; } = new NavElementImageOptions();
         public int SmallImageIndex { get => ImageOptions.SmallImageIndex; set => ImageOptions.SmallImageIndex = value; }
         public int LargeImageIndex { get => ImageOptions.LargeImageIndex; set => ImageOptions.LargeImageIndex = value; }

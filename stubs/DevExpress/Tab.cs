@@ -74,7 +74,7 @@ namespace DevExpress.XtraTab
         public string Tooltip { get; set; }
         public string TooltipTitle { get; set; }
         public int TabPageWidth { get; set; }
-        public DefaultBoolean ShowCloseButton { get; set; }
+        public DefaultBoolean ShowCloseButton { get; set; } = DefaultBoolean.Default;
         public override string Text { get => base.Text; set { base.Text = value; TabControl?.Invalidate(); } }
         internal Rectangle HeaderBounds;
     }
@@ -113,15 +113,15 @@ namespace DevExpress.XtraTab
         public Control OwnerControl => this;
         public string PaintStyleName { get; set; } = "Default";
         public DefaultBoolean ShowTabHeader { get => showHeader; set { showHeader = value; LayoutPages(); } }
-        DefaultBoolean showHeader;
+        DefaultBoolean showHeader = DefaultBoolean.Default;
         public TabHeaderLocation HeaderLocation { get; set; }
-        public DefaultBoolean MultiLine { get; set; }
+        public DefaultBoolean MultiLine { get; set; } = DefaultBoolean.Default;
         public int TabPageWidth { get; set; }
         public object Images { get; set; }
         public ClosePageButtonShowMode ClosePageButtonShowMode { get; set; }
         public XtraEditors.Controls.BorderStyles BorderStyle { get; set; }
         public XtraEditors.Controls.BorderStyles BorderStylePage { get; set; }
-        public DefaultBoolean ShowHeaderFocus { get; set; }
+        public DefaultBoolean ShowHeaderFocus { get; set; } = DefaultBoolean.Default;
         public event TabPageChangedEventHandler SelectedPageChanged;
         public event TabPageChangingEventHandler SelectedPageChanging;
         public event EventHandler CloseButtonClick;

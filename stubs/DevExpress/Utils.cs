@@ -178,11 +178,30 @@ namespace DevExpress.Utils
     /// <summary>Appearances of a control in its states.</summary>
     public class AppearanceDefault : AppearanceObject { }
 
-    [Serializable]
+    /// <summary>The images of an ImageCollection as a resource stores them. Besides serialization it
+    /// converts from the bytes of one image file: a strip of square images (width a multiple of the
+    /// height) gives one image per square, any other image gives itself.</summary>
+    [Serializable, TypeConverter(typeof(ImageCollectionStreamerConverter))]
     public class ImageCollectionStreamer : ISerializable
     {
         public List<Image> Images { get; } = new List<Image>();
         public ImageCollectionStreamer() { }
+        public static ImageCollectionStreamer FromImageBytes(byte[] bytes)
+        {
+            var s = new ImageCollectionStreamer();
+            if (bytes == null || bytes.Length == 0) return s;
+            var img = Image.FromStream(new MemoryStream(bytes));
+            int h = img.Height;
+            if (h > 0 && img.Width > h && img.Width % h == 0)
+                for (int x = 0; x < img.Width; x += h)
+                {
+                    var part = new Bitmap(h, h);
+                    using (var g = Graphics.FromImage(part)) g.DrawImage(img, new Rectangle(0, 0, h, h), new Rectangle(x, 0, h, h), GraphicsUnit.Pixel);
+                    s.Images.Add(part);
+                }
+            else s.Images.Add(img);
+            return s;
+        }
         public ImageCollectionStreamer(ImageCollection owner) { Images.AddRange(owner.Images); }
         protected ImageCollectionStreamer(SerializationInfo info, StreamingContext context)
         {
@@ -194,6 +213,18 @@ namespace DevExpress.Utils
             var list = new List<byte[]>();
             foreach (var img in Images) { var ms = new MemoryStream(); img.Save(ms, System.Drawing.Imaging.ImageFormat.Png); list.Add(ms.ToArray()); }
             info.AddValue("Images", list.ToArray());
+        }
+    }
+
+    public class ImageCollectionStreamerConverter : TypeConverter
+    {
+        public override bool CanConvertFrom(ITypeDescriptorContext context, Type sourceType) =>
+            sourceType == typeof(byte[]) || sourceType == typeof(string) || base.CanConvertFrom(context, sourceType);
+        public override object ConvertFrom(ITypeDescriptorContext context, CultureInfo culture, object value)
+        {
+            if (value is byte[] b) return ImageCollectionStreamer.FromImageBytes(b);
+            if (value is string s) return ImageCollectionStreamer.FromImageBytes(s.Trim() == "" ? null : Convert.FromBase64String(s.Trim()));
+            return base.ConvertFrom(context, culture, value);
         }
     }
 

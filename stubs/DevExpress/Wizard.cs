@@ -117,7 +117,8 @@ namespace DevExpress.XtraWizard
         public Image HeaderImage { get; set; }
         public Image Image { get; set; }
         public bool ShowHeaderImage { get; set; }
-        public bool HelpVisible { get => help.Visible; set => help.Visible = value; }
+        bool helpVisible = true;
+        public bool HelpVisible { get => helpVisible; set { helpVisible = help.Visible = value; LayoutButtons(); } }
         public WizardStyle WizardStyle { get; set; }
         public string NextText { get => next.Text; set => next.Text = value; }
         public string PreviousText { get => back.Text; set => back.Text = value; }
@@ -210,7 +211,7 @@ namespace DevExpress.XtraWizard
             int x = footer.Width - 10;
             foreach (var b in new[] { help, cancel, next, back })
             {
-                if (!b.Visible) continue;
+                if (b == help && !helpVisible) continue;
                 x -= b.Width;
                 b.Location = new Point(x, 10);
                 x -= b == cancel ? 12 : 4;
