@@ -185,9 +185,8 @@ public static class Server
         "isintegratedsecurityonly" => 0L,
         "issingleuser" => 0L,
         "isclustered" => 0L,
-        "filestreamconfiguredlevel" => State.ConfigInUse.GetValueOrDefault("filestream_access_level"),
-        "filestreameffectivelevel" => State.ConfigInUse.GetValueOrDefault("filestream_access_level"),
-        "filestreamsharename" => Instance,
+        "filestreamconfiguredlevel" or "filestreameffectivelevel" => FilestreamSettings() is { } fs ? fs.Level : State.ConfigInUse.GetValueOrDefault("filestream_access_level"),
+        "filestreamsharename" => FilestreamSettings() is { } fs && fs.Share.Length > 0 ? fs.Share : Instance,
         "processid" => (long)Environment.ProcessId,
         "lcid" => 1033L,
         "sqlcharset" => 1L,
@@ -195,6 +194,63 @@ public static class Server
         "buildclrversion" => "v4.0.30319",
         _ => null
     };
+
+    // ---------------- FILESTREAM at the instance level ----------------
+    // What SQL Server's configuration manager holds (set through the WMI stand-in's FilestreamSettings.EnableFilestream):
+    // <services folder>/MSSQL$<instance>/FilestreamSettings.conf with EnableFilestream=, AccessLevel=0..3, ShareName=,
+    // services folder = $MONO_SERVICES_PATH, else $MONO_REGISTRY_PATH/services, else /var/lib/mono/services.
+    static string ServicesRoot()
+    {
+        var dir = Environment.GetEnvironmentVariable("MONO_SERVICES_PATH");
+        if (!string.IsNullOrEmpty(dir)) return dir;
+        var reg = Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH");
+        return string.IsNullOrEmpty(reg) ? "/var/lib/mono/services" : Path.Combine(reg, "services");
+    }
+
+    /// <summary>The instance's service folder (named MSSQL$instance, or whose service.conf says Name=MSSQL$instance); null when not registered.</summary>
+    static string ServiceFolder()
+    {
+        string root = ServicesRoot(), name = "MSSQL$" + Instance;
+        if (!Directory.Exists(root)) return null;
+        var direct = Path.Combine(root, name);
+        if (Directory.Exists(direct)) return direct;
+        foreach (var d in Directory.GetDirectories(root))
+        {
+            var conf = Path.Combine(d, "service.conf");
+            if (File.Exists(conf) && File.ReadAllLines(conf).Any(l => l.Trim().Equals("Name=" + name, StringComparison.OrdinalIgnoreCase))) return d;
+        }
+        return null;
+    }
+
+    /// <summary>The instance-level FILESTREAM setting, or null when none is recorded.</summary>
+    public static (long Level, string Share)? FilestreamSettings()
+    {
+        var dir = ServiceFolder();
+        var f = dir == null ? null : Path.Combine(dir, "FilestreamSettings.conf");
+        if (f == null || !File.Exists(f)) return null;
+        long level = 0; string share = ""; bool enabled = true;
+        foreach (var line in File.ReadAllLines(f))
+        {
+            int eq = line.IndexOf('='); if (eq <= 0) continue;
+            string k = line[..eq].Trim(), v = line[(eq + 1)..].Trim();
+            if (k.Equals("AccessLevel", StringComparison.OrdinalIgnoreCase)) long.TryParse(v, out level);
+            else if (k.Equals("ShareName", StringComparison.OrdinalIgnoreCase)) share = v;
+            else if (k.Equals("EnableFilestream", StringComparison.OrdinalIgnoreCase)) enabled = !v.Equals("False", StringComparison.OrdinalIgnoreCase);
+        }
+        return (enabled ? level : 0, share);
+    }
+
+    /// <summary>RECONFIGURE installed T-SQL access level L: the instance level is raised to L where it was lower
+    /// (kept as it is otherwise), recorded when the instance's service is registered.</summary>
+    public static void InstallFilestreamLevel(long level)
+    {
+        var dir = ServiceFolder();
+        if (dir == null) return;
+        var cur = FilestreamSettings();
+        if (cur != null && cur.Value.Level >= level) return;
+        string share = cur?.Share is { Length: > 0 } sh ? sh : Instance;
+        File.WriteAllLines(Path.Combine(dir, "FilestreamSettings.conf"), new[] { "EnableFilestream=" + (level > 0 ? "True" : "False"), "AccessLevel=" + level, "ShareName=" + share });
+    }
 
     public static object DatabaseProperty(string db, string p)
     {

@@ -457,6 +457,7 @@ public sealed partial class Session
             case CreateSchemaStatement: return true;
             case ReconfigureStatement:
                 foreach (var kv in Server.State.Config) Server.State.ConfigInUse[kv.Key] = kv.Value;
+                Server.InstallFilestreamLevel(Server.State.ConfigInUse.GetValueOrDefault("filestream_access_level"));
                 Server.Save(); return true;
             case CreateFullTextCatalogStatement fc:
                 {
@@ -984,6 +985,17 @@ public sealed partial class Session
                         var k2 = known.FirstOrDefault(k => k.Replace(" ", "_").Equals(key.Replace(" ", "_"), StringComparison.OrdinalIgnoreCase));
                         if (k2 == null) throw new SqlErr(15123, $"The configuration option '{opt}' does not exist, or it may be an advanced option.", 16);
                         key = k2.Replace(' ', '_') == "filestream_access_level" ? "filestream_access_level" : k2;
+                    }
+                    if (val == null)
+                    {
+                        // one option: its row (the run value of FILESTREAM access is bounded by the instance's level)
+                        var r = new ResultSet();
+                        foreach (var (n, t) in new[] { ("name", TypeInfo.NVarChar), ("minimum", TypeInfo.Int), ("maximum", TypeInfo.Int), ("config_value", TypeInfo.Int), ("run_value", TypeInfo.Int) }) { r.Names.Add(n); r.Types.Add(t); }
+                        long cfg = Server.State.Config.GetValueOrDefault(key), run = Server.State.ConfigInUse.GetValueOrDefault(key, cfg);
+                        bool fsl = key == "filestream_access_level";
+                        if (fsl && Server.FilestreamSettings() is { } fs) run = Math.Min(run, fs.Level);
+                        r.Rows.Add(new object[] { fsl ? "filestream access level" : key, 0L, fsl ? 2L : 2147483647L, cfg, run });
+                        Out.ResultSet(r); Done(f, 0xC1, 1); return 0;
                     }
                     long old = Server.State.Config.GetValueOrDefault(key);
                     if (val != null)
