@@ -557,7 +557,7 @@ Module main_module
                         ' "manual", then End stops the current process. The new process sees
                         ' "manual" and runs FullBackup before continuing, so the differential is
                         ' replaced by a fresh full set.
-                        System.Diagnostics.Process.Start(Application.StartupPath + "\dvScheduleBackup.exe", """\I""")
+                        System.Diagnostics.Process.Start(System.IO.Path.Combine(Application.StartupPath, "dvScheduleBackup.exe"), """\I""")
                         End
                     Else 'Stop after one attempt
                         Throw ex
