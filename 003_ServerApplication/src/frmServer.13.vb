@@ -567,6 +567,15 @@ Partial Public Class frmServer
         info = Nothing
     End Sub
 
+    ' The mouse position of the last click on a grid, in the grid's coordinates, for the double-click hit tests above.
+    Private Sub gdProfile_MouseUp(sender As Object, e As MouseEventArgs) Handles gdProfile.MouseUp
+        pt = e.Location
+    End Sub
+
+    Private Sub gdProperty_MouseUp(sender As Object, e As MouseEventArgs) Handles gdProperty.MouseUp
+        pt = e.Location
+    End Sub
+
     Private Sub cmdOCRActivate_Click(sender As System.Object, e As System.EventArgs) Handles cmdOCRActivate.Click
         Try
             ' The registration group is hidden and the form is shrunk to fit. Only the key group,

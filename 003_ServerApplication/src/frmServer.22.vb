@@ -81,7 +81,7 @@ Partial Public Class frmServer
             End If
         End Try
     End Sub
-    Private Sub cmdADSettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdADSettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnADSetting.Click
         Try
             Dim frmAD As New frmActivedirectoySetting(False)
             frmAD.ShowDialog()

@@ -1293,7 +1293,7 @@ Partial Class frmServer
         'PanelControl11
         '
         Me.PanelControl11.Controls.AddRange(New System.Windows.Forms.Control() {Me.PanelControl13, Me.PanelControl14})
-        Me.PanelControl11.Location = New System.Drawing.Point(10, 54)
+        Me.PanelControl11.Location = New System.Drawing.Point(10, 351)
         Me.PanelControl11.Size = New System.Drawing.Size(758, 119)
         Me.PanelControl11.Name = "PanelControl11"
         Me.PanelControl11.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
@@ -1929,7 +1929,7 @@ Partial Class frmServer
         '
         Me.pnlRestoremain.Controls.AddRange(New System.Windows.Forms.Control() {Me.grpRestore, Me.pnlRestoreMesssage})
         Me.pnlRestoremain.Location = New System.Drawing.Point(10, 8)
-        Me.pnlRestoremain.Size = New System.Drawing.Size(758, 58)
+        Me.pnlRestoremain.Size = New System.Drawing.Size(758, 172)
         Me.pnlRestoremain.Name = "pnlRestoremain"
         Me.pnlRestoremain.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -3881,6 +3881,7 @@ Partial Class frmServer
         Me.rgOCRService.Properties.Items.AddRange(New DevExpress.XtraEditors.Controls.RadioGroupItem() {New DevExpress.XtraEditors.Controls.RadioGroupItem(Nothing, "Enabled"), New DevExpress.XtraEditors.Controls.RadioGroupItem(Nothing, "Disabled")})
         Me.rgOCRService.Properties.Columns = 2
         Me.rgOCRProcess.Properties.Items.AddRange(New DevExpress.XtraEditors.Controls.RadioGroupItem() {New DevExpress.XtraEditors.Controls.RadioGroupItem(Nothing, "Always"), New DevExpress.XtraEditors.Controls.RadioGroupItem(Nothing, "Between the times below"), New DevExpress.XtraEditors.Controls.RadioGroupItem(Nothing, "While the CPU load is below")})
+        Me.rgOCRProcess.Properties.Columns = 1
         Me.rdoExit.Properties.Items.AddRange(New DevExpress.XtraEditors.Controls.RadioGroupItem() {New DevExpress.XtraEditors.Controls.RadioGroupItem(Nothing, "Minimise to tray"), New DevExpress.XtraEditors.Controls.RadioGroupItem(Nothing, "Exit")})
         Me.rdoExit.Properties.Columns = 2
         Me.RadioGroup1.Properties.Items.AddRange(New DevExpress.XtraEditors.Controls.RadioGroupItem() {New DevExpress.XtraEditors.Controls.RadioGroupItem(Nothing, "Keep all versions"), New DevExpress.XtraEditors.Controls.RadioGroupItem(Nothing, "Keep the number above")})

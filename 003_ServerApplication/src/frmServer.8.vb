@@ -154,7 +154,7 @@ Partial Public Class frmServer
         End Try
     End Sub
 
-    Private Sub btnStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStart.Click
+    Private Sub btnStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
             WaitCursor()
             ' If no row is focused, GetFocusedRowCellValue returns Nothing and ToString throws
@@ -405,7 +405,7 @@ Partial Public Class frmServer
         End Try
     End Sub
 
-    Private Sub btnStop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStop.Click
+    Private Sub btnStop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
             ' Unlike Start, this handler does not clear the focused row, so the row handle read
             ' below is still the row that was just stopped.
