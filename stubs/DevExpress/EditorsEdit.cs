@@ -70,6 +70,7 @@ namespace DevExpress.XtraEditors.Repository
         public string DisplayMember { get => displayMember; set { displayMember = value ?? ""; OnPropertiesChanged(); } }
         public string ValueMember { get => valueMember; set { valueMember = value ?? ""; OnPropertiesChanged(); } }
         public event ProcessNewValueEventHandler ProcessNewValue;
+        internal bool HasProcessNewValue => ProcessNewValue != null;
         protected internal bool RaiseProcessNewValue(object s, ProcessNewValueEventArgs e) { ProcessNewValue?.Invoke(s, e); return e.Handled; }
 
         /// <summary>The rows of the data source as a list (DataTable, DataView, DataSet's first table, IList).</summary>
@@ -491,13 +492,19 @@ namespace DevExpress.XtraEditors
         class EditorButtonControl : Button
         {
             readonly EditorButton button;
-            public EditorButtonControl(EditorButton b) { button = b; Text = Arrow == 0 ? b.GetCaption() : ""; Padding = Padding.Empty; }
+            public EditorButtonControl(EditorButton b) { button = b; Padding = Padding.Empty; }
             int Arrow => button.Kind == ButtonPredefines.Combo || button.Kind == ButtonPredefines.DropDown || button.Kind == ButtonPredefines.Down || button.Kind == ButtonPredefines.SpinDown ? 1 :
                 button.Kind == ButtonPredefines.SpinUp || button.Kind == ButtonPredefines.Up ? -1 : 0;
             protected override void OnPaint(PaintEventArgs e)
             {
                 base.OnPaint(e);
-                if (Arrow == 0 || Image != null) return;
+                if (Image != null) return;
+                if (Arrow == 0)
+                {
+                    TextRenderer.DrawText(e.Graphics, button.GetCaption(), Font, ClientRectangle, Enabled ? ForeColor : SystemColors.GrayText,
+                        TextFormatFlags.HorizontalCenter | TextFormatFlags.VerticalCenter | TextFormatFlags.NoPadding);
+                    return;
+                }
                 int cx = Width / 2, cy = Height / 2;
                 var pts = Arrow > 0 ? new[] { new Point(cx - 4, cy - 2), new Point(cx + 4, cy - 2), new Point(cx, cy + 2) } : new[] { new Point(cx - 4, cy + 2), new Point(cx + 4, cy + 2), new Point(cx, cy - 2) };
                 e.Graphics.FillPolygon(Enabled ? SystemBrushes.ControlText : SystemBrushes.GrayText, pts);
@@ -621,6 +628,7 @@ namespace DevExpress.XtraEditors
         }
         protected abstract IList ItemList { get; }
         protected virtual int DropDownRows => 7;
+        protected virtual bool AllowFreeText => PopupProperties.TextEditStyle == TextEditStyles.Standard;
 
         public int SelectedIndex
         {
@@ -663,7 +671,7 @@ namespace DevExpress.XtraEditors
         {
             base.OnPropertiesChanged();
             var p = PopupProperties;
-            Combo.DropDownStyle = p.TextEditStyle == TextEditStyles.Standard ? ComboBoxStyle.DropDown : ComboBoxStyle.DropDownList;
+            Combo.DropDownStyle = AllowFreeText ? ComboBoxStyle.DropDown : ComboBoxStyle.DropDownList;
             Combo.Enabled = !p.ReadOnly && p.Enabled && Enabled;
             Combo.MaxDropDownItems = Math.Max(1, DropDownRows);
             Combo.FlatStyle = p.BorderStyle == BorderStyles.NoBorder || p.BorderStyle == BorderStyles.Flat ? FlatStyle.Flat : FlatStyle.Standard;
@@ -684,7 +692,12 @@ namespace DevExpress.XtraEditors
             }
             finally { Updating = false; }
         }
-        public override string Text { get => Combo.Text; set => EditValue = value; }
+        /// <summary>The shown text; a value that is no item (which a drop-down list can't show) still reads back.</summary>
+        public override string Text
+        {
+            get => Combo.SelectedIndex >= 0 || Combo.DropDownStyle == ComboBoxStyle.DropDown ? Combo.Text : EditValue == null || EditValue is DBNull ? "" : Convert.ToString(EditValue);
+            set => EditValue = value;
+        }
         public void ShowPopup() => Combo.DroppedDown = true;
         public void ClosePopup() => Combo.DroppedDown = false;
         public bool IsPopupOpen => Combo.DroppedDown;
@@ -741,6 +754,8 @@ namespace DevExpress.XtraEditors
             Combo.DisplayMember = "";
             base.OnPropertiesChanged();
         }
+        /// <summary>The value is always a row's key: free text only where ProcessNewValue takes it.</summary>
+        protected override bool AllowFreeText => base.AllowFreeText && Properties.HasProcessNewValue;
         protected override void UpdateDisplay()
         {
             base.UpdateDisplay();

@@ -48,8 +48,9 @@ namespace DevExpress.LookAndFeel
         public void SetDefaultStyle() { UseDefaultLookAndFeel = true; OnStyleChanged(); }
         public void SetFlatStyle() { style = LookAndFeelStyle.Flat; UseDefaultLookAndFeel = false; OnStyleChanged(); }
         public void Assign(UserLookAndFeel lf) { skinName = lf.skinName; style = lf.style; UseDefaultLookAndFeel = lf.UseDefaultLookAndFeel; OnStyleChanged(); }
-        protected void OnStyleChanged() { StyleChanged?.Invoke(this, EventArgs.Empty); if (this == defaultLF) DefaultStyleChanged?.Invoke(this, EventArgs.Empty); }
-        internal static event EventHandler DefaultStyleChanged;
+        protected internal void OnStyleChanged() { StyleChanged?.Invoke(this, EventArgs.Empty); if (this == defaultLF) DefaultStyleChanged?.Invoke(this, EventArgs.Empty); }
+        /// <summary>Raised when the application's default look and feel changes (controls that follow it repaint).</summary>
+        public static event EventHandler DefaultStyleChanged;
 
         /// <summary>Painters that draw with the active skin's colours.</summary>
         public Helpers.LookAndFeelPainters Painter => new Helpers.LookAndFeelPainters(Skins.SkinManager.Default.GetSkin(SkinName));
@@ -67,7 +68,8 @@ namespace DevExpress.LookAndFeel
 
     public static class LookAndFeelHelper
     {
-        public static void ForceDefaultLookAndFeelChanged() { }
+        /// <summary>Makes every control that follows the default look and feel lay out and paint again.</summary>
+        public static void ForceDefaultLookAndFeelChanged() => UserLookAndFeel.Default.OnStyleChanged();
     }
 }
 

@@ -215,6 +215,19 @@ namespace DevExpress.XtraTab
         Image HeaderImage(XtraTabPage p) => p.Image ?? ImageCollection.GetImage(Images, p.ImageIndex);
 
         protected override void OnResize(EventArgs e) { base.OnResize(e); LayoutPages(); }
+        // A new paint style registered for the default look and feel takes effect on its change.
+        void DefaultStyleChanged(object sender, EventArgs e) { viewInfo = null; LayoutPages(); }
+        protected override void OnHandleCreated(EventArgs e) { base.OnHandleCreated(e); UserLookAndFeel.DefaultStyleChanged += DefaultStyleChanged; viewInfo = null; LayoutPages(); }
+        protected override void OnHandleDestroyed(EventArgs e) { UserLookAndFeel.DefaultStyleChanged -= DefaultStyleChanged; base.OnHandleDestroyed(e); }
+        bool laying;
+        /// <summary>A page moved or sized by other code (a designer) is put back into the client bounds.</summary>
+        protected override void OnLayout(LayoutEventArgs e)
+        {
+            base.OnLayout(e);
+            if (laying) return;
+            laying = true;
+            try { LayoutPages(); } finally { laying = false; }
+        }
         protected override void OnFontChanged(EventArgs e) { base.OnFontChanged(e); LayoutPages(); }
 
         protected override void OnPaint(PaintEventArgs e)
@@ -234,7 +247,6 @@ namespace DevExpress.XtraTab
                     var info = new SkinTabPageObjectInfo(cache, p, p.HeaderBounds, st);
                     info.Appearance.Assign(p == selected && !p.Appearance.HeaderActive.BackColor.IsEmpty ? p.Appearance.HeaderActive : p.Appearance.Header);
                     if (info.Appearance.BackColor.IsEmpty) info.Appearance.BackColor = p == selected ? skin.BackColor : ControlPaint.Light(skin.ButtonColor);
-                    if (info.Appearance.BorderColor.IsEmpty) info.Appearance.BorderColor = skin.BorderColor;
                     if (info.Appearance.Font == null) info.Appearance.Font = Font;
                     info.Image = HeaderImage(p);
                     painter.DrawObject(info);
@@ -331,7 +343,7 @@ namespace DevExpress.XtraTab.Drawing
                 path.AddLine(r.Right - 1, r.Bottom, r.X, r.Bottom);
                 path.CloseFigure();
                 e.Graphics.FillPath(e.Cache.GetSolidBrush(a.BackColor.IsEmpty ? SystemColors.Control : a.BackColor), path);
-                e.Graphics.DrawPath(e.Cache.GetPen(a.BorderColor.IsEmpty ? SystemColors.ControlDark : a.BorderColor), path);
+                e.Graphics.DrawPath(e.Cache.GetPen(a.BorderColor.IsEmpty ? (info?.Page?.TabControl != null ? Skins.SkinManager.Default.GetSkin(info.Page.TabControl.LookAndFeel.SkinName).BorderColor : SystemColors.ControlDark) : a.BorderColor), path);
             }
             int x = r.X + 8;
             if (info?.Image != null) { e.Graphics.DrawImage(info.Image, x, r.Y + (r.Height - 16) / 2, 16, 16); x += 18; }
