@@ -135,7 +135,7 @@ public sealed partial class Tr
                 {
                     string a = Query(b.FirstQueryExpression, outer, out cols);
                     string c = Query(b.SecondQueryExpression, outer, out var cols2);
-                    for (int i = 0; i < cols.Count && i < cols2.Count; i++) cols[i].T ??= cols2[i].T;
+                    for (int i = 0; i < cols.Count && i < cols2.Count; i++) cols[i].T = UnionType(cols[i].T, cols2[i].T);
                     string op = b.BinaryQueryExpressionType switch { BinaryQueryExpressionType.Except => " EXCEPT ", BinaryQueryExpressionType.Intersect => " INTERSECT ", _ => b.All ? " UNION ALL " : " UNION " };
                     static bool Plain(QueryExpression x) => x is QuerySpecification qx && qx.OrderByClause == null && qx.TopRowFilter == null && qx.OffsetClause == null;
                     string s = (Plain(b.FirstQueryExpression) ? a : "SELECT * FROM (" + a + ")") + op + (Plain(b.SecondQueryExpression) ? c : "SELECT * FROM (" + c + ")");
@@ -143,6 +143,15 @@ public sealed partial class Tr
                 }
             default: throw new SqlErr(102, "Unsupported query " + q.GetType().Name, 15);
         }
+    }
+
+    /// <summary>The type of a UNION column: the number of higher precedence, the date over text, else the first branch's.</summary>
+    static TypeInfo UnionType(TypeInfo a, TypeInfo b)
+    {
+        if (a == null || b == null) return a ?? b;
+        if (a.IsNumeric && b.IsNumeric) return Prec(b) > Prec(a) ? b : a;
+        if (a.IsString && b.IsDate) return b;
+        return a;
     }
 
     string Wrap(string s, OrderByClause ob, List<OutCol> cols, TopRowFilter top)
