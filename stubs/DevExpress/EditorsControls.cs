@@ -234,8 +234,10 @@ namespace DevExpress.XtraEditors
     }
 
     /// <summary>A panel with border style, appearance and an optional content image.</summary>
-    public class PanelControl : Panel
+    public class PanelControl : Panel, ISupportInitialize
     {
+        public void BeginInit() => SuspendLayout();
+        public void EndInit() => ResumeLayout();
         BorderStyles border; Image contentImage; ContentAlignment contentAlign = ContentAlignment.MiddleCenter;
         public PanelControl()
         {
@@ -359,8 +361,10 @@ namespace DevExpress.XtraEditors
         public void EndInit() => ApplyPosition();
     }
 
-    public class XtraScrollableControl : ScrollableControl
+    public class XtraScrollableControl : ScrollableControl, ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
         public XtraScrollableControl() { AutoScroll = true; }
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel(null);
@@ -386,8 +390,10 @@ namespace DevExpress.XtraEditors
 
     /// <summary>Base of the list controls: a WinForms ListBox (or CheckedListBox) showing Items or a
     /// DataSource (DisplayMember/ValueMember).</summary>
-    public abstract class BaseListBoxControl : Control
+    public abstract class BaseListBoxControl : Control, ISupportInitialize
     {
+        public void BeginInit() => List.BeginUpdate();
+        public void EndInit() { List.EndUpdate(); Reload(); }
         protected readonly ListBox List;
         object dataSource; string displayMember = "", valueMember = "";
         protected BaseListBoxControl(ListBox list)

@@ -526,10 +526,18 @@ namespace DevExpress.XtraEditors
             Controls.Add(buttons);
             Controls.Add(new Panel { Dock = DockStyle.Top, Height = 1, BackColor = SystemColors.ControlDark });
             Controls.Add(new Panel { Dock = DockStyle.Left, Width = 1, BackColor = SystemColors.ControlDark });
-            ContentPanel = new Panel { Dock = DockStyle.Fill, BorderStyle = BorderStyle.FixedSingle };
+            // The content panel stays Controls(3) (code reaches the popup control there), so it is
+            // placed in OnLayout rather than docked.
+            ContentPanel = new Panel { BorderStyle = BorderStyle.FixedSingle };
             Controls.Add(ContentPanel);
-            ContentPanel.BringToFront();
             if (content != null) { content.Dock = DockStyle.Fill; content.Visible = true; ContentPanel.Controls.Add(content); }
+        }
+        protected override void OnLayout(LayoutEventArgs e)
+        {
+            base.OnLayout(e);
+            if (ContentPanel == null) return;
+            int bottom = Controls[0].Visible ? Controls[0].Height : 0;
+            ContentPanel.Bounds = new Rectangle(1, 1, Math.Max(0, ClientSize.Width - 1), Math.Max(0, ClientSize.Height - 1 - bottom));
         }
         public Panel ContentPanel { get; }
         public Button OkButton { get; }
