@@ -179,6 +179,32 @@ Public Class EmailAlertTests
     End Sub
 
     <Fact>
+    Public Sub RecordDueReminderFillsTheTemplate()
+        Dim smtp As New SmtpListener
+        SmtpSettings(smtp.Port)
+        db.Exec("DELETE FROM CONTAINER WHERE FILEID='FL90000001'")
+        db.Exec("DELETE FROM FOLDERSTRUCTURE WHERE FOLDERID='FT00000050'")
+        db.Exec("INSERT INTO FOLDERSTRUCTURE (FOLDERID, FOLDERNAME) VALUES ('FT00000050', 'Records')")
+        db.Exec("INSERT INTO CONTAINER (FILEID, FILENAME, FOLDERID) VALUES ('FL90000001', 'Deed 12.pdf', 'FT00000050')")
+        db.Exec("INSERT INTO USERMASTER (USERID, USERNAME, FULLNAME, EMAIL) VALUES ('T00003', 'dora', 'Dora Lee', 'dora@example.test')")
+        Dim due As DateTime = Today.AddDays(-1).AddHours(10)
+        db.Exec("INSERT INTO RTNCHECKINOUTRECORD (FILEID, CHECKOUTDATE, CHECKOUTTO, RECORDDUEDATE, EMAILREMINDER, EMAILALERTFLG) VALUES ('FL90000001', @P0, 'T00003', @P1, 1, 0)", Today.AddDays(-10), due)
+        db.Exec("INSERT INTO EMAILTEMPLATE (TEMPLATEID, TEMPLATETYPE, FROMNAME, FROMEMAIL, EMAILSUBJECT, EMAILBODY) VALUES ('ET0001', 1, 'Records Desk', 'records@example.test', @P0, @P1)",
+                "Records due <DUE_DATE> for <USER_NAME>", "<p>Dear &lt;USER_NAME&gt;, these records were due on &lt;DUE_DATE&gt;:&lt;RECORDS_LIST&gt;</p>")
+        StartService()
+        WaitFor(Function() CInt(db.Scalar("SELECT COUNT(*) FROM EMAILALERTQUEUE WHERE SENDSTATUS<>'PENDING'")) = 1, "no reminder sent")
+        smtp.WaitDone()
+        Dim body As String = MailText(smtp.Data)
+        Assert.Contains("<dora@example.test>", smtp.Recipients)
+        Assert.Contains("records@example.test", smtp.MailFrom)
+        Assert.Contains("Records Desk", smtp.Data)
+        Assert.Contains("Subject: Records due " & due.ToShortDateString() & " for Dora Lee", smtp.Data)
+        Assert.Contains("Dear Dora Lee, these records were due on " & due.ToShortDateString() & ":", body)
+        Assert.Contains("1.Records\Deed 12.pdf", body)
+        Assert.Equal(1, CInt(db.Scalar("SELECT EMAILALERTFLG FROM RTNCHECKINOUTRECORD WHERE FILEID='FL90000001'")))
+    End Sub
+
+    <Fact>
     Public Sub StoppedServiceIsReported()
         Dim smtp As New SmtpListener
         SmtpSettings(smtp.Port)
