@@ -200,7 +200,9 @@ public sealed partial class Tr
                 case SelectScalarExpression se:
                     {
                         string x = E(se.Expression, sc);
-                        string name = se.ColumnName?.Value ?? (se.Expression is ColumnReferenceExpression cr && cr.MultiPartIdentifier != null ? cr.MultiPartIdentifier.Identifiers.Last().Value : "");
+                        var bare = se.Expression;
+                        while (bare is ParenthesisExpression pe) bare = pe.Expression;   // SELECT DISTINCT(col) keeps the column's name
+                        string name = se.ColumnName?.Value ?? (bare is ColumnReferenceExpression cr && cr.MultiPartIdentifier != null ? cr.MultiPartIdentifier.Identifiers.Last().Value : "");
                         items.Add(x + " AS " + Q(name.Length == 0 ? "_c" + items.Count : name));
                         cols.Add(new OutCol { Name = name, T = T(se.Expression, sc) });
                         break;
