@@ -866,6 +866,8 @@ namespace DevExpress.XtraEditors
         {
             picker.ValueChanged += (s, e) => { if (!Updating) { Updating = true; try { SetEditValue(Properties.VistaEditTime == DefaultBoolean.True ? picker.Value : picker.Value.Date, false); ShowFormat(); } finally { Updating = false; } } };
             picker.KeyDown += (s, e) => { if ((e.KeyCode == Keys.Delete || e.KeyCode == Keys.Back) && !Properties.ReadOnly) EditValue = null; };
+            // Picking the date the empty box already holds raises no ValueChanged: take it on close.
+            picker.CloseUp += (s, e) => { if (EditValue == null || EditValue is DBNull) EditValue = Properties.VistaEditTime == DefaultBoolean.True ? picker.Value : picker.Value.Date; };
             Inner = picker;
             OnPropertiesChanged();
         }
