@@ -155,7 +155,7 @@ public static class Conv
         s = s.Trim();
         if (s.Length == 0) return Base1900;
         string[] iso = { "yyyy-MM-dd HH:mm:ss.FFFFFFF", "yyyy-MM-dd HH:mm:ss", "yyyy-MM-dd HH:mm", "yyyy-MM-dd", "yyyy-MM-ddTHH:mm:ss.FFFFFFF", "yyyy-MM-ddTHH:mm:ss",
-            "yyyyMMdd", "yyyyMMdd HH:mm:ss", "yyyyMMdd HH:mm:ss.FFF", "yyyy/MM/dd", "yyyy/MM/dd HH:mm:ss", "yyyy.MM.dd" };
+            "yyyyMMdd", "yyyyMMdd HH:mm:ss", "yyyyMMdd HH:mm:ss.FFF", "yyyyMMdd HH:mm", "yyyy-MM-ddTHH:mm", "yyyy/MM/dd", "yyyy/MM/dd HH:mm:ss", "yyyy.MM.dd" };
         if (DateTime.TryParseExact(s, iso, Inv, DateTimeStyles.AllowWhiteSpaces, out var d)) return d;
         string[] mdy = { "M/d/yyyy", "M/d/yyyy h:mm:ss tt", "M/d/yyyy H:mm:ss", "M/d/yyyy h:mm tt", "M/d/yyyy H:mm", "M/d/yyyy HH:mm:ss.FFF",
             "M-d-yyyy", "M-d-yyyy H:mm:ss", "M-d-yyyy h:mm:ss tt", "M.d.yyyy", "M.d.yyyy H:mm:ss", "M/d/yy", "M-d-yy" };
