@@ -597,7 +597,7 @@ Partial Class frmServer
         '
         Me.GroupControl1.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblServerName, Me.lblServer, Me.peInfo, Me.lblServerlable, Me.pbServerStart, Me.pbServerStop, Me.lblLoggedin, Me.lblusercount, Me.hlDetails, Me.hlnkLogOut})
         Me.GroupControl1.Location = New System.Drawing.Point(10, 8)
-        Me.GroupControl1.Size = New System.Drawing.Size(758, 146)
+        Me.GroupControl1.Size = New System.Drawing.Size(658, 146)
         Me.GroupControl1.Name = "GroupControl1"
         Me.GroupControl1.Text = "Server"
         '
@@ -680,14 +680,14 @@ Partial Class frmServer
         '
         Me.GrpService.Controls.AddRange(New System.Windows.Forms.Control() {Me.gcServices, Me.btnStartAll, Me.btnStopAll, Me.btnRestartAll, Me.lblSqlinstallbyus})
         Me.GrpService.Location = New System.Drawing.Point(10, 162)
-        Me.GrpService.Size = New System.Drawing.Size(758, 287)
+        Me.GrpService.Size = New System.Drawing.Size(658, 287)
         Me.GrpService.Name = "GrpService"
         Me.GrpService.Text = "Services"
         '
         'gcServices
         '
         Me.gcServices.Location = New System.Drawing.Point(10, 26)
-        Me.gcServices.Size = New System.Drawing.Size(738, 190)
+        Me.gcServices.Size = New System.Drawing.Size(638, 190)
         Me.gcServices.Name = "gcServices"
         Me.gcServices.MainView = Me.gvServices
         Me.gcServices.ViewCollection.AddRange(New DevExpress.XtraGrid.Views.Base.BaseView() {Me.gvServices})
@@ -732,8 +732,8 @@ Partial Class frmServer
         'pnlDbNote
         '
         Me.pnlDbNote.Controls.Add(Me.lblP114)
-        Me.pnlDbNote.Location = New System.Drawing.Point(10, 137)
-        Me.pnlDbNote.Size = New System.Drawing.Size(738, 38)
+        Me.pnlDbNote.Location = New System.Drawing.Point(10, 111)
+        Me.pnlDbNote.Size = New System.Drawing.Size(638, 38)
         Me.pnlDbNote.Name = "pnlDbNote"
         Me.pnlDbNote.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -749,7 +749,7 @@ Partial Class frmServer
         '
         Me.gcDatabase.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblDataServer_summary, Me.lblDatabaseServer_summary, Me.lblDbInstance, Me.lbldbInstaceName, Me.lblDatabase, Me.lblDatabase_summary, Me.lblP11, Me.txtDatabase, Me.btnDatabse, Me.pnlDbNote})
         Me.gcDatabase.Location = New System.Drawing.Point(10, 8)
-        Me.gcDatabase.Size = New System.Drawing.Size(758, 187)
+        Me.gcDatabase.Size = New System.Drawing.Size(658, 161)
         Me.gcDatabase.Name = "gcDatabase"
         Me.gcDatabase.Text = "Database"
         '
@@ -764,30 +764,30 @@ Partial Class frmServer
         'lblDatabaseServer_summary
         '
         Me.lblDatabaseServer_summary.Location = New System.Drawing.Point(148, 29)
-        Me.lblDatabaseServer_summary.Size = New System.Drawing.Size(250, 18)
+        Me.lblDatabaseServer_summary.Size = New System.Drawing.Size(180, 18)
         Me.lblDatabaseServer_summary.Name = "lblDatabaseServer_summary"
         Me.lblDatabaseServer_summary.Text = ""
         Me.lblDatabaseServer_summary.AutoSize = False
         '
         'lblDbInstance
         '
-        Me.lblDbInstance.Location = New System.Drawing.Point(10, 55)
-        Me.lblDbInstance.Size = New System.Drawing.Size(130, 18)
+        Me.lblDbInstance.Location = New System.Drawing.Point(336, 29)
+        Me.lblDbInstance.Size = New System.Drawing.Size(70, 18)
         Me.lblDbInstance.Name = "lblDbInstance"
         Me.lblDbInstance.Text = "Instance:"
         Me.lblDbInstance.AutoSize = False
         '
         'lbldbInstaceName
         '
-        Me.lbldbInstaceName.Location = New System.Drawing.Point(148, 55)
-        Me.lbldbInstaceName.Size = New System.Drawing.Size(250, 18)
+        Me.lbldbInstaceName.Location = New System.Drawing.Point(414, 29)
+        Me.lbldbInstaceName.Size = New System.Drawing.Size(180, 18)
         Me.lbldbInstaceName.Name = "lbldbInstaceName"
         Me.lbldbInstaceName.Text = ""
         Me.lbldbInstaceName.AutoSize = False
         '
         'lblDatabase
         '
-        Me.lblDatabase.Location = New System.Drawing.Point(10, 81)
+        Me.lblDatabase.Location = New System.Drawing.Point(10, 55)
         Me.lblDatabase.Size = New System.Drawing.Size(130, 18)
         Me.lblDatabase.Name = "lblDatabase"
         Me.lblDatabase.Text = "Database:"
@@ -795,7 +795,7 @@ Partial Class frmServer
         '
         'lblDatabase_summary
         '
-        Me.lblDatabase_summary.Location = New System.Drawing.Point(148, 81)
+        Me.lblDatabase_summary.Location = New System.Drawing.Point(148, 55)
         Me.lblDatabase_summary.Size = New System.Drawing.Size(250, 18)
         Me.lblDatabase_summary.Name = "lblDatabase_summary"
         Me.lblDatabase_summary.Text = ""
@@ -803,7 +803,7 @@ Partial Class frmServer
         '
         'lblP11
         '
-        Me.lblP11.Location = New System.Drawing.Point(10, 107)
+        Me.lblP11.Location = New System.Drawing.Point(10, 81)
         Me.lblP11.Size = New System.Drawing.Size(130, 18)
         Me.lblP11.Name = "lblP11"
         Me.lblP11.Text = "Connection:"
@@ -811,13 +811,13 @@ Partial Class frmServer
         '
         'txtDatabase
         '
-        Me.txtDatabase.Location = New System.Drawing.Point(148, 104)
+        Me.txtDatabase.Location = New System.Drawing.Point(148, 78)
         Me.txtDatabase.Size = New System.Drawing.Size(300, 20)
         Me.txtDatabase.Name = "txtDatabase"
         '
         'btnDatabse
         '
-        Me.btnDatabse.Location = New System.Drawing.Point(456, 104)
+        Me.btnDatabse.Location = New System.Drawing.Point(456, 78)
         Me.btnDatabse.Size = New System.Drawing.Size(90, 25)
         Me.btnDatabse.Name = "btnDatabse"
         Me.btnDatabse.Text = "Change..."
@@ -826,7 +826,7 @@ Partial Class frmServer
         '
         Me.pnlLocalDrive.Controls.Add(Me.lblLocalDrive)
         Me.pnlLocalDrive.Location = New System.Drawing.Point(10, 113)
-        Me.pnlLocalDrive.Size = New System.Drawing.Size(738, 38)
+        Me.pnlLocalDrive.Size = New System.Drawing.Size(638, 38)
         Me.pnlLocalDrive.Name = "pnlLocalDrive"
         Me.pnlLocalDrive.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -841,8 +841,8 @@ Partial Class frmServer
         'gcDocLoc
         '
         Me.gcDocLoc.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblP12, Me.LabelControl1, Me.txtRepository, Me.cmdRepLocation, Me.lblRP21, Me.txtDocsLocation1, Me.pnlLocalDrive})
-        Me.gcDocLoc.Location = New System.Drawing.Point(10, 203)
-        Me.gcDocLoc.Size = New System.Drawing.Size(758, 163)
+        Me.gcDocLoc.Location = New System.Drawing.Point(10, 177)
+        Me.gcDocLoc.Size = New System.Drawing.Size(658, 163)
         Me.gcDocLoc.Name = "gcDocLoc"
         Me.gcDocLoc.Text = "Document location"
         '
@@ -892,8 +892,8 @@ Partial Class frmServer
         'gcExport
         '
         Me.gcExport.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblArchive, Me.rbtnArchive, Me.chkExportXML, Me.cmdArchive})
-        Me.gcExport.Location = New System.Drawing.Point(10, 374)
-        Me.gcExport.Size = New System.Drawing.Size(758, 122)
+        Me.gcExport.Location = New System.Drawing.Point(10, 348)
+        Me.gcExport.Size = New System.Drawing.Size(658, 122)
         Me.gcExport.Name = "gcExport"
         Me.gcExport.Text = "Export"
         '
@@ -929,8 +929,8 @@ Partial Class frmServer
         'gbxOptimization
         '
         Me.gbxOptimization.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblOptimization, Me.cmbOptInterval, Me.cbxOptimize, Me.cmdOptimize, Me.lblOptimize})
-        Me.gbxOptimization.Location = New System.Drawing.Point(10, 504)
-        Me.gbxOptimization.Size = New System.Drawing.Size(758, 89)
+        Me.gbxOptimization.Location = New System.Drawing.Point(10, 478)
+        Me.gbxOptimization.Size = New System.Drawing.Size(658, 89)
         Me.gbxOptimization.Name = "gbxOptimization"
         Me.gbxOptimization.Text = "Database optimisation"
         '
@@ -981,7 +981,7 @@ Partial Class frmServer
         '
         Me.grpManualBackup.Controls.AddRange(New System.Windows.Forms.Control() {Me.LabelControl2, Me.txtBackupLoc, Me.btnBrowLoc, Me.btnBackup, Me.lblBrstatus})
         Me.grpManualBackup.Location = New System.Drawing.Point(10, 8)
-        Me.grpManualBackup.Size = New System.Drawing.Size(738, 96)
+        Me.grpManualBackup.Size = New System.Drawing.Size(638, 96)
         Me.grpManualBackup.Name = "grpManualBackup"
         Me.grpManualBackup.Text = "Manual backup"
         '
@@ -1025,7 +1025,7 @@ Partial Class frmServer
         '
         Me.grpSechBackup.Controls.AddRange(New System.Windows.Forms.Control() {Me.LabelControl3, Me.txtBackupSchLoc, Me.btnBrowSche, Me.lblFullbackup, Me.btnFullbackup, Me.btnCancelMain, Me.lblMainBackup, Me.lblIncbackup, Me.brnIncBackup, Me.btnIncreCancel, Me.lblIncrBackup, Me.lblSetKeep, Me.spnBackupSet, Me.lblInfinite, Me.lblOldBackup, Me.hypLnkBackupWarning})
         Me.grpSechBackup.Location = New System.Drawing.Point(10, 112)
-        Me.grpSechBackup.Size = New System.Drawing.Size(738, 211)
+        Me.grpSechBackup.Size = New System.Drawing.Size(638, 211)
         Me.grpSechBackup.Name = "grpSechBackup"
         Me.grpSechBackup.Text = "Scheduled backup"
         '
@@ -1151,7 +1151,7 @@ Partial Class frmServer
         '
         Me.pnlOwn.Controls.AddRange(New System.Windows.Forms.Control() {Me.grpManualBackup, Me.grpSechBackup})
         Me.pnlOwn.Location = New System.Drawing.Point(10, 8)
-        Me.pnlOwn.Size = New System.Drawing.Size(758, 335)
+        Me.pnlOwn.Size = New System.Drawing.Size(658, 335)
         Me.pnlOwn.Name = "pnlOwn"
         Me.pnlOwn.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -1159,7 +1159,7 @@ Partial Class frmServer
         '
         Me.pnlUser.Controls.Add(Me.lblMsg)
         Me.pnlUser.Location = New System.Drawing.Point(10, 8)
-        Me.pnlUser.Size = New System.Drawing.Size(758, 38)
+        Me.pnlUser.Size = New System.Drawing.Size(658, 38)
         Me.pnlUser.Name = "pnlUser"
         Me.pnlUser.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -1175,7 +1175,7 @@ Partial Class frmServer
         '
         Me.PanelControl13.Controls.AddRange(New System.Windows.Forms.Control() {Me.LabelControl25, Me.TextEdit3, Me.SimpleButton11, Me.SimpleButton12})
         Me.PanelControl13.Location = New System.Drawing.Point(10, 8)
-        Me.PanelControl13.Size = New System.Drawing.Size(364, 45)
+        Me.PanelControl13.Size = New System.Drawing.Size(314, 45)
         Me.PanelControl13.Name = "PanelControl13"
         Me.PanelControl13.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -1207,8 +1207,8 @@ Partial Class frmServer
         'PanelControl14
         '
         Me.PanelControl14.Controls.AddRange(New System.Windows.Forms.Control() {Me.LabelControl26, Me.LabelControl27, Me.TextEdit4, Me.SimpleButton13, Me.SimpleButton14, Me.SimpleButton15, Me.SimpleButton16, Me.SimpleButton17, Me.LabelControl28, Me.LabelControl29, Me.LabelControl30, Me.LabelControl31})
-        Me.PanelControl14.Location = New System.Drawing.Point(382, 8)
-        Me.PanelControl14.Size = New System.Drawing.Size(364, 99)
+        Me.PanelControl14.Location = New System.Drawing.Point(332, 8)
+        Me.PanelControl14.Size = New System.Drawing.Size(314, 99)
         Me.PanelControl14.Name = "PanelControl14"
         Me.PanelControl14.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -1294,7 +1294,7 @@ Partial Class frmServer
         '
         Me.PanelControl11.Controls.AddRange(New System.Windows.Forms.Control() {Me.PanelControl13, Me.PanelControl14})
         Me.PanelControl11.Location = New System.Drawing.Point(10, 351)
-        Me.PanelControl11.Size = New System.Drawing.Size(758, 119)
+        Me.PanelControl11.Size = New System.Drawing.Size(658, 119)
         Me.PanelControl11.Name = "PanelControl11"
         Me.PanelControl11.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         Me.PanelControl11.Visible = False
@@ -1308,7 +1308,7 @@ Partial Class frmServer
         '
         Me.pnlP21.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblOCRMode, Me.rgOCRProcess, Me.lblP23, Me.teTo, Me.lblP24, Me.teFrom, Me.LabelControl24, Me.spCPU})
         Me.pnlP21.Location = New System.Drawing.Point(10, 67)
-        Me.pnlP21.Size = New System.Drawing.Size(738, 151)
+        Me.pnlP21.Size = New System.Drawing.Size(638, 151)
         Me.pnlP21.Name = "pnlP21"
         Me.pnlP21.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -1372,7 +1372,7 @@ Partial Class frmServer
         '
         Me.pnlOCR1.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblP21, Me.OCRStatus, Me.lblP22, Me.rgOCRService, Me.pnlP21, Me.ceOCRPDF, Me.ceOCRVer, Me.Note})
         Me.pnlOCR1.Location = New System.Drawing.Point(10, 8)
-        Me.pnlOCR1.Size = New System.Drawing.Size(758, 312)
+        Me.pnlOCR1.Size = New System.Drawing.Size(658, 312)
         Me.pnlOCR1.Name = "pnlOCR1"
         Me.pnlOCR1.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -1432,7 +1432,7 @@ Partial Class frmServer
         '
         Me.gcSummary.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblP41, Me.lblFileOCRed, Me.hleFileOCRed, Me.lblP42, Me.lblNotmarkedOCR, Me.hleNotmarkedOCR, Me.lblP43, Me.lblFailedOCR, Me.hleFailedOCR, Me.lblP44, Me.lblPendingOCR, Me.hlePendingOCR, Me.lblP45, Me.lblTextBasedPDF, Me.hleTextBase})
         Me.gcSummary.Location = New System.Drawing.Point(10, 328)
-        Me.gcSummary.Size = New System.Drawing.Size(758, 170)
+        Me.gcSummary.Size = New System.Drawing.Size(658, 170)
         Me.gcSummary.Name = "gcSummary"
         Me.gcSummary.Text = "OCR summary"
         '
@@ -1580,7 +1580,7 @@ Partial Class frmServer
         'tcUsers
         '
         Me.tcUsers.Location = New System.Drawing.Point(10, 8)
-        Me.tcUsers.Size = New System.Drawing.Size(758, 400)
+        Me.tcUsers.Size = New System.Drawing.Size(658, 400)
         Me.tcUsers.Name = "tcUsers"
         '
         'tpGroups
@@ -1591,7 +1591,7 @@ Partial Class frmServer
         'gdGroup
         '
         Me.gdGroup.Location = New System.Drawing.Point(10, 8)
-        Me.gdGroup.Size = New System.Drawing.Size(758, 330)
+        Me.gdGroup.Size = New System.Drawing.Size(658, 330)
         Me.gdGroup.Name = "gdGroup"
         Me.gdGroup.MainView = Me.gvGroup
         Me.gdGroup.ViewCollection.AddRange(New DevExpress.XtraGrid.Views.Base.BaseView() {Me.gvGroup})
@@ -1624,7 +1624,7 @@ Partial Class frmServer
         '
         Me.grpEnableAD.Controls.Add(Me.chkEnableAD)
         Me.grpEnableAD.Location = New System.Drawing.Point(10, 8)
-        Me.grpEnableAD.Size = New System.Drawing.Size(738, 58)
+        Me.grpEnableAD.Size = New System.Drawing.Size(638, 58)
         Me.grpEnableAD.Name = "grpEnableAD"
         Me.grpEnableAD.Text = "Active Directory"
         '
@@ -1639,7 +1639,7 @@ Partial Class frmServer
         '
         Me.grpADSetting.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblADDomain, Me.lblADDomaintxt, Me.lblADServerName, Me.lblADServertxt, Me.lblADPort, Me.lblADPorttxt, Me.lblADUser, Me.lblADUsertxt, Me.lblADPwd, Me.lblADpwdtxt, Me.cmdEditADSetting, Me.btnADSetting})
         Me.grpADSetting.Location = New System.Drawing.Point(10, 74)
-        Me.grpADSetting.Size = New System.Drawing.Size(738, 193)
+        Me.grpADSetting.Size = New System.Drawing.Size(638, 193)
         Me.grpADSetting.Name = "grpADSetting"
         Me.grpADSetting.Text = "Active Directory settings"
         '
@@ -1741,7 +1741,7 @@ Partial Class frmServer
         '
         Me.pnlADSetting.Controls.AddRange(New System.Windows.Forms.Control() {Me.grpEnableAD, Me.grpADSetting})
         Me.pnlADSetting.Location = New System.Drawing.Point(10, 8)
-        Me.pnlADSetting.Size = New System.Drawing.Size(758, 279)
+        Me.pnlADSetting.Size = New System.Drawing.Size(658, 279)
         Me.pnlADSetting.Name = "pnlADSetting"
         Me.pnlADSetting.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -1758,21 +1758,21 @@ Partial Class frmServer
         'tcProfileProperty
         '
         Me.tcProfileProperty.Location = New System.Drawing.Point(10, 8)
-        Me.tcProfileProperty.Size = New System.Drawing.Size(758, 430)
+        Me.tcProfileProperty.Size = New System.Drawing.Size(658, 430)
         Me.tcProfileProperty.Name = "tcProfileProperty"
         '
         'gpUser
         '
         Me.gpUser.Controls.AddRange(New System.Windows.Forms.Control() {Me.gdUserList, Me.btnDelete})
         Me.gpUser.Location = New System.Drawing.Point(10, 8)
-        Me.gpUser.Size = New System.Drawing.Size(758, 401)
+        Me.gpUser.Size = New System.Drawing.Size(658, 401)
         Me.gpUser.Name = "gpUser"
         Me.gpUser.Text = "Connected users"
         '
         'gdUserList
         '
         Me.gdUserList.Location = New System.Drawing.Point(10, 26)
-        Me.gdUserList.Size = New System.Drawing.Size(738, 330)
+        Me.gdUserList.Size = New System.Drawing.Size(638, 330)
         Me.gdUserList.Name = "gdUserList"
         Me.gdUserList.MainView = Me.gvUserList
         Me.gdUserList.ViewCollection.AddRange(New DevExpress.XtraGrid.Views.Base.BaseView() {Me.gvUserList})
@@ -1796,7 +1796,7 @@ Partial Class frmServer
         '
         Me.pnlright.Controls.AddRange(New System.Windows.Forms.Control() {Me.cmdNewWatchFolder, Me.cmdEditWatchFolder, Me.cmdDelWatchFolder})
         Me.pnlright.Location = New System.Drawing.Point(10, 346)
-        Me.pnlright.Size = New System.Drawing.Size(758, 45)
+        Me.pnlright.Size = New System.Drawing.Size(658, 45)
         Me.pnlright.Name = "pnlright"
         Me.pnlright.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -1829,7 +1829,7 @@ Partial Class frmServer
         'gdSWF
         '
         Me.gdSWF.Location = New System.Drawing.Point(10, 8)
-        Me.gdSWF.Size = New System.Drawing.Size(758, 330)
+        Me.gdSWF.Size = New System.Drawing.Size(658, 330)
         Me.gdSWF.Name = "gdSWF"
         Me.gdSWF.MainView = Me.gvSWF
         Me.gdSWF.ViewCollection.AddRange(New DevExpress.XtraGrid.Views.Base.BaseView() {Me.gvSWF})
@@ -1841,7 +1841,7 @@ Partial Class frmServer
         '
         Me.grpRestore.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblRestoreLocation, Me.txtRestoreLocation, Me.btnBrowseLocation, Me.lblRestoreFullBackup, Me.cmbFullRestoreFile, Me.lblRestoreIncrBackup, Me.cmbIncRestoreFile, Me.btnRestore, Me.lblRbstatus})
         Me.grpRestore.Location = New System.Drawing.Point(10, 8)
-        Me.grpRestore.Size = New System.Drawing.Size(738, 152)
+        Me.grpRestore.Size = New System.Drawing.Size(638, 152)
         Me.grpRestore.Name = "grpRestore"
         Me.grpRestore.Text = "Restore"
         '
@@ -1913,7 +1913,7 @@ Partial Class frmServer
         '
         Me.pnlRestoreMesssage.Controls.Add(Me.lblRestore)
         Me.pnlRestoreMesssage.Location = New System.Drawing.Point(10, 8)
-        Me.pnlRestoreMesssage.Size = New System.Drawing.Size(738, 38)
+        Me.pnlRestoreMesssage.Size = New System.Drawing.Size(638, 38)
         Me.pnlRestoreMesssage.Name = "pnlRestoreMesssage"
         Me.pnlRestoreMesssage.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -1929,7 +1929,7 @@ Partial Class frmServer
         '
         Me.pnlRestoremain.Controls.AddRange(New System.Windows.Forms.Control() {Me.grpRestore, Me.pnlRestoreMesssage})
         Me.pnlRestoremain.Location = New System.Drawing.Point(10, 8)
-        Me.pnlRestoremain.Size = New System.Drawing.Size(758, 172)
+        Me.pnlRestoremain.Size = New System.Drawing.Size(658, 172)
         Me.pnlRestoremain.Name = "pnlRestoremain"
         Me.pnlRestoremain.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -1942,7 +1942,7 @@ Partial Class frmServer
         '
         Me.pnlAudit.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label3, Me.dtpTrailFrom, Me.Label4, Me.dtpTrailto, Me.Label5, Me.chkUser, Me.LabelControl5, Me.chkAudit, Me.Label6, Me.txtDocsLocation, Me.btnAuditBrowse, Me.Label7, Me.btnAuditQuery})
         Me.pnlAudit.Location = New System.Drawing.Point(10, 8)
-        Me.pnlAudit.Size = New System.Drawing.Size(738, 180)
+        Me.pnlAudit.Size = New System.Drawing.Size(638, 180)
         Me.pnlAudit.Name = "pnlAudit"
         Me.pnlAudit.Text = "Audit trail"
         '
@@ -2047,7 +2047,7 @@ Partial Class frmServer
         '
         Me.pnlAuditNote.Controls.Add(Me.lblATNote)
         Me.pnlAuditNote.Location = New System.Drawing.Point(10, 196)
-        Me.pnlAuditNote.Size = New System.Drawing.Size(738, 38)
+        Me.pnlAuditNote.Size = New System.Drawing.Size(638, 38)
         Me.pnlAuditNote.Name = "pnlAuditNote"
         Me.pnlAuditNote.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -2063,7 +2063,7 @@ Partial Class frmServer
         '
         Me.pnlAuditmain.Controls.AddRange(New System.Windows.Forms.Control() {Me.pnlAudit, Me.pnlAuditNote, Me.PanelControl8})
         Me.pnlAuditmain.Location = New System.Drawing.Point(10, 8)
-        Me.pnlAuditmain.Size = New System.Drawing.Size(758, 274)
+        Me.pnlAuditmain.Size = New System.Drawing.Size(658, 274)
         Me.pnlAuditmain.Name = "pnlAuditmain"
         Me.pnlAuditmain.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -2084,7 +2084,7 @@ Partial Class frmServer
         '
         Me.PanelControl4.Controls.AddRange(New System.Windows.Forms.Control() {Me.chkEnableEmailAlerts, Me.LabelControl6, Me.txtEmailCheckFreq, Me.LabelControl19})
         Me.PanelControl4.Location = New System.Drawing.Point(10, 8)
-        Me.PanelControl4.Size = New System.Drawing.Size(758, 66)
+        Me.PanelControl4.Size = New System.Drawing.Size(658, 66)
         Me.PanelControl4.Name = "PanelControl4"
         Me.PanelControl4.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -2121,7 +2121,7 @@ Partial Class frmServer
         '
         Me.grpServerEmail.Controls.AddRange(New System.Windows.Forms.Control() {Me.LabelControl12, Me.txtTO, Me.chkAlertServiceDown, Me.chkAlertSchdBkp, Me.chkAlertSchdBkpFailure, Me.chkAlertExport, Me.txtExpDocCount, Me.btnApplyEmailAlert})
         Me.grpServerEmail.Location = New System.Drawing.Point(10, 82)
-        Me.grpServerEmail.Size = New System.Drawing.Size(758, 203)
+        Me.grpServerEmail.Size = New System.Drawing.Size(658, 203)
         Me.grpServerEmail.Name = "grpServerEmail"
         Me.grpServerEmail.Text = "Server alerts"
         '
@@ -2184,7 +2184,7 @@ Partial Class frmServer
         '
         Me.grpClientEmail.Controls.Add(Me.chkClientSideAlert)
         Me.grpClientEmail.Location = New System.Drawing.Point(10, 293)
-        Me.grpClientEmail.Size = New System.Drawing.Size(758, 58)
+        Me.grpClientEmail.Size = New System.Drawing.Size(658, 58)
         Me.grpClientEmail.Name = "grpClientEmail"
         Me.grpClientEmail.Text = "Client alerts"
         '
@@ -2199,7 +2199,7 @@ Partial Class frmServer
         '
         Me.grpbroadcast.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblBroadcast, Me.btnBroadcast})
         Me.grpbroadcast.Location = New System.Drawing.Point(10, 359)
-        Me.grpbroadcast.Size = New System.Drawing.Size(758, 63)
+        Me.grpbroadcast.Size = New System.Drawing.Size(658, 63)
         Me.grpbroadcast.Name = "grpbroadcast"
         Me.grpbroadcast.Text = "Broadcast"
         '
@@ -2227,7 +2227,7 @@ Partial Class frmServer
         '
         Me.PanelControl10.Controls.AddRange(New System.Windows.Forms.Control() {Me.blbEmailsetup, Me.lblSenderName, Me.txtSenderName, Me.lblsenderEmail, Me.txtSender, Me.LabelControl18, Me.txtSMTPName, Me.lblEmailPort, Me.txtPortNo, Me.LabelControl17, Me.txtSMTPUserName, Me.LabelControl16, Me.txtSMTPPwd, Me.chkEnabledSSL, Me.btnSaveSMTP, Me.btnTest, Me.LabelControl14})
         Me.PanelControl10.Location = New System.Drawing.Point(10, 8)
-        Me.PanelControl10.Size = New System.Drawing.Size(758, 293)
+        Me.PanelControl10.Size = New System.Drawing.Size(658, 293)
         Me.PanelControl10.Name = "PanelControl10"
         Me.PanelControl10.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -2361,7 +2361,7 @@ Partial Class frmServer
         '
         Me.grpIndexingOption.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblFSService, Me.lblStatusFS, Me.lblFTEnable, Me.lblEnableDisable, Me.cmdEnableDisable, Me.lblRebuild, Me.cmdRebuild, Me.lnkIndexingTrouble})
         Me.grpIndexingOption.Location = New System.Drawing.Point(10, 8)
-        Me.grpIndexingOption.Size = New System.Drawing.Size(758, 150)
+        Me.grpIndexingOption.Size = New System.Drawing.Size(658, 150)
         Me.grpIndexingOption.Name = "grpIndexingOption"
         Me.grpIndexingOption.Text = "Indexing"
         '
@@ -2435,14 +2435,14 @@ Partial Class frmServer
         '
         Me.grpDocumentType.Controls.Add(Me.gdDocType)
         Me.grpDocumentType.Location = New System.Drawing.Point(10, 166)
-        Me.grpDocumentType.Size = New System.Drawing.Size(758, 198)
+        Me.grpDocumentType.Size = New System.Drawing.Size(658, 198)
         Me.grpDocumentType.Name = "grpDocumentType"
         Me.grpDocumentType.Text = "Document types"
         '
         'gdDocType
         '
         Me.gdDocType.Location = New System.Drawing.Point(10, 26)
-        Me.gdDocType.Size = New System.Drawing.Size(738, 160)
+        Me.gdDocType.Size = New System.Drawing.Size(638, 160)
         Me.gdDocType.Name = "gdDocType"
         Me.gdDocType.MainView = Me.gvDocType
         Me.gdDocType.ViewCollection.AddRange(New DevExpress.XtraGrid.Views.Base.BaseView() {Me.gvDocType})
@@ -2454,7 +2454,7 @@ Partial Class frmServer
         '
         Me.grpFullTextHelp.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblInstalliFilter, Me.lblSteps, Me.cmdReload, Me.lblReload, Me.Label9})
         Me.grpFullTextHelp.Location = New System.Drawing.Point(10, 372)
-        Me.grpFullTextHelp.Size = New System.Drawing.Size(758, 115)
+        Me.grpFullTextHelp.Size = New System.Drawing.Size(658, 115)
         Me.grpFullTextHelp.Name = "grpFullTextHelp"
         Me.grpFullTextHelp.Text = "Document filters"
         '
@@ -2510,7 +2510,7 @@ Partial Class frmServer
         '
         Me.grpRetention.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblRetention, Me.cmdRetentionOpen})
         Me.grpRetention.Location = New System.Drawing.Point(10, 8)
-        Me.grpRetention.Size = New System.Drawing.Size(758, 63)
+        Me.grpRetention.Size = New System.Drawing.Size(658, 63)
         Me.grpRetention.Name = "grpRetention"
         Me.grpRetention.Text = "Records retention"
         '
@@ -2539,7 +2539,7 @@ Partial Class frmServer
         '
         Me.grpMnualExport.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblExpLocation, Me.txtExportLocation, Me.cmdExportLocation, Me.chkExport, Me.cmdExport})
         Me.grpMnualExport.Location = New System.Drawing.Point(10, 34)
-        Me.grpMnualExport.Size = New System.Drawing.Size(738, 124)
+        Me.grpMnualExport.Size = New System.Drawing.Size(638, 124)
         Me.grpMnualExport.Name = "grpMnualExport"
         Me.grpMnualExport.Text = "Manual export"
         '
@@ -2582,7 +2582,7 @@ Partial Class frmServer
         '
         Me.pnlExportNote.Controls.Add(Me.lblExpNote)
         Me.pnlExportNote.Location = New System.Drawing.Point(10, 118)
-        Me.pnlExportNote.Size = New System.Drawing.Size(718, 38)
+        Me.pnlExportNote.Size = New System.Drawing.Size(618, 38)
         Me.pnlExportNote.Name = "pnlExportNote"
         Me.pnlExportNote.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -2598,7 +2598,7 @@ Partial Class frmServer
         '
         Me.grpScheExport.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblScheExpLocation, Me.txtScheExport, Me.cmdScheExpLocation, Me.lblExportSchedule, Me.lblScheExports, Me.cmdSetExpSchedule, Me.cmdDeleteExpSchedule, Me.pnlExportNote})
         Me.grpScheExport.Location = New System.Drawing.Point(10, 166)
-        Me.grpScheExport.Size = New System.Drawing.Size(738, 168)
+        Me.grpScheExport.Size = New System.Drawing.Size(638, 168)
         Me.grpScheExport.Name = "grpScheExport"
         Me.grpScheExport.Text = "Scheduled export"
         '
@@ -2657,7 +2657,7 @@ Partial Class frmServer
         '
         Me.gcRExport.Controls.AddRange(New System.Windows.Forms.Control() {Me.ceRealtime, Me.Label1, Me.TextEdit1, Me.btnRealtimeBrowse, Me.lblRealtimeNote})
         Me.gcRExport.Location = New System.Drawing.Point(10, 342)
-        Me.gcRExport.Size = New System.Drawing.Size(738, 117)
+        Me.gcRExport.Size = New System.Drawing.Size(638, 117)
         Me.gcRExport.Name = "gcRExport"
         Me.gcRExport.Text = "Realtime export"
         '
@@ -2702,7 +2702,7 @@ Partial Class frmServer
         '
         Me.pnlExport.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblExport, Me.grpMnualExport, Me.grpScheExport, Me.gcRExport})
         Me.pnlExport.Location = New System.Drawing.Point(10, 8)
-        Me.pnlExport.Size = New System.Drawing.Size(758, 471)
+        Me.pnlExport.Size = New System.Drawing.Size(658, 471)
         Me.pnlExport.Name = "pnlExport"
         Me.pnlExport.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -2724,7 +2724,7 @@ Partial Class frmServer
         '
         Me.grpReports.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblExtReport, Me.btnExtReport, Me.lblCabinetReport, Me.btnCabinetReport, Me.lblOCRSummary, Me.btnOCRReport, Me.lblOwnWiseReport, Me.cmdOwnerReport, Me.lblCheckedoutByUserReport, Me.btnCheckedoutReport, Me.chkCheckedOutOwner, Me.lblAssignProfile, Me.btnAssignedProfileReport, Me.chkAssignProfile, Me.lblVersions, Me.btnVersionReport, Me.spnVersion, Me.lblCheckoutFileList, Me.btnCheckoutFileReport})
         Me.grpReports.Location = New System.Drawing.Point(10, 8)
-        Me.grpReports.Size = New System.Drawing.Size(738, 294)
+        Me.grpReports.Size = New System.Drawing.Size(638, 294)
         Me.grpReports.Name = "grpReports"
         Me.grpReports.Text = "Reports"
         '
@@ -2870,7 +2870,7 @@ Partial Class frmServer
         '
         Me.pnlReports.Controls.AddRange(New System.Windows.Forms.Control() {Me.grpReports, Me.lblList, Me.lblCount, Me.grdReport, Me.LabelControl7})
         Me.pnlReports.Location = New System.Drawing.Point(10, 8)
-        Me.pnlReports.Size = New System.Drawing.Size(758, 524)
+        Me.pnlReports.Size = New System.Drawing.Size(658, 524)
         Me.pnlReports.Name = "pnlReports"
         Me.pnlReports.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -2893,7 +2893,7 @@ Partial Class frmServer
         'grdReport
         '
         Me.grdReport.Location = New System.Drawing.Point(10, 336)
-        Me.grdReport.Size = New System.Drawing.Size(738, 150)
+        Me.grdReport.Size = New System.Drawing.Size(638, 150)
         Me.grdReport.Name = "grdReport"
         Me.grdReport.MainView = Me.gvReport
         Me.grdReport.ViewCollection.AddRange(New DevExpress.XtraGrid.Views.Base.BaseView() {Me.gvReport})
@@ -2918,7 +2918,7 @@ Partial Class frmServer
         '
         Me.grpThemes.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblTheme, Me.popUpConThemes})
         Me.grpThemes.Location = New System.Drawing.Point(10, 26)
-        Me.grpThemes.Size = New System.Drawing.Size(738, 58)
+        Me.grpThemes.Size = New System.Drawing.Size(638, 58)
         Me.grpThemes.Name = "grpThemes"
         Me.grpThemes.Text = "Theme"
         '
@@ -2940,7 +2940,7 @@ Partial Class frmServer
         '
         Me.chkStartupLogin.Controls.AddRange(New System.Windows.Forms.Control() {Me.chkStartup, Me.CheckEdit1})
         Me.chkStartupLogin.Location = New System.Drawing.Point(10, 26)
-        Me.chkStartupLogin.Size = New System.Drawing.Size(718, 40)
+        Me.chkStartupLogin.Size = New System.Drawing.Size(618, 40)
         Me.chkStartupLogin.Name = "chkStartupLogin"
         Me.chkStartupLogin.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -2963,7 +2963,7 @@ Partial Class frmServer
         '
         Me.grpStartUp.Controls.AddRange(New System.Windows.Forms.Control() {Me.chkStartupLogin, Me.Label2, Me.rdoExit})
         Me.grpStartUp.Location = New System.Drawing.Point(10, 92)
-        Me.grpStartUp.Size = New System.Drawing.Size(738, 111)
+        Me.grpStartUp.Size = New System.Drawing.Size(638, 111)
         Me.grpStartUp.Name = "grpStartUp"
         Me.grpStartUp.Text = "Start-up"
         '
@@ -2986,7 +2986,7 @@ Partial Class frmServer
         '
         Me.grpVersion.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblVersion, Me.txtVersion, Me.LabelControl8, Me.RadioGroup1, Me.LabelControl9, Me.Label8})
         Me.grpVersion.Location = New System.Drawing.Point(10, 211)
-        Me.grpVersion.Size = New System.Drawing.Size(738, 117)
+        Me.grpVersion.Size = New System.Drawing.Size(638, 117)
         Me.grpVersion.Name = "grpVersion"
         Me.grpVersion.Text = "Version retention"
         '
@@ -3039,7 +3039,7 @@ Partial Class frmServer
         '
         Me.gcFilePurge.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblFilePurge, Me.btnFilePurge})
         Me.gcFilePurge.Location = New System.Drawing.Point(10, 336)
-        Me.gcFilePurge.Size = New System.Drawing.Size(738, 63)
+        Me.gcFilePurge.Size = New System.Drawing.Size(638, 63)
         Me.gcFilePurge.Name = "gcFilePurge"
         Me.gcFilePurge.Text = "File purge"
         '
@@ -3063,7 +3063,7 @@ Partial Class frmServer
         '
         Me.PanelControl1.Controls.AddRange(New System.Windows.Forms.Control() {Me.Services, Me.SimpleButton4, Me.SimpleButton5, Me.SimpleButton1, Me.SimpleButton6, Me.SimpleButton7, Me.SimpleButton8, Me.SimpleButton9, Me.SimpleButton10})
         Me.PanelControl1.Location = New System.Drawing.Point(10, 407)
-        Me.PanelControl1.Size = New System.Drawing.Size(738, 78)
+        Me.PanelControl1.Size = New System.Drawing.Size(638, 78)
         Me.PanelControl1.Name = "PanelControl1"
         Me.PanelControl1.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         Me.PanelControl1.Visible = False
@@ -3130,7 +3130,7 @@ Partial Class frmServer
         '
         Me.grpOther.Controls.AddRange(New System.Windows.Forms.Control() {Me.grpThemes, Me.grpStartUp, Me.grpVersion, Me.gcFilePurge, Me.PanelControl1})
         Me.grpOther.Location = New System.Drawing.Point(10, 8)
-        Me.grpOther.Size = New System.Drawing.Size(758, 497)
+        Me.grpOther.Size = New System.Drawing.Size(658, 497)
         Me.grpOther.Name = "grpOther"
         Me.grpOther.Text = "Others"
         '
@@ -3143,7 +3143,7 @@ Partial Class frmServer
         '
         Me.grpLicenceinfo.Controls.AddRange(New System.Windows.Forms.Control() {Me.lbllicenseTo, Me.lblLicense, Me.lblLicenseKey, Me.lblkey, Me.lblTotalUser, Me.lblUser, Me.lblInUse, Me.lblUserLogin, Me.lblDays, Me.lblDaysRemaing, Me.cmdActivate, Me.hplnkPurchase})
         Me.grpLicenceinfo.Location = New System.Drawing.Point(10, 8)
-        Me.grpLicenceinfo.Size = New System.Drawing.Size(758, 193)
+        Me.grpLicenceinfo.Size = New System.Drawing.Size(658, 193)
         Me.grpLicenceinfo.Name = "grpLicenceinfo"
         Me.grpLicenceinfo.Text = "Licence"
         '
@@ -3255,14 +3255,14 @@ Partial Class frmServer
         '
         Me.pnlKeys.Controls.Add(Me.gcLicense)
         Me.pnlKeys.Location = New System.Drawing.Point(10, 209)
-        Me.pnlKeys.Size = New System.Drawing.Size(758, 168)
+        Me.pnlKeys.Size = New System.Drawing.Size(658, 168)
         Me.pnlKeys.Name = "pnlKeys"
         Me.pnlKeys.Text = "Keys"
         '
         'gcLicense
         '
         Me.gcLicense.Location = New System.Drawing.Point(10, 26)
-        Me.gcLicense.Size = New System.Drawing.Size(738, 130)
+        Me.gcLicense.Size = New System.Drawing.Size(638, 130)
         Me.gcLicense.Name = "gcLicense"
         Me.gcLicense.MainView = Me.gvLicense
         Me.gcLicense.ViewCollection.AddRange(New DevExpress.XtraGrid.Views.Base.BaseView() {Me.gvLicense})
@@ -3274,7 +3274,7 @@ Partial Class frmServer
         '
         Me.grpOCRLiceseInfo.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblOCRLicenseKey, Me.lblOCRPageRemaning, Me.lblOCRKey_Page, Me.cmdOCRActivate, Me.hplnkOCRPurchase})
         Me.grpOCRLiceseInfo.Location = New System.Drawing.Point(10, 385)
-        Me.grpOCRLiceseInfo.Size = New System.Drawing.Size(758, 89)
+        Me.grpOCRLiceseInfo.Size = New System.Drawing.Size(658, 89)
         Me.grpOCRLiceseInfo.Name = "grpOCRLiceseInfo"
         Me.grpOCRLiceseInfo.Text = "OCR licence"
         '
@@ -3328,7 +3328,7 @@ Partial Class frmServer
         '
         Me.grphelp.Controls.AddRange(New System.Windows.Forms.Control() {Me.PictOnline, Me.lnkOnlineHelp, Me.lblOnlineHelp, Me.PictClientHelp, Me.lnkClientConn, Me.lblClientHelp, Me.PictFulltext, Me.lnkFullText, Me.lblFulltexhelp, Me.PictSupport, Me.lnkOpenSupportticket, Me.lblSupport, Me.PictResources, Me.lnkOthersRes, Me.lblResourcesHelp, Me.PictWhatsnew, Me.lnkWhatsnew, Me.lblwhatsnew})
         Me.grphelp.Location = New System.Drawing.Point(10, 8)
-        Me.grphelp.Size = New System.Drawing.Size(758, 270)
+        Me.grphelp.Size = New System.Drawing.Size(658, 270)
         Me.grphelp.Name = "grphelp"
         Me.grphelp.Text = "Help"
         '
@@ -3467,7 +3467,7 @@ Partial Class frmServer
         '
         Me.grpAbout.Controls.AddRange(New System.Windows.Forms.Control() {Me.PictureEdit1, Me.lblAbout})
         Me.grpAbout.Location = New System.Drawing.Point(10, 8)
-        Me.grpAbout.Size = New System.Drawing.Size(758, 102)
+        Me.grpAbout.Size = New System.Drawing.Size(658, 102)
         Me.grpAbout.Name = "grpAbout"
         Me.grpAbout.Text = "About"
         '
@@ -3489,7 +3489,7 @@ Partial Class frmServer
         '
         Me.pnlDistributor.Controls.Add(Me.LabelControl4)
         Me.pnlDistributor.Location = New System.Drawing.Point(10, 118)
-        Me.pnlDistributor.Size = New System.Drawing.Size(758, 38)
+        Me.pnlDistributor.Size = New System.Drawing.Size(658, 38)
         Me.pnlDistributor.Name = "pnlDistributor"
         Me.pnlDistributor.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -3555,7 +3555,7 @@ Partial Class frmServer
         'gdUsers
         '
         Me.gdUsers.Location = New System.Drawing.Point(10, 8)
-        Me.gdUsers.Size = New System.Drawing.Size(734, 300)
+        Me.gdUsers.Size = New System.Drawing.Size(634, 300)
         Me.gdUsers.Name = "gdUsers"
         Me.gdUsers.MainView = Me.gvUsers
         Me.gdUsers.ViewCollection.AddRange(New DevExpress.XtraGrid.Views.Base.BaseView() {Me.gvUsers})
@@ -3593,7 +3593,7 @@ Partial Class frmServer
         'gdADUsers
         '
         Me.gdADUsers.Location = New System.Drawing.Point(10, 8)
-        Me.gdADUsers.Size = New System.Drawing.Size(734, 300)
+        Me.gdADUsers.Size = New System.Drawing.Size(634, 300)
         Me.gdADUsers.Name = "gdADUsers"
         Me.gdADUsers.MainView = Me.gvADUsers
         Me.gdADUsers.ViewCollection.AddRange(New DevExpress.XtraGrid.Views.Base.BaseView() {Me.gvADUsers})
@@ -3617,7 +3617,7 @@ Partial Class frmServer
         'gdProfile
         '
         Me.gdProfile.Location = New System.Drawing.Point(10, 8)
-        Me.gdProfile.Size = New System.Drawing.Size(734, 320)
+        Me.gdProfile.Size = New System.Drawing.Size(634, 320)
         Me.gdProfile.Name = "gdProfile"
         Me.gdProfile.MainView = Me.gvProfile
         Me.gdProfile.ViewCollection.AddRange(New DevExpress.XtraGrid.Views.Base.BaseView() {Me.gvProfile})
@@ -3655,7 +3655,7 @@ Partial Class frmServer
         'gdProperty
         '
         Me.gdProperty.Location = New System.Drawing.Point(10, 8)
-        Me.gdProperty.Size = New System.Drawing.Size(734, 320)
+        Me.gdProperty.Size = New System.Drawing.Size(634, 320)
         Me.gdProperty.Name = "gdProperty"
         Me.gdProperty.MainView = Me.gvProperty
         Me.gdProperty.ViewCollection.AddRange(New DevExpress.XtraGrid.Views.Base.BaseView() {Me.gvProperty})
@@ -3688,7 +3688,7 @@ Partial Class frmServer
         '
         Me.PanelControl5.Controls.AddRange(New System.Windows.Forms.Control() {Me.lblProfile, Me.cmbProfile, Me.lblExportType, Me.cmbExportType, Me.btnExportTo})
         Me.PanelControl5.Location = New System.Drawing.Point(10, 26)
-        Me.PanelControl5.Size = New System.Drawing.Size(714, 45)
+        Me.PanelControl5.Size = New System.Drawing.Size(614, 45)
         Me.PanelControl5.Name = "PanelControl5"
         Me.PanelControl5.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder
         '
@@ -3731,7 +3731,7 @@ Partial Class frmServer
         '
         Me.grpExportTo.Controls.Add(Me.PanelControl5)
         Me.grpExportTo.Location = New System.Drawing.Point(10, 8)
-        Me.grpExportTo.Size = New System.Drawing.Size(734, 83)
+        Me.grpExportTo.Size = New System.Drawing.Size(634, 83)
         Me.grpExportTo.Name = "grpExportTo"
         Me.grpExportTo.Text = "Export a profile's documents"
         '
@@ -3744,7 +3744,7 @@ Partial Class frmServer
         'grdExport
         '
         Me.grdExport.Location = New System.Drawing.Point(10, 99)
-        Me.grdExport.Size = New System.Drawing.Size(734, 270)
+        Me.grdExport.Size = New System.Drawing.Size(634, 270)
         Me.grdExport.Name = "grdExport"
         Me.grdExport.MainView = Me.gvExport
         Me.grdExport.ViewCollection.AddRange(New DevExpress.XtraGrid.Views.Base.BaseView() {Me.gvExport})
@@ -3758,7 +3758,7 @@ Partial Class frmServer
         Me.tcServer.Location = New System.Drawing.Point(0, 0)
         Me.tcServer.Name = "tcServer"
         Me.tcServer.ShowTabHeader = DevExpress.Utils.DefaultBoolean.[False]
-        Me.tcServer.Size = New System.Drawing.Size(778, 700)
+        Me.tcServer.Size = New System.Drawing.Size(678, 620)
         Me.tcServer.TabPages.AddRange(New DevExpress.XtraTab.XtraTabPage() {Me.tpService, Me.tpRepository, Me.tpBackupRestore, Me.tpOCR, Me.tpUsers, Me.tpGroups, Me.tpADSetting, Me.tpProfile, Me.tpClient, Me.tpWatchFolder, Me.tpRestore, Me.tpAuditTrail, Me.tpEmailAlerts, Me.tpEmailSetup, Me.tpFulltextSearch, Me.tpRetention, Me.tpExport, Me.tpReports, Me.tpOthers, Me.tpLicence, Me.tpHelp, Me.tpAbout})
         Me.tpService.Name = "tpService"
         Me.tpService.Tag = "SERVICE"
@@ -4057,11 +4057,11 @@ Partial Class frmServer
         '
         Me.btnLogout.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.btnLogout.Name = "btnLogout"
-        Me.btnLogout.Size = New System.Drawing.Size(200, 28)
+        Me.btnLogout.Size = New System.Drawing.Size(180, 28)
         Me.btnLogout.Text = "Log out"
         Me.btnExit.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.btnExit.Name = "btnExit"
-        Me.btnExit.Size = New System.Drawing.Size(200, 28)
+        Me.btnExit.Size = New System.Drawing.Size(180, 28)
         Me.btnExit.Text = "Exit"
         '
         'pnlLeft
@@ -4071,7 +4071,7 @@ Partial Class frmServer
         Me.pnlLeft.Controls.Add(Me.btnExit)
         Me.pnlLeft.Dock = System.Windows.Forms.DockStyle.Left
         Me.pnlLeft.Name = "pnlLeft"
-        Me.pnlLeft.Size = New System.Drawing.Size(200, 700)
+        Me.pnlLeft.Size = New System.Drawing.Size(180, 620)
         '
         'pnlServerManager
         '
@@ -4083,7 +4083,7 @@ Partial Class frmServer
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(1000, 700)
+        Me.ClientSize = New System.Drawing.Size(870, 620)
         Me.Controls.Add(Me.pnlServerManager)
         Me.Controls.Add(Me.pnlLeft)
         Me.Controls.Add(Me.PopupContainerControlThemes)
