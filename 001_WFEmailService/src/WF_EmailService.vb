@@ -1009,7 +1009,7 @@ Partial Public Class WF_Email
                                                     sVal1.Add(System.DBNull.Value)
                                                 End If
                                                 iLen1.Add(1)
-                                                iDataType2.Add(SqlDbType.VarChar)
+                                                iDataType2.Add(SqlDbType.NVarChar)
                                                 iDataType3.Add(1000)
 
                                                 ' With KEEPORIGINALDATE the file's own created,
