@@ -160,34 +160,48 @@ namespace DevExpress.XtraEditors.Repository
         object dataSource; string displayMember = "", valueMember = "";
         public RepositoryItemCheckedComboBoxEdit() { Items.Changed = OnPropertiesChanged; }
         public override BaseEdit CreateEditor() => new CheckedComboBoxEdit();
+        /// <summary>The items; with a DataSource, one item per row (ValueMember, DisplayMember).</summary>
         public CheckedListBoxItemCollection Items { get; } = new CheckedListBoxItemCollection();
-        public object DataSource { get => dataSource; set { dataSource = value; OnPropertiesChanged(); } }
-        public string DisplayMember { get => displayMember; set { displayMember = value ?? ""; OnPropertiesChanged(); } }
-        public string ValueMember { get => valueMember; set { valueMember = value ?? ""; OnPropertiesChanged(); } }
+        public object DataSource { get => dataSource; set { dataSource = value; LoadItems(); } }
+        public string DisplayMember { get => displayMember; set { displayMember = value ?? ""; LoadItems(); } }
+        public string ValueMember { get => valueMember; set { valueMember = value ?? ""; LoadItems(); } }
         public char SeparatorChar { get; set; } = ',';
         public bool SelectAllItemVisible { get; set; } = true;
         public string SelectAllItemCaption { get; set; } = "(Select All)";
         public int DropDownRows { get; set; } = 7;
 
-        /// <summary>The items shown: the data source's rows when set, else Items.</summary>
-        public List<CheckedListBoxItem> GetItems()
+        void LoadItems()
         {
-            if (dataSource == null) return new List<CheckedListBoxItem>(Items);
-            var l = new List<CheckedListBoxItem>();
+            if (dataSource == null) { OnPropertiesChanged(); return; }
             var tmp = new RepositoryItemLookUpEditBase { DataSource = dataSource };
+            var l = new List<CheckedListBoxItem>();
             foreach (var r in tmp.GetRows())
                 l.Add(new CheckedListBoxItem(RepositoryItemLookUpEditBase.GetField(r, valueMember), Convert.ToString(RepositoryItemLookUpEditBase.GetField(r, displayMember))));
-            return l;
+            Items.BeginUpdate(); Items.Clear(); Items.AddRange(l); Items.EndUpdate();
+        }
+        /// <summary>The values of the checked items joined by SeparatorChar.</summary>
+        public string GetCheckedValues()
+        {
+            var vals = new List<string>();
+            foreach (var i in Items) if (i.CheckState == CheckState.Checked) vals.Add(Convert.ToString(i.Value));
+            return string.Join(SeparatorChar + " ", vals);
+        }
+        /// <summary>Checks the items whose values an EditValue names.</summary>
+        internal void CheckByValue(object editValue)
+        {
+            var values = new HashSet<string>();
+            if (editValue != null && !(editValue is DBNull)) foreach (var v in editValue.ToString().Split(SeparatorChar)) values.Add(v.Trim());
+            foreach (var i in Items) i.CheckState = values.Contains(Convert.ToString(i.Value)) ? CheckState.Checked : CheckState.Unchecked;
         }
         public override string GetDisplayText(FormatInfo format, object editValue)
         {
             if (editValue == null || editValue is DBNull || editValue.ToString() == "") return NullText;
             var shown = new List<string>();
-            var items = GetItems();
             foreach (var part in editValue.ToString().Split(SeparatorChar))
             {
                 var v = part.Trim();
-                var it = items.Find(i => Convert.ToString(i.Value) == v);
+                CheckedListBoxItem it = null;
+                foreach (var i in Items) if (Convert.ToString(i.Value) == v) { it = i; break; }
                 shown.Add(it != null ? it.ToString() : v);
             }
             return string.Join(SeparatorChar + " ", shown);
@@ -595,8 +609,10 @@ namespace DevExpress.XtraEditors
             Properties.RaiseCloseUp(this, e);
             popup.Hide();
             if (e.AcceptValue) EditValue = e.Value;
+            OnPopupClosed(e.AcceptValue);
             Properties.RaiseClosed(this, new ClosedEventArgs(mode));
         }
+        protected virtual void OnPopupClosed(bool accepted) { }
         protected override void OnEditorButtonClick(EditorButton b)
         {
             base.OnEditorButtonClick(b);
@@ -805,29 +821,33 @@ namespace DevExpress.XtraEditors
     public class CheckedComboBoxEdit : PopupBaseEdit
     {
         CheckedListBoxControl list;
+        CheckState[] before;
         public CheckedComboBoxEdit() { Box.ReadOnly = true; }
         protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemCheckedComboBoxEdit();
         public new RepositoryItemCheckedComboBoxEdit Properties => (RepositoryItemCheckedComboBoxEdit)PropertiesCore;
         protected override bool ShowOkCancel => true;
         protected override Control CreatePopupContent() => list = new CheckedListBoxControl { CheckOnClick = true };
+        /// <summary>The list shows Properties.Items themselves, checked as EditValue says.</summary>
         protected override void BeforePopup(PopupContainerForm f)
         {
+            Properties.CheckByValue(EditValue);
+            before = new CheckState[Properties.Items.Count];
+            for (int i = 0; i < before.Length; i++) before[i] = Properties.Items[i].CheckState;
             list.Items.Clear();
-            var values = new HashSet<string>();
-            if (EditValue != null && !(EditValue is DBNull)) foreach (var v in EditValue.ToString().Split(Properties.SeparatorChar)) values.Add(v.Trim());
-            foreach (var i in Properties.GetItems())
-                list.Items.Add(new CheckedListBoxItem(i.Value, i.ToString(), values.Contains(Convert.ToString(i.Value)) ? CheckState.Checked : CheckState.Unchecked, i.Enabled));
+            list.Items.AddRange(Properties.Items);
         }
-        protected override object GetPopupValue()
+        protected override object GetPopupValue() => Properties.GetCheckedValues();
+        protected override void OnPopupClosed(bool accepted)
         {
-            var vals = new List<string>();
-            foreach (var i in list.Items) if (i.CheckState == CheckState.Checked) vals.Add(Convert.ToString(i.Value));
-            return string.Join(Properties.SeparatorChar + " ", vals);
+            if (!accepted && before != null && before.Length == Properties.Items.Count)
+                for (int i = 0; i < before.Length; i++) Properties.Items[i].CheckState = before[i];
         }
+        protected override void UpdateDisplay() { Properties.CheckByValue(EditValue); base.UpdateDisplay(); }
         protected override string DisplayTextFor(object value) => Properties.GetDisplayText(null, value);
         public void SetEditValue(object value) => EditValue = value;
-        public void CheckAll() { var l = new List<string>(); foreach (var i in Properties.GetItems()) l.Add(Convert.ToString(i.Value)); EditValue = string.Join(Properties.SeparatorChar + " ", l); }
-        public void RefreshEditValue() => UpdateDisplay();
+        public void CheckAll() { foreach (var i in Properties.Items) i.CheckState = CheckState.Checked; EditValue = Properties.GetCheckedValues(); }
+        /// <summary>Takes the items' check states (set by code) into EditValue.</summary>
+        public void RefreshEditValue() => EditValue = Properties.GetCheckedValues();
     }
 
     /// <summary>The panel a PopupContainerEdit drops down.</summary>
