@@ -56,7 +56,25 @@ namespace DevExpress.XtraGrid
             Controls.Add(FooterLabel);
             findBox.TextChanged += (s, e) => (mainView as DevExpress.XtraGrid.Views.Base.ColumnView)?.ApplyFindFilter(findBox.Text);
             Size = new Size(400, 200);
+            // The inner grid's mouse and key events are the GridControl's own (points in its client space).
+            Grid.MouseDown += (s, e) => OnMouseDown(ToOwner(e));
+            Grid.MouseUp += (s, e) => OnMouseUp(ToOwner(e));
+            Grid.MouseMove += (s, e) => OnMouseMove(ToOwner(e));
+            Grid.MouseWheel += (s, e) => OnMouseWheel(ToOwner(e));
+            Grid.MouseClick += (s, e) => OnClick(ToOwner(e));
+            Grid.MouseDoubleClick += (s, e) => OnDoubleClick(ToOwner(e));
+            Grid.MouseEnter += (s, e) => OnMouseEnter(e);
+            Grid.MouseLeave += (s, e) => OnMouseLeave(e);
+            Grid.KeyDown += (s, e) => OnKeyDown(e);
+            Grid.KeyUp += (s, e) => OnKeyUp(e);
+            Grid.KeyPress += (s, e) => OnKeyPress(e);
         }
+
+        /// <summary>A point of the inner grid in the GridControl's client space.</summary>
+        internal Point ToOwner(Point p) => new Point(p.X + Grid.Left, p.Y + Grid.Top);
+        /// <summary>A point of the GridControl's client space in the inner grid's.</summary>
+        internal Point ToGrid(Point p) => new Point(p.X - Grid.Left, p.Y - Grid.Top);
+        internal DXMouseEventArgs ToOwner(MouseEventArgs e) { var p = ToOwner(e.Location); return new DXMouseEventArgs(e.Button, e.Clicks, p.X, p.Y, e.Delta); }
 
         public BaseView MainView
         {

@@ -880,7 +880,8 @@ namespace DevExpress.XtraGrid.Views.Base
             var item = CellItem(g.Rows[e.RowIndex].Cells[e.ColumnIndex]);
             if (item != null && Late.Is(item, "RepositoryItemPictureEdit")) item.RaiseClick(item, EventArgs.Empty);
         }
-        static MouseEventArgs Dx(MouseEventArgs e) => new DXMouseEventArgs(e.Button, e.Clicks, e.X, e.Y, e.Delta);
+        /// <summary>The inner grid's mouse args with the point in the GridControl's client space (as CalcHitInfo takes it).</summary>
+        MouseEventArgs Dx(MouseEventArgs e) => GridControl.ToOwner(e);
         void G_MouseDown(object s, MouseEventArgs e) => RaiseMouse("Down", Dx(e));
         void G_MouseUp(object s, MouseEventArgs e) => RaiseMouse("Up", Dx(e));
         void G_MouseMove(object s, MouseEventArgs e) => RaiseMouse("Move", Dx(e));
@@ -901,7 +902,8 @@ namespace DevExpress.XtraGrid.Views.Base
             var hi = new GridHitInfo { HitPoint = p };
             var g = GridControl?.Grid;
             if (g == null) return hi;
-            var h = g.HitTest(p.X, p.Y);
+            var gp = GridControl.ToGrid(p);
+            var h = g.HitTest(gp.X, gp.Y);
             switch (h.Type)
             {
                 case DataGridViewHitTestType.Cell:
@@ -913,7 +915,7 @@ namespace DevExpress.XtraGrid.Views.Base
                 case DataGridViewHitTestType.TopLeftHeader:
                     hi.HitTest = GridHitTest.ColumnPanel; break;
                 default:
-                    hi.HitTest = g.ClientRectangle.Contains(p) ? GridHitTest.EmptyRow : GridHitTest.None; break;
+                    hi.HitTest = g.ClientRectangle.Contains(gp) ? GridHitTest.EmptyRow : GridHitTest.None; break;
             }
             return hi;
         }
