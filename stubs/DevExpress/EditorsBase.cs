@@ -378,7 +378,7 @@ namespace DevExpress.XtraEditors.Repository
         public bool AllowFocused { get; set; } = true;
         public bool AllowHtmlDraw { get; set; }
         public DefaultBoolean AllowMouseWheel { get; set; } = DefaultBoolean.Default;
-        public bool IsLockEvents => locked > 0;
+        public bool IsLockEvents => locked > 0 || loading > 0;
 
         public event EventHandler EditValueChanged;
         public event ChangingEventHandler EditValueChanging;
@@ -408,8 +408,11 @@ namespace DevExpress.XtraEditors.Repository
         public void UnLockEvents() { if (locked > 0) locked--; }
         public virtual void BeginUpdate() => update++;
         public virtual void EndUpdate() { if (update > 0) update--; OnPropertiesChanged(); }
-        public void BeginInit() => update++;
-        public void EndInit() { if (update > 0) update--; OnPropertiesChanged(); }
+        int loading;
+        /// <summary>Between BeginInit and EndInit (the designer's initialisation): values are taken, no events raised.</summary>
+        public bool IsLoading => loading > 0;
+        public void BeginInit() { update++; loading++; }
+        public void EndInit() { if (update > 0) update--; if (loading > 0) loading--; OnPropertiesChanged(); }
         public virtual void Assign(RepositoryItem item)
         {
             ReadOnly = item.ReadOnly; BorderStyle = item.BorderStyle; NullText = item.NullText; AutoHeight = item.AutoHeight;
@@ -583,12 +586,13 @@ namespace DevExpress.XtraEditors
         {
             if (ValuesEqual(editValue, value)) { if (updateDisplay) UpdateDisplay(); return; }
             var ch = new ChangingEventArgs(editValue, value);
-            if (!PropertiesCore.IsLockEvents) { OnEditValueChanging(ch); PropertiesCore.RaiseEditValueChanging(this, ch); }
+            bool quiet = PropertiesCore.IsLockEvents;
+            if (!quiet) { OnEditValueChanging(ch); PropertiesCore.RaiseEditValueChanging(this, ch); }
             if (ch.Cancel) { UpdateDisplay(); return; }
             editValue = ch.NewValue;
             IsModified = true;
             if (updateDisplay) UpdateDisplay();
-            if (!PropertiesCore.IsLockEvents) { OnEditValueChanged(); PropertiesCore.RaiseEditValueChanged(this); }
+            if (!quiet) { OnEditValueChanged(); PropertiesCore.RaiseEditValueChanged(this); }
             base.OnTextChanged(EventArgs.Empty);
         }
         static bool ValuesEqual(object a, object b)

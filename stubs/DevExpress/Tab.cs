@@ -134,12 +134,11 @@ namespace DevExpress.XtraTab
             {
                 if (value == selected || (value != null && !TabPages.Contains(value))) return;
                 var prev = selected;
-                if (init == 0 && prev != null || value != null)
-                {
-                    var ch = new TabPageChangingEventArgs(prev, value);
-                    SelectedPageChanging?.Invoke(this, ch);
-                    if (ch.Cancel) return;
-                }
+                // While the designer initialises the control (BeginInit/EndInit) no events are raised.
+                if (init > 0) { selected = value; return; }
+                var ch = new TabPageChangingEventArgs(prev, value);
+                SelectedPageChanging?.Invoke(this, ch);
+                if (ch.Cancel) return;
                 selected = value;
                 LayoutPages();
                 SelectedPageChanged?.Invoke(this, new TabPageChangedEventArgs(prev, value));
