@@ -386,7 +386,7 @@ public sealed partial class Tr
             case "SUBSTRING":
                 {
                     var t0 = fc.Parameters.Count > 0 ? T(fc.Parameters[0], sc) : null;
-                    return t0 != null && t0.IsBinary ? TypeInfo.VarBinaryMax : TypeInfo.NVarChar;
+                    return t0 == null ? null : t0.IsBinary ? TypeInfo.VarBinaryMax : TypeInfo.NVarChar;   // unknown: typed from the values
                 }
             case "RAND": case "POWER": case "SQRT": case "LOG": case "EXP": case "PI": case "SQUARE": return TypeInfo.Float;
             case "SERVERPROPERTY": case "DATABASEPROPERTYEX": return null;
