@@ -975,7 +975,13 @@ public sealed partial class Session
                     {
                         var r = new ResultSet();
                         foreach (var (n, t) in new[] { ("name", TypeInfo.NVarChar), ("minimum", TypeInfo.Int), ("maximum", TypeInfo.Int), ("config_value", TypeInfo.Int), ("run_value", TypeInfo.Int) }) { r.Names.Add(n); r.Types.Add(t); }
-                        foreach (var kv in Server.State.Config) r.Rows.Add(new object[] { kv.Key, 0L, 2147483647L, kv.Value, Server.State.ConfigInUse.GetValueOrDefault(kv.Key, kv.Value) });
+                        foreach (var kv in Server.State.Config)
+                        {
+                            long run = Server.State.ConfigInUse.GetValueOrDefault(kv.Key, kv.Value);
+                            bool fsl = kv.Key == "filestream_access_level";
+                            if (fsl && Server.FilestreamSettings() is { } fs0) run = Math.Min(run, fs0.Level);
+                            r.Rows.Add(new object[] { fsl ? "filestream access level" : kv.Key, 0L, fsl ? 2L : 2147483647L, kv.Value, run });
+                        }
                         Out.ResultSet(r); Done(f, 0xC1, r.Rows.Count); return 0;
                     }
                     string key = opt.Trim();
