@@ -139,8 +139,8 @@ Module mainMod
                     End
                 End If
                 newImage = New Icon(Assembly.GetExecutingAssembly.GetManifestResourceStream(GetType(mainMod), "AppIcon.ico"))
-                saPwd = Decrypt(saPwd, "<PASSPHRASE>", "<SALT_VALUE>", "MD5", 9, "<INITVECTOR_16B>", 192)
-                DVSa = Decrypt(DVSa, "<PASSPHRASE>", "<SALT_VALUE>", "MD5", 9, "<INITVECTOR_16B>", 192)
+                saPwd = Decrypt(saPwd, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
+                DVSa = Decrypt(DVSa, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
                 docsFileServer = New ServiceController("MelranexFileServer")
                 docsOCR = New ServiceController("MelranexOCRSB")
                 docsMISC = New ServiceController("MelranexJobs")
@@ -160,7 +160,7 @@ Module mainMod
                             Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("FileStreamExist", "True")
                             ' Stores the sa password, encrypted, as DVSBSa. From then on OpenConn
                             ' logs in as DVSBSA with that password.
-                            Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("DVSBSa", Encrypt(Trim(saPwd), "<PASSPHRASE>", "<SALT_VALUE>", "MD5", 9, "<INITVECTOR_16B>", 192))
+                            Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("DVSBSa", Encrypt(Trim(saPwd), "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192))
                             Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("DBUser", "sa")
                             Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("bkWarning", "True")
                             Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("bkSets", "-1")
@@ -587,8 +587,8 @@ Module mainMod
                 WriteLogServer("start connection")
                 saPwd = CStr(Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SAPwd"))
                 DVSa = CStr(Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DVSBSa"))
-                saPwd = Decrypt(saPwd, "<PASSPHRASE>", "<SALT_VALUE>", "MD5", 9, "<INITVECTOR_16B>", 192)
-                DVSa = Decrypt(DVSa, "<PASSPHRASE>", "<SALT_VALUE>", "MD5", 9, "<INITVECTOR_16B>", 192)
+                saPwd = Decrypt(saPwd, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
+                DVSa = Decrypt(DVSa, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
 
                 ' A missing or empty DVSBSa value means logging in as sa with SAPwd. Any other
                 ' value means logging in as DVSBSA with the decrypted DVSBSa.
@@ -740,7 +740,7 @@ Module mainMod
                             WriteLogServer("Updater success")
                             WriteLogServer("Modifying registry")
                             Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("FileStreamExist", "True")
-                            Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("DVSBSa", Encrypt(Trim(saPwd), "<PASSPHRASE>", "<SALT_VALUE>", "MD5", 9, "<INITVECTOR_16B>", 192))
+                            Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("DVSBSa", Encrypt(Trim(saPwd), "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192))
                             Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("DBUser", "sa")
                             Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("bkWarning", "True")
                             Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("bkSets", "-1")
