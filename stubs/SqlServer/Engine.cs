@@ -368,7 +368,7 @@ public sealed partial class Session
                     f.TryDepth++;
                     SqlErr caught = null;
                     try { ExecList(tc.TryStatements.Statements, f); }
-                    catch (SqlErr e) { caught = e; }
+                    catch (SqlErr e) when (!e.AbortBatch) { caught = e; }
                     finally { f.TryDepth--; }
                     if (caught != null)
                     {
