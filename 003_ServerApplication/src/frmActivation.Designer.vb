@@ -238,7 +238,7 @@ Partial Class frmActivation
         '
         'lblLast
         '
-        Me.lblLast.Location = New System.Drawing.Point(10, 61)
+        Me.lblLast.Location = New System.Drawing.Point(10, 33)
         Me.lblLast.Name = "lblLast"
         Me.lblLast.Text = "First / last name:"
         Me.lblLast.Size = New System.Drawing.Size(95, 13)
@@ -254,7 +254,7 @@ Partial Class frmActivation
         '
         'txtLast
         '
-        Me.txtLast.Location = New System.Drawing.Point(275, 86)
+        Me.txtLast.Location = New System.Drawing.Point(275, 58)
         Me.txtLast.Name = "txtLast"
         Me.txtLast.Size = New System.Drawing.Size(155, 20)
         Me.txtLast.TabIndex = 2
@@ -262,7 +262,7 @@ Partial Class frmActivation
         '
         'lblFirst
         '
-        Me.lblFirst.Location = New System.Drawing.Point(10, 89)
+        Me.lblFirst.Location = New System.Drawing.Point(10, 61)
         Me.lblFirst.Name = "lblFirst"
         Me.lblFirst.Text = "Key:"
         Me.lblFirst.Size = New System.Drawing.Size(90, 13)

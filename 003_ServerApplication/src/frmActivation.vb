@@ -23,9 +23,12 @@ Public Class frmActivation
             Me.Text = strDVTitleServer
             If strMode = "OCR" Then
                 ' The caller has moved the name boxes into the key group; the key gets their label.
+                ' The buttons go below the key group and the window ends below them.
                 lblKey.Visible = False
-                grpKeys.Height = grpKey.Top + grpKey.Height + 5
+                grpKeys.Height = grpKey.Bottom + 5
+                CmdActivate.Top = grpKeys.Bottom + 10
                 cmdCancel.Top = CmdActivate.Top
+                Me.ClientSize = New Size(Me.ClientSize.Width, CmdActivate.Bottom + 10)
             Else
                 FillKeys()
             End If

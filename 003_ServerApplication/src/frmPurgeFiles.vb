@@ -45,7 +45,7 @@ Public Class frmPurgeFiles
                 Throw
             End Try
             Me.Cursor = Cursors.Default
-            XtraMessageBox.Show(Me, String.Format(Message("PU4"), intCount), strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            XtraMessageBox.Show(Me, Message("PU4") & " " & intCount, strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.Close()
         Catch ex As System.Exception
             Me.Cursor = Cursors.Default
