@@ -47,7 +47,7 @@ namespace GdPicture
         {
             try
             {
-                return ImageStore.Add(new Bitmap(path));
+                return ImageStore.Add(new Bitmap(Util.NativePath(path)));
             }
             catch (Exception ex) when (ex is ArgumentException || ex is IOException || ex is OutOfMemoryException || ex is ExternalException)
             {
