@@ -277,7 +277,7 @@ Partial Module MainModule
     Public Sub dbDetach(ByVal flag As Boolean)
 
         '' read my.registry
-        SApwd = Decrypt(CType(Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SAPwd"), String), "<PASS_PHRASE>", "<SALT_VALUE>", "MD5", 9, "<INIT_VECTOR_16>", 192)
+        SApwd = Decrypt(CType(Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SAPwd"), String), "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
         connForAtach = New SqlConnection("Data Source='" + sqlInstanceName + "';User ID=DVSBSA;Password='" & DVsa & "'")
 
         Try
