@@ -154,8 +154,21 @@ namespace DevExpress.XtraGrid
         internal GridControl Owner;
         public GridDataGridView() { DoubleBuffered = true; }
         protected override bool ProcessDataGridViewKey(KeyEventArgs e) => Owner.RaiseProcessGridKey(e) || base.ProcessDataGridViewKey(e);
-        protected override bool ProcessDialogKey(Keys keyData) =>
-            IsCurrentCellInEditMode && Owner.RaiseProcessGridKey(new KeyEventArgs(keyData)) || base.ProcessDialogKey(keyData);
+        protected override bool ProcessDialogKey(Keys keyData)
+        {
+            // Keys of an editor open over a cell: Enter closes it keeping the value, Escape drops the
+            // value, Tab keeps it and moves on; other keys stay the editor's.
+            if (Owner.MainView is DevExpress.XtraGrid.Views.Base.ColumnView v && v.InPlaceOpen)
+            {
+                if (Owner.RaiseProcessGridKey(new KeyEventArgs(keyData))) return true;
+                var k = keyData & Keys.KeyCode;
+                if (k != Keys.Enter && k != Keys.Escape && k != Keys.Tab) return false;
+                if (!v.CloseInPlace(k != Keys.Escape)) return true;
+                Focus();
+                return k != Keys.Tab || base.ProcessDialogKey(keyData);
+            }
+            return IsCurrentCellInEditMode && Owner.RaiseProcessGridKey(new KeyEventArgs(keyData)) || base.ProcessDialogKey(keyData);
+        }
     }
 
     public class GridLevelTree { public List<GridLevelNode> Nodes { get; } = new List<GridLevelNode>(); }

@@ -476,7 +476,8 @@ namespace DevExpress.XtraGrid.Views.Base
         BaseEdit inplace;
         int inplaceRow;
         GridColumn inplaceCol;
-        bool inplaceCancel;
+        bool inplaceCancel, inplacePending;
+        object inplaceStart;
         public BaseEdit ActiveEditor => inplace ?? GridControl?.Grid.EditingControl as BaseEdit;
         public object EditingValue
         {
@@ -484,9 +485,9 @@ namespace DevExpress.XtraGrid.Views.Base
             set { if (inplace != null) inplace.EditValue = value; else { var c = GridControl?.Grid.CurrentCell; if (c != null) c.Value = value; } }
         }
         public bool IsEditing => inplace != null || GridControl != null && GridControl.Grid.IsCurrentCellInEditMode;
-        public void CloseEditor() { if (inplace != null) EndInPlace(true); else if (IsEditing) GridControl.Grid.EndEdit(); }
+        public void CloseEditor() { if (inplace != null) CloseInPlace(true); else if (IsEditing) GridControl.Grid.EndEdit(); }
         public bool PostEditor() { if (inplace != null) { Commit(); return true; } if (IsEditing) GridControl.Grid.CommitEdit(DataGridViewDataErrorContexts.Commit); return true; }
-        public void HideEditor() { if (inplace != null) { inplaceCancel = true; EndInPlace(false); return; } if (IsEditing) GridControl.Grid.CancelEdit(); GridControl?.Grid.EndEdit(); }
+        public void HideEditor() { if (inplace != null) { CloseInPlace(false); return; } if (IsEditing) GridControl.Grid.CancelEdit(); GridControl?.Grid.EndEdit(); }
         public void ShowEditor() { if (GridBound) GridControl.Grid.BeginEdit(true); }
 
         /// <summary>Items edited in their own editor over the cell (all but check boxes and pictures).</summary>
@@ -496,40 +497,61 @@ namespace DevExpress.XtraGrid.Views.Base
         /// so the item's events (EditValueChanged, ProcessNewValue ...) fire from it.</summary>
         void ShowInPlace(int row, int ci, GridColumn col, RepositoryItem item, BaseEdit ed)
         {
+            inplacePending = false;
             var g = GridControl.Grid;
+            if (inplace != null) CloseInPlace(true);
             var field = typeof(BaseEdit).GetField("props", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
             if (field != null && field.FieldType.IsInstanceOfType(item)) { field.SetValue(ed, item); item.owner = ed; ed.OnPropertiesChanged(); }
             else ed.Properties.Assign(item);
             var v = GetRowCellValue(row, col);
             ed.EditValue = v is DBNull ? null : v;
+            inplaceStart = ed.EditValue;   // the value as the editor holds it: unchanged means nothing to write back
             ed.Bounds = g.GetCellDisplayRectangle(ci, row, false);
             inplace = ed; inplaceRow = row; inplaceCol = col; inplaceCancel = false;
-            ed.KeyDown += (s, e) =>
-            {
-                if (e.KeyCode == Keys.Escape) { inplaceCancel = true; g.Focus(); }
-                else if (e.KeyCode == Keys.Enter || e.KeyCode == Keys.Tab) { g.Focus(); e.Handled = true; }
-            };
             ed.Validated += (s, e) => { if (inplace == ed) EndInPlace(!inplaceCancel); };
             g.Controls.Add(ed);
             ed.BringToFront();
             ed.Focus();
             ShownEditor?.Invoke(this, EventArgs.Empty);
         }
+        /// <summary>True while an editor is open over a cell.</summary>
+        internal bool InPlaceOpen => inplace != null;
+        /// <summary>Closes the editor over the cell: validated (ProcessNewValue ...) and written back, or dropped.</summary>
+        internal bool CloseInPlace(bool commit)
+        {
+            var ed = inplace;
+            if (ed == null) return true;
+            if (commit) { if (!ed.DoValidate()) return false; }
+            else inplaceCancel = true;
+            if (inplace == ed) EndInPlace(commit);
+            return true;
+        }
         void Commit()
         {
             var v = inplace.EditValue;
+            if (Equals(v, inplaceStart) || Convert.ToString(v) == Convert.ToString(inplaceStart) && (v == null) == (inplaceStart == null)) return;
             var old = GetRowCellValue(inplaceRow, inplaceCol);
             if (!Equals(v ?? DBNull.Value, old ?? DBNull.Value) && Convert.ToString(v) != Convert.ToString(old)) SetRowCellValue(inplaceRow, inplaceCol, v);
         }
+        bool closing;
         void EndInPlace(bool commit)
         {
             var ed = inplace;
-            if (ed == null) return;
-            if (commit && !inplaceCancel) Commit();
-            inplace = null; inplaceCancel = false;
-            GridControl.Grid.Controls.Remove(ed);
+            if (ed == null || closing) return;
+            closing = true;
+            try
+            {
+                if (commit && !inplaceCancel) Commit();
+                else ed.EditValue = inplaceStart;   // dropped: the editor holds its first value again (nothing left to validate)
+                // Focus goes back to the grid while the editor is still the active one, so the
+                // validation Mono runs for the leaving editor finds it (ActiveEditor) in place.
+                if (ed.ContainsFocus) GridControl.Grid.Focus();
+                inplace = null; inplaceCancel = false;
+                GridControl.Grid.Controls.Remove(ed);
+            }
+            finally { closing = false; }
             if (ed.Properties.OwnerEdit == ed) ed.Properties.owner = null;
-            GridControl.Grid.InvalidateCell(GridControl.Grid.CurrentCell ?? GridControl.Grid.Rows[0].Cells[0]);
+            GridControl.Grid.Invalidate();
             HiddenEditor?.Invoke(this, EventArgs.Empty);
         }
         public bool Editable => OptionsBehavior.Editable && !OptionsBehavior.ReadOnly;
@@ -823,7 +845,15 @@ namespace DevExpress.XtraGrid.Views.Base
             if (!reentering && this is GridView gv && gv.HasCustomRowCellEditForEditing) item = gv.RaiseCustomRowCellEdit(e.RowIndex, col, item, true);
             BaseEdit ed = null;
             if (InPlace(item)) try { ed = item.CreateEditor(); } catch (Exception) { }   // no editor: the cell's own text editor is used
-            if (ed != null) { e.Cancel = true; int r0 = e.RowIndex, c0 = e.ColumnIndex; g.BeginInvoke((Action)(() => ShowInPlace(r0, c0, col, item, ed))); return; }
+            if (ed != null)
+            {
+                e.Cancel = true;
+                int r0 = e.RowIndex, c0 = e.ColumnIndex;
+                if (inplacePending || inplace != null && inplaceRow == r0 && inplaceCol == col) return;   // already open (or opening) there
+                inplacePending = true;
+                g.BeginInvoke((Action)(() => ShowInPlace(r0, c0, col, item, ed)));
+                return;
+            }
             if (item == null || item == CellItem(cell)) return;
             // A different editor for this edit: the cell takes the matching kind, then editing starts again.
             e.Cancel = true;
@@ -882,7 +912,7 @@ namespace DevExpress.XtraGrid.Views.Base
         }
         /// <summary>The inner grid's mouse args with the point in the GridControl's client space (as CalcHitInfo takes it).</summary>
         MouseEventArgs Dx(MouseEventArgs e) => GridControl.ToOwner(e);
-        void G_MouseDown(object s, MouseEventArgs e) => RaiseMouse("Down", Dx(e));
+        void G_MouseDown(object s, MouseEventArgs e) { if (inplace != null) CloseInPlace(true); RaiseMouse("Down", Dx(e)); }
         void G_MouseUp(object s, MouseEventArgs e) => RaiseMouse("Up", Dx(e));
         void G_MouseMove(object s, MouseEventArgs e) => RaiseMouse("Move", Dx(e));
         void G_MouseWheel(object s, MouseEventArgs e) => RaiseMouse("Wheel", Dx(e));
