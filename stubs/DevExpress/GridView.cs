@@ -697,18 +697,22 @@ namespace DevExpress.XtraGrid.Views.Base
         void ApplyCellEdits(DataGridView g)
         {
             if (!(this is GridView gv) || !gv.HasCustomRowCellEdit) return;
-            foreach (DataGridViewRow r in g.Rows)
-                foreach (DataGridViewCell cell in r.Cells)
+            for (int ri = 0; ri < g.RowCount; ri++)
+            {
+                var r = g.Rows[ri];
+                for (int ci = 0; ci < r.Cells.Count; ci++)   // by index: cells get replaced
                 {
-                    if (cell.Tag != null || !byGridCol.TryGetValue(cell.OwningColumn, out var col)) continue;
-                    var item = gv.RaiseCustomRowCellEdit(r.Index, col, col.ColumnEdit, false);
+                    var cell = r.Cells[ci];
+                    if (cell.Tag != null || cell.OwningColumn == null || !byGridCol.TryGetValue(cell.OwningColumn, out var col)) continue;   // Mono may leave a cell without a column
+                    var item = gv.RaiseCustomRowCellEdit(ri, col, col.ColumnEdit, false);
                     object tag = (object)item ?? DBNull.Value;
-                    if (item != null && item != col.ColumnEdit && !SameKind(cell, item)) { var nc = MakeCell(item); r.Cells[cell.ColumnIndex] = nc; nc.Tag = tag; }
+                    if (item != null && item != col.ColumnEdit && !SameKind(cell, item)) { var nc = MakeCell(item); r.Cells[ci] = nc; nc.Tag = tag; }
                     else cell.Tag = tag;
                 }
+            }
         }
         internal RepositoryItem CellItem(DataGridViewCell cell) =>
-            cell.Tag as RepositoryItem ?? (byGridCol.TryGetValue(cell.OwningColumn, out var c) ? c.ColumnEdit : null);
+            cell.Tag as RepositoryItem ?? (cell.OwningColumn != null && byGridCol.TryGetValue(cell.OwningColumn, out var c) ? c.ColumnEdit : null);
 
         // ---- DataGridView events -> view events ----
         internal override void Attach()
