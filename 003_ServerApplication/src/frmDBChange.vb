@@ -302,10 +302,10 @@ Public Class frmDBChange
             Dim reg As RegistryKey
             reg = Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server")
             ' The same encrypted password is stored under both SAPwd and DVSBSa.
-            reg.SetValue("SAPwd", Encrypt(Trim(saPwd), "<passphrase>", "<salt>", "MD5", 9, "<init-vector>", 192))
+            reg.SetValue("SAPwd", Encrypt(Trim(saPwd), "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192))
             Dim regsa As RegistryKey
             regsa = Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server")
-            regsa.SetValue("DVSBSa", Encrypt(Trim(saPwd), "<passphrase>", "<salt>", "MD5", 9, "<init-vector>", 192))
+            regsa.SetValue("DVSBSa", Encrypt(Trim(saPwd), "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192))
 
             'code added to create registry key for sql server instance name
             Dim regsql As RegistryKey

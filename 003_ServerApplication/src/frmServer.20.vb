@@ -203,9 +203,9 @@ Partial Public Class frmServer
                 sqlInstanceName = CStr(LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SQLInstanceName"))
                 DBName = CStr(LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DBName"))
                 DVsa = CStr(LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DVSBSa"))
-                DVsa = Decrypt(DVsa, "<passphrase>", "<salt>", "MD5", 9, "<init-vector>", 192)
+                DVsa = Decrypt(DVsa, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
                 SApwd = CStr(LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SAPwd"))
-                SApwd = Decrypt(SApwd, "<passphrase>", "<salt>", "MD5", 9, "<init-vector>", 192)
+                SApwd = Decrypt(SApwd, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
                 txtDatabase.Text = sqlInstanceName & "\" & DBName
                 ' With this flag False, DefaultSetting hides the repository location group.
                 blnSQLhandleByUS = False

@@ -199,15 +199,15 @@ Partial Public Class frmSetup
             ' For a new instance, SAPwd, Adminpwd and DVSBSa are all derived from the SA password.
             ' For an existing instance, SAPwd comes from the login password and the other two from
             ' the admin password. All three are encrypted with identical parameters.
-            Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("SAPwd", Encrypt(Trim(filepwd), "<PASS_PHRASE>", "<SALT_VALUE>", "MD5", 9, "<INIT_VECTOR_16>", 192))
-            Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("Adminpwd", Encrypt(Trim(DVSBSa), "<PASS_PHRASE>", "<SALT_VALUE>", "MD5", 9, "<INIT_VECTOR_16>", 192))
+            Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("SAPwd", Encrypt(Trim(filepwd), "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192))
+            Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("Adminpwd", Encrypt(Trim(DVSBSa), "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192))
             Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("SQLInstanceName", DVSQLInstance)
             Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("DBName", fileDBname)
             Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("DBExists", blnDBExists)
             Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("DocsLocation", DBPath)
             Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("FileStreamExist", blnFileStreamExist)
 
-            Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("DVSBSa", Encrypt(Trim(DVSBSa), "<PASS_PHRASE>", "<SALT_VALUE>", "MD5", 9, "<INIT_VECTOR_16>", 192))
+            Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("DVSBSa", Encrypt(Trim(DVSBSa), "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192))
             Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("DBUser", DBuser)
 
             frmSetupStatus = New setupStatus

@@ -189,7 +189,7 @@ Partial Public Class frmSetup
                 End If
                 Dim regKey1 As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server")
                 regKey1.SetValue("bkUserName", txtUserName.Text.Trim)
-                regKey1.SetValue("bkPwd", Encrypt(txtUserPwd.Text.Trim, "<passphrase>", "<salt>", "MD5", 9, "@1B2c3D4e5F6g7H8", 192))
+                regKey1.SetValue("bkPwd", Encrypt(txtUserPwd.Text.Trim, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192))
             Else
                 Dim regKey1 As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server")
                 regKey1.SetValue("bkUserName", "")

@@ -110,17 +110,17 @@ Public Class setupStatus
 
             blnInstallDBbyUs = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("InstallDBbyUs")
             saPwd = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SAPwd")
-            saPwd = Decrypt(saPwd, "<PASSPHRASE>", "<SALT>", "MD5", 9, "<INIT_VECTOR>", 192)
+            saPwd = Decrypt(saPwd, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
             sqlInstanceName = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SQLInstanceName")
             dbAdminPwd = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("Adminpwd")
-            dbAdminPwd = Decrypt(dbAdminPwd, "<PASSPHRASE>", "<SALT>", "MD5", 9, "<INIT_VECTOR>", 192)
+            dbAdminPwd = Decrypt(dbAdminPwd, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
             DBName = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DBName")
             blnDBExists = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DBExists")
             strDocsLocation = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DocsLocation")
             blnFileStreamExist = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("FileStreamExist")
             blnCulture = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("LNCULTURE")
             DVSBsa = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DVSBSa")
-            DVSBsa = Decrypt(DVSBsa, "<PASSPHRASE>", "<SALT>", "MD5", 9, "<INIT_VECTOR>", 192)
+            DVSBsa = Decrypt(DVSBsa, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
             databaseUser = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DBUser")
 
             If blnInstallDBbyUs = True Then
@@ -143,10 +143,10 @@ Public Class setupStatus
                             If Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("backup_network") IsNot Nothing Then
                                 bkUserName = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("bkUserName")
                                 bkPwd = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("bkPwd")
-                                bkPwd = Decrypt(bkPwd, "<PASSPHRASE>", "<SALT>", "MD5", 9, "<INIT_VECTOR>", 192)
+                                bkPwd = Decrypt(bkPwd, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
                                 win2003User = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("win2003User")
                                 win2003Pwd = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("win2003pwd")
-                                win2003Pwd = Decrypt(win2003Pwd, "<PASSPHRASE>", "<SALT>", "MD5", 9, "<INIT_VECTOR>", 192)
+                                win2003Pwd = Decrypt(win2003Pwd, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
 
                                 Select Case blnCulture
                                     Case "tr-TR"
@@ -159,7 +159,7 @@ Public Class setupStatus
                             Else
                                 win2003User = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("win2003User")
                                 win2003Pwd = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("win2003pwd")
-                                win2003Pwd = Decrypt(win2003Pwd, "<PASSPHRASE>", "<SALT>", "MD5", 9, "<INIT_VECTOR>", 192)
+                                win2003Pwd = Decrypt(win2003Pwd, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
 
                                 Select Case blnCulture
                                     Case "tr-TR"
@@ -177,7 +177,7 @@ Public Class setupStatus
                             If Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("backup_network") IsNot Nothing Then
                                 bkUserName = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("bkUserName")
                                 bkPwd = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("bkPwd")
-                                bkPwd = Decrypt(bkPwd, "<PASSPHRASE>", "<SALT>", "MD5", 9, "<INIT_VECTOR>", 192)
+                                bkPwd = Decrypt(bkPwd, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
 
                                 Select Case blnCulture
                                     Case "tr-TR"
@@ -449,7 +449,7 @@ Public Class setupStatus
         Try
             sqlInstanceName = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).GetValue("SQLInstanceName")
             saPwd = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).GetValue("SAPwd")
-            saPwd = Decrypt(saPwd, "<PASSPHRASE>", "<SALT>", "MD5", 9, "<INIT_VECTOR>", 192)
+            saPwd = Decrypt(saPwd, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
             DBName = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).GetValue("DBName")
 
             dbUserName = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).GetValue("DBUser")
@@ -479,7 +479,7 @@ Public Class setupStatus
         DBName = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DBName")
         sqlInstanceName = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SQLInstanceName")
         saPwd = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SAPwd")
-        saPwd = Decrypt(saPwd, "<PASSPHRASE>", "<SALT>", "MD5", 9, "<INIT_VECTOR>", 192)
+        saPwd = Decrypt(saPwd, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
         Dim connectionStr As String = "Data Source='" & sqlInstanceName & "';User ID=" & databaseUser & ";Password='" & saPwd & "'"
         Dim con As New SqlConnection(connectionStr)
         Try
@@ -892,7 +892,7 @@ Public Class setupStatus
             cmd.ExecuteNonQuery()
 
             cmd.CommandText = "UPDATE USERMASTER SET WEBUSERSETTING=@WEBXML,USERSETTING=@XMLSETTING,PASSWARD=@PWD WHERE USERID='UR0001'"
-            cmd.Parameters.AddWithValue("@PWD", Encrypt(Trim(dbAdminPwd), "<PASSPHRASE>", "<SALT>", "MD5", 9, "<INIT_VECTOR>", 192) & "")
+            cmd.Parameters.AddWithValue("@PWD", Encrypt(Trim(dbAdminPwd), "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192) & "")
             cmd.ExecuteNonQuery()
 
             cmd.Dispose()
@@ -1504,7 +1504,7 @@ Public Class setupStatus
         Try
             bkUserName = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("bkUserName")
             bkPwd = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("bkPwd")
-            If bkPwd <> "" Then bkPwd = Decrypt(bkPwd, "<PASSPHRASE>", "<SALT>", "MD5", 9, "<INIT_VECTOR>", 192)
+            If bkPwd <> "" Then bkPwd = Decrypt(bkPwd, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
 
             ts = New TaskScheduler.ScheduledTasks
             Dim FBT As TaskScheduler.Task
