@@ -96,7 +96,7 @@ namespace DevExpress.XtraTreeList
             Columns = new TreeListColumnCollection(this);
             Nodes = new TreeListNodes(this, null);
             OptionsView.Changed = ApplyOptions;
-            View.AfterSelect += (s, e) => { if (!syncing) SetFocused(e.Node?.Tag as TreeListNode, false); };
+            View.AfterSelect += (s, e) => { if (!syncing && (e.Node == null || e.Node.Tag is TreeListNode)) SetFocused(e.Node?.Tag as TreeListNode, false); };   // the blank line under HasChildren is no node
             View.BeforeExpand += (s, e) => { var a = new BeforeExpandEventArgs(e.Node.Tag as TreeListNode); BeforeExpand?.Invoke(this, a); e.Cancel = !a.CanExpand; };
             View.AfterExpand += (s, e) => AfterExpand?.Invoke(this, new NodeEventArgs(e.Node.Tag as TreeListNode));
             View.BeforeCollapse += (s, e) => { var a = new BeforeCollapseEventArgs(e.Node.Tag as TreeListNode); BeforeCollapse?.Invoke(this, a); e.Cancel = !a.CanCollapse; };
@@ -242,7 +242,14 @@ namespace DevExpress.XtraTreeList
         public void EndUpdate() => View.EndUpdate();
         public void BeginInit() { }
         public void EndInit() { ApplyOptions(); ColumnsChanged(); }
-        public void ExpandAll() => View.ExpandAll();
+        /// <summary>Expands every node; one whose children aren't loaded yet (HasChildren only) stays closed, showing its button.</summary>
+        public void ExpandAll()
+        {
+            View.BeginUpdate();
+            View.ExpandAll();
+            foreach (var n in NodesIterator.All()) if (n.Nodes.Count == 0 && n.HasChildren) n.TreeNode.Collapse();
+            View.EndUpdate();
+        }
         public void CollapseAll() => View.CollapseAll();
         public void PopulateColumns() { Columns.Clear(); RefreshDataSource(); }
         public void ForceInitialize() { }
