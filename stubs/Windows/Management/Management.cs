@@ -170,8 +170,21 @@ namespace System.Management
         private readonly List<ManagementObject> items;
         internal ManagementObjectCollection(List<ManagementObject> items) { this.items = items; }
         public int Count { get { return items.Count; } }
-        public IEnumerator GetEnumerator() { return items.GetEnumerator(); }
+        public ManagementObjectEnumerator GetEnumerator() { return new ManagementObjectEnumerator(items); }
+        IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
         public void Dispose() { }
+
+        public class ManagementObjectEnumerator : IEnumerator, IDisposable
+        {
+            private readonly List<ManagementObject> items;
+            private int index = -1;
+            internal ManagementObjectEnumerator(List<ManagementObject> items) { this.items = items; }
+            public ManagementBaseObject Current { get { return items[index]; } }
+            object IEnumerator.Current { get { return Current; } }
+            public bool MoveNext() { return ++index < items.Count; }
+            public void Reset() { index = -1; }
+            public void Dispose() { }
+        }
     }
 
     public class ManagementObjectSearcher : IDisposable
