@@ -149,7 +149,7 @@ namespace DevExpress.XtraPrinting
 
     internal static class Exporter
     {
-        public static void Write(GridTable t, string path, string fmt) => Write(t.AllRows(), null, path, fmt, ",");
+        public static void Write(GridTable t, string path, string fmt) => Write(t.AllRows(), null, path, fmt, fmt == "txt" ? "\t" : ",");   // text export: tab-separated
 
         public static void Write(PrintingSystem ps, string path, string fmt, CsvExportOptions csv)
         {
