@@ -131,8 +131,17 @@ namespace DevExpress.XtraTreeList
         public TreeListOptionsFind OptionsFind { get; } = new TreeListOptionsFind();
         public TreeListAppearanceCollection Appearance { get; } = new TreeListAppearanceCollection();
         public LineStyle TreeLineStyle { get => View.ShowLines ? LineStyle.Percent50 : LineStyle.None; set => View.ShowLines = value != LineStyle.None; }
-        public string KeyFieldName { get; set; } = "ID";
-        public string ParentFieldName { get; set; } = "ParentID";
+        string keyField = "ID", parentField = "ParentID";
+        bool autoColumns;
+        /// <summary>Key and parent fields of bound rows; set after DataSource, the nodes (and the columns made from the data) are built again.</summary>
+        public string KeyFieldName { get => keyField; set { if (keyField == value) return; keyField = value; Rebind(); } }
+        public string ParentFieldName { get => parentField; set { if (parentField == value) return; parentField = value; Rebind(); } }
+        void Rebind()
+        {
+            if (dataSource == null) return;
+            if (autoColumns) Columns.Clear();
+            RefreshDataSource();
+        }
         public object RootValue { get; set; } = 0;
         public string PreviewFieldName { get; set; }
         public DevExpress.LookAndFeel.UserLookAndFeel LookAndFeel { get; } = new DevExpress.LookAndFeel.UserLookAndFeel(null);
@@ -179,7 +188,7 @@ namespace DevExpress.XtraTreeList
             var list = ListBindingHelper.GetList(dataSource, dataMember) as IList;
             var props = ListBindingHelper.GetListItemProperties(list);
             if (list == null) return;
-            if (Columns.Count == 0)
+            if (Columns.Count == 0 && (autoColumns = true))
                 foreach (PropertyDescriptor p in props)
                     if (p.Name != KeyFieldName && p.Name != ParentFieldName || OptionsBehavior.PopulateServiceColumns)
                         Columns.Add(new TreeListColumn { FieldName = p.Name, Caption = p.DisplayName, Name = "col" + p.Name, Visible = true });
