@@ -1,0 +1,265 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Text
+Imports System.Text.RegularExpressions
+Imports System.Data.SqlClient
+Imports System.Security.Cryptography
+Imports Microsoft.Win32
+
+''' <summary>
+''' The updater's database for one test: HKLM moved to a registry folder of this test run, the SQL
+''' Server stand-in (stubs/SqlServer) started on a free loopback port with a temp data folder (also
+''' the documents location), the repository database DVSB made from 003's schema scripts, and the
+''' registry values tortaDex.exe reads pointed at it.
+''' </summary>
+Public Class UpdaterDatabase
+    Implements IDisposable
+
+    Public Const SaPassword As String = "Test#Sa123"
+    Public Const DVSBSAPassword As String = "Test#Dvsbsa123"
+    Public Const DBName As String = "DVSB"
+    Public Const ServerKey As String = "Software\Melranex\DVSB\Server"
+    Public ReadOnly Port As Integer
+    Public ReadOnly DataDir As String
+    ''' <summary>Mono reads MONO_REGISTRY_PATH once, when HKLM is first opened; tortaDex.exe inherits it.</summary>
+    Public Shared ReadOnly RegistryDir As String = Path.Combine(Path.GetTempPath(), "updreg_" & Guid.NewGuid().ToString("N"))
+    Public Shared ReadOnly UpdateLog As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "/Melranex/Update_Log.log"
+
+    Shared Sub New()
+        Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", RegistryDir)
+        Environment.SetEnvironmentVariable("MONO_SERVICES_PATH", Path.Combine(RegistryDir, "services"))
+        If Environment.GetEnvironmentVariable("MONO_IOMAP") Is Nothing Then Environment.SetEnvironmentVariable("MONO_IOMAP", "all")
+    End Sub
+    Private ReadOnly server As Process
+    Private ReadOnly standInLog As New StringBuilder
+
+    ''' <summary>withFileStream False: the database as builds before 5.0.0930 had it, without a FILESTREAM file group.</summary>
+    Public Sub New(Optional ByVal withFileStream As Boolean = True)
+        DataDir = Path.Combine(Path.GetTempPath(), "upddb_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(DataDir)
+        Directory.CreateDirectory(Path.GetDirectoryName(UpdateLog))
+        If File.Exists(UpdateLog) Then File.Delete(UpdateLog)
+
+        Dim listener As New TcpListener(IPAddress.Loopback, 0)
+        listener.Start()
+        Port = CType(listener.LocalEndpoint, IPEndPoint).Port
+        listener.Stop()
+        Dim psi As New ProcessStartInfo("dotnet", String.Format("""{0}"" --port {1} --data ""{2}"" --sa-password {3} --browser-port 0", FindUp(Path.Combine("stubs", "SqlServer", "bin"), "SqlServer.dll"), Port, DataDir, SaPassword))
+        psi.UseShellExecute = False
+        psi.RedirectStandardOutput = True
+        psi.RedirectStandardError = True
+        server = New Process With {.StartInfo = psi}
+        AddHandler server.OutputDataReceived, AddressOf KeepLog
+        AddHandler server.ErrorDataReceived, AddressOf KeepLog
+        server.Start()
+        server.BeginOutputReadLine()
+        server.BeginErrorReadLine()
+        Try
+            WaitForPort()
+            CreateDatabase(withFileStream)
+            SetRegistry()
+        Catch
+            Dispose()
+            Throw
+        End Try
+    End Sub
+
+    ''' <summary>003's setup scripts in its order; without FILESTREAM the file group lines are left out.</summary>
+    Private Sub CreateDatabase(ByVal withFileStream As Boolean)
+        Dim scripts As String = Path.GetDirectoryName(FindUp(Path.Combine("003_ServerApplication", "src", "Scripts"), "DVSBDATABASE.sql"))
+        Dim create As String = File.ReadAllText(Path.Combine(scripts, "DVSBDATABASE.sql"))
+        If Not withFileStream Then create = Regex.Replace(create, "FILEGROUP \[DVFStream\][^)]*\)\r?\n", "")
+        Using con As New SqlConnection(ConnectionString("master", "sa", SaPassword))
+            con.Open()
+            RunScript(con, create.Replace("C:\DVSB Data\DB", DataDir).Replace("C:\DVSB Data", DataDir))
+            RunScript(con, File.ReadAllText(Path.Combine(scripts, "CREATEMELRANEXLOGIN.sql")).Replace("DVSBSA_8uSr@CLd8", DVSBSAPassword))
+        End Using
+        Dim table As String = File.ReadAllText(Path.Combine(scripts, "DVSBTABLE.sql"))
+        If Not withFileStream Then
+            ' The documents' columns and full-text index as they were before FILESTREAM (SQL5.0.0930.sql adds them).
+            table = Regex.Replace(table, "\s*\[DOCGUID\] UNIQUEIDENTIFIER ROWGUIDCOL NOT NULL DEFAULT NEWID\(\),\s*\[DOCUMENT\] VARBINARY\(MAX\) FILESTREAM NULL,", "")
+            table = Regex.Replace(table, ",\s*CONSTRAINT \[UQ_\w+_DOCGUID\] UNIQUE \(\[DOCGUID\]\)\s*\) FILESTREAM_ON \[DVFStream\]", vbLf & ")")
+            table = table.Replace(", [DOCUMENT] TYPE COLUMN [DOCUMENTEXTENSION])", ")")
+        End If
+        Using con As New SqlConnection(ConnectionString(DBName, "sa", SaPassword))
+            con.Open()
+            RunScript(con, table)
+            For Each name As String In {"DVSBFUN.sql", "DVSBPROC.sql"}
+                RunScript(con, File.ReadAllText(Path.Combine(scripts, name)))
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>A test data script (next to the test assembly) run on the repository database.</summary>
+    Public Sub RunTestScript(ByVal name As String)
+        Using con As New SqlConnection(ConnectionString(DBName, "sa", SaPassword))
+            con.Open()
+            RunScript(con, File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, name)))
+        End Using
+    End Sub
+
+    Private Shared Sub RunScript(ByVal con As SqlConnection, ByVal script As String)
+        For Each batch As String In Regex.Split(script, "^\s*GO\s*$", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
+            If batch.Trim() = "" Then Continue For
+            Using cmd As New SqlCommand(batch, con)
+                cmd.ExecuteNonQuery()
+            End Using
+        Next
+    End Sub
+
+    ''' <summary>What 003's setup leaves in HKLM for the updater, pointed at this stand-in.</summary>
+    Private Sub SetRegistry()
+        Dim key As RegistryKey = Registry.LocalMachine.CreateSubKey(ServerKey)
+        key.SetValue("version", "5.7.1025")
+        key.SetValue("LNCULTURE", "en-US")
+        key.SetValue("SQLInstanceName", "127.0.0.1," & Port)
+        key.SetValue("DBName", DBName)
+        key.SetValue("DBUser", "DVSBSA")
+        key.SetValue("DocsLocation", DataDir)
+        key.SetValue("InstallDBbyUs", "False")
+        key.SetValue("OCRService", "False")
+        key.SetValue("SAPwd", Encrypt(SaPassword))
+        key.SetValue("DVSBSa", Encrypt(DVSBSAPassword))
+        For Each name As String In {"UpdateStep", "LastProcessedID", "UpdaterDBLocation"}
+            key.DeleteValue(name, False)
+        Next
+        key.Close()
+    End Sub
+
+    ''' <summary>A password as 003 stores it (the common placeholder key set).</summary>
+    Public Shared Function Encrypt(ByVal plainText As String) As String
+        Dim key() As Byte = New PasswordDeriveBytes("PASSPHRASE_PLACEHOLDER", Encoding.ASCII.GetBytes("SALT_PLACEHOLDER"), "MD5", 9).GetBytes(24)
+        Using aes As New RijndaelManaged With {.Mode = CipherMode.CBC}, enc As ICryptoTransform = aes.CreateEncryptor(key, Encoding.ASCII.GetBytes("IV_PLACEHOLDER16"))
+            Dim data() As Byte = Encoding.UTF8.GetBytes(plainText)
+            Return Convert.ToBase64String(enc.TransformFinalBlock(data, 0, data.Length))
+        End Using
+    End Function
+
+    Public Function ConnectionString(ByVal database As String, ByVal login As String, ByVal password As String) As String
+        Return String.Format("Data Source=127.0.0.1,{0};Initial Catalog={1};User ID={2};password={3}", Port, database, login, password)
+    End Function
+
+    Public Function Scalar(ByVal sql As String) As Object
+        Using con As New SqlConnection(ConnectionString(DBName, "sa", SaPassword)), cmd As New SqlCommand(sql, con)
+            con.Open()
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    Public Function Table(ByVal sql As String) As DataTable
+        Dim dt As New DataTable
+        Using da As New SqlDataAdapter(sql, ConnectionString(DBName, "sa", SaPassword))
+            da.Fill(dt)
+        End Using
+        Return dt
+    End Function
+
+    ''' <summary>Tables with their columns and types, procedures and functions, one sorted line each.</summary>
+    Public Function Schema() As List(Of String)
+        Dim lines As New List(Of String)
+        For Each r As DataRow In Table("SELECT t.name AS T, c.name AS C, c.system_type_id AS Y, c.is_nullable AS N FROM sys.all_columns c, sys.all_objects t WHERE t.object_id = c.object_id AND t.type = 'U'").Rows
+            lines.Add(String.Format("{0}.{1} {2} {3}", r("T"), r("C"), r("Y"), r("N")).ToUpperInvariant())
+        Next
+        For Each r As DataRow In Table("SELECT name, type FROM sys.all_objects WHERE type IN ('P', 'FN', 'TF', 'IF') AND is_ms_shipped = 0").Rows
+            lines.Add(String.Format("{0} {1}", r("type").ToString.Trim, r("name")).ToUpperInvariant())
+        Next
+        lines.Sort(StringComparer.Ordinal)
+        Return lines
+    End Function
+
+    ''' <summary>tortaDex.exe with its arguments, waited for; its exit code.</summary>
+    Public Function RunUpdater(ByVal ParamArray args() As String) As Integer
+        Dim exe As String = FindUp("out", "tortaDex.exe")
+        Dim psi As New ProcessStartInfo("mono", """" & exe & """ " & String.Join(" ", args))
+        psi.UseShellExecute = False
+        Using p As Process = Process.Start(psi)
+            If Not p.WaitForExit(120000) Then
+                p.Kill()
+                Throw New TimeoutException("tortaDex.exe did not end: " & ReadLog())
+            End If
+            Return p.ExitCode
+        End Using
+    End Function
+
+    Public Shared Function ReadLog() As String
+        If Not File.Exists(UpdateLog) Then Return ""
+        Using reader As New StreamReader(New FileStream(UpdateLog, FileMode.Open, FileAccess.Read, FileShare.ReadWrite Or FileShare.Delete))
+            Return reader.ReadToEnd()
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' A value as the registry folder holds it now: Mono keeps a key's values from when this
+    ''' process first opened it, so values the updater writes are read from Mono's file.
+    ''' </summary>
+    Public Shared Function GetValue(ByVal name As String) As String
+        Dim values As String = Path.Combine(RegistryDir, "LocalMachine", ServerKey.ToLowerInvariant().Replace("\", "/"), "values.xml")
+        If Not File.Exists(values) Then Return Nothing
+        Dim doc As New Xml.XmlDocument
+        doc.Load(values)
+        For Each value As Xml.XmlElement In doc.SelectNodes("/values/value")
+            If value.GetAttribute("name") = name Then Return value.InnerText
+        Next
+        Return Nothing
+    End Function
+
+    Public ReadOnly Property Log() As String
+        Get
+            SyncLock standInLog
+                Return standInLog.ToString()
+            End SyncLock
+        End Get
+    End Property
+
+    Private Sub KeepLog(ByVal sender As Object, ByVal e As DataReceivedEventArgs)
+        SyncLock standInLog
+            standInLog.AppendLine(e.Data)
+        End SyncLock
+    End Sub
+
+    Private Sub WaitForPort()
+        Dim until As DateTime = DateTime.Now.AddSeconds(60)
+        Do
+            If server.HasExited Then Throw New InvalidOperationException("The SQL Server stand-in exited: " & Log)
+            Try
+                Using client As New TcpClient()
+                    client.Connect(IPAddress.Loopback, Port)
+                    Return
+                End Using
+            Catch ex As SocketException
+                If DateTime.Now > until Then Throw New TimeoutException("The SQL Server stand-in did not listen: " & Log)
+                Threading.Thread.Sleep(200)
+            End Try
+        Loop
+    End Sub
+
+    ''' <summary>A file under a folder found upwards from the test assembly (the repository root).</summary>
+    Public Shared Function FindUp(ByVal folder As String, ByVal fileName As String) As String
+        Dim dir As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        Do While dir IsNot Nothing
+            Dim candidate As String = Path.Combine(dir.FullName, folder)
+            If Directory.Exists(candidate) Then
+                For Each found As String In Directory.GetFiles(candidate, fileName, SearchOption.AllDirectories)
+                    Return found
+                Next
+            End If
+            dir = dir.Parent
+        Loop
+        Throw New FileNotFoundException(folder & "/" & fileName & " not found")
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            If Not server.HasExited Then server.Kill()
+            server.WaitForExit(10000)
+        Catch ex As InvalidOperationException
+        End Try
+        SqlConnection.ClearAllPools()
+        Try
+            Directory.Delete(DataDir, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+End Class

@@ -1,0 +1,54 @@
+Imports System.IO
+Imports System.Text
+
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>tortaDex.exe U against the SQL Server stand-in (U01).</summary>
+Public Class UpdaterTests
+
+    <Fact>
+    Public Sub UpToDateDatabaseIsLeftAsItIs()
+        Using db As New UpdaterDatabase
+            Dim before As List(Of String) = db.Schema()
+            db.RunUpdater("U")
+            Dim log As String = UpdaterDatabase.ReadLog()
+            Assert.Contains("Database version and Melranex version are same", log)
+            Assert.DoesNotContain("Database Script Update started", log)
+            Assert.Equal("5.7.1025", db.Scalar("SELECT DBVERSION FROM SETTING"))
+            Assert.Equal(before, db.Schema())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OlderDatabaseIsBroughtToTheCurrentSchema()
+        Using db As New UpdaterDatabase
+            Dim current As List(Of String) = db.Schema()
+            db.RunTestScript("Old5.1.1416.sql")
+            Assert.NotEqual(current, db.Schema())
+
+            db.RunUpdater("U")
+            Dim log As String = UpdaterDatabase.ReadLog()
+            Assert.True(log.Contains("Update executed successfully"), log)
+            Assert.Equal("5.7.1025", db.Scalar("SELECT DBVERSION FROM SETTING"))
+            Assert.Equal(current, db.Schema())
+
+            ' 5.5.0726: flags moved from FLAGASSIGN, one search-options row per user, web settings.
+            Assert.Equal(2, CInt(db.Scalar("SELECT FLAGID FROM FOLDERSTRUCTURE WHERE FOLDERID = 'FL00000002'")))
+            Assert.Equal(5, CInt(db.Scalar("SELECT FLAGID FROM CONTAINER WHERE FILEID = 'FL00000003'")))
+            Assert.Equal(0, CInt(db.Scalar("SELECT COUNT(*) FROM sys.tables WHERE name = 'FLAGASSIGN'")))
+            Assert.Equal(2, CInt(db.Scalar("SELECT COUNT(*) FROM SAVESEARCH WHERE SSNAME = 'SearchOptions'")))
+            Assert.Equal(0, CInt(db.Scalar("SELECT COUNT(*) FROM SAVESEARCH WHERE SSNAME = 'Old options'")))
+            Assert.Equal(0, CInt(db.Scalar("SELECT COUNT(*) FROM USERMASTER WHERE WEBUSERSETTING IS NULL")))
+            Assert.Contains("<websetting>", Encoding.UTF8.GetString(CType(db.Scalar("SELECT WEBUSERSETTING FROM SETTING"), Byte())))
+            ' 5.7.0927: the cabinet takes its template's default profile; 5.7.1025: records tables.
+            Assert.Equal("PF0001", db.Scalar("SELECT PROFID FROM FOLDERSTRUCTURE WHERE FOLDERID = 'FL00000001'"))
+            Assert.Equal(4, CInt(db.Scalar("SELECT COUNT(*) FROM RTNYEARTYPE")))
+            ' The user settings get the tags of 5.5.0726 and keep the user's own values.
+            Dim userXml As String = Encoding.UTF8.GetString(CType(db.Scalar("SELECT USERSETTING FROM USERMASTER WHERE USERID = 'UR0002'"), Byte()))
+            Assert.Contains("<scan_thumbnailsize>80</scan_thumbnailsize>", userXml)
+            Assert.Contains("<pdfviewzoom>1</pdfviewzoom>", userXml)
+            Assert.Contains("<import_size>924,554,341,156</import_size>", Encoding.UTF8.GetString(CType(db.Scalar("SELECT USERSETTING FROM USERMASTER WHERE USERID = 'UR0001'"), Byte())))
+        End Using
+    End Sub
+
+End Class
