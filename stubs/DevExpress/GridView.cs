@@ -101,8 +101,8 @@ namespace DevExpress.XtraGrid.Views.Base
     {
         internal Action Changed;
         bool editable = true, readOnly;
-        public bool Editable { get => editable; set { editable = value; Changed?.Invoke(); } }
-        public bool ReadOnly { get => readOnly; set { readOnly = value; Changed?.Invoke(); } }
+        public bool Editable { get => editable; set { if (editable == value) return; editable = value; Changed?.Invoke(); } }
+        public bool ReadOnly { get => readOnly; set { if (readOnly == value) return; readOnly = value; Changed?.Invoke(); } }
         public bool AllowIncrementalSearch { get; set; }
         public bool AutoPopulateColumns { get; set; } = true;
         public bool AutoSelectAllInEditor { get; set; } = true;
@@ -120,7 +120,7 @@ namespace DevExpress.XtraGrid.Views.Base
     {
         internal Action Changed;
         bool multi;
-        public bool MultiSelect { get => multi; set { multi = value; Changed?.Invoke(); } }
+        public bool MultiSelect { get => multi; set { if (multi == value) return; multi = value; Changed?.Invoke(); } }
         public bool EnableAppearanceFocusedCell { get; set; } = true;
         public bool EnableAppearanceFocusedRow { get; set; } = true;
         public bool EnableAppearanceHideSelection { get; set; } = true;
@@ -210,8 +210,8 @@ namespace DevExpress.XtraGrid.Views.Base
         public ColumnView()
         {
             Columns = new GridColumnCollection(this);
-            OptionsBehavior.Changed = LayoutChanged;
-            OptionsSelection.Changed = LayoutChanged;
+            OptionsBehavior.Changed = OptionsChanged;
+            OptionsSelection.Changed = OptionsChanged;
         }
 
         public GridColumnCollection Columns { get; }
@@ -601,6 +601,20 @@ namespace DevExpress.XtraGrid.Views.Base
         public event CustomColumnDisplayTextEventHandler CustomColumnDisplayText;
         protected void OnFocusedRowChanged(int prev, int now) => FocusedRowChanged?.Invoke(this, new FocusedRowChangedEventArgs(prev, now));
         protected void OnCellValueChanged(int h, GridColumn c, object v) => CellValueChanged?.Invoke(this, new CellValueChangedEventArgs(h, c, v));
+
+        /// <summary>Behaviour and selection options go straight to the shown grid (no new layout, an open editor stays).</summary>
+        void OptionsChanged()
+        {
+            var g = GridControl?.Grid;
+            if (g == null || GridControl.MainView != this || !g.IsHandleCreated) { LayoutChanged(); return; }
+            syncing = true;
+            try
+            {
+                ApplyOptions(g);
+                if (!g.ReadOnly) foreach (var p in byGridCol) p.Key.ReadOnly = !p.Value.OptionsColumn.AllowEdit || p.Value.OptionsColumn.ReadOnly;
+            }
+            finally { syncing = false; }
+        }
 
         // ---- layout into the DataGridView ----
         public override void LayoutChanged()
