@@ -837,6 +837,8 @@ namespace DevExpress.XtraGrid.Views.Base
             using (var cache = new GraphicsCache(e.Graphics))
             {
                 var args = new RowCellCustomDrawEventArgs { Cache = cache, Bounds = e.CellBounds, Appearance = a, RowHandle = e.RowIndex, Column = col, CellValue = e.Value, DisplayText = text };
+                e.PaintBackground(e.ClipBounds, sel);   // the row's background is there before a handler draws (and Handled keeps it)
+                using (var b = new SolidBrush(a.BackColor)) e.Graphics.FillRectangle(b, Rectangle.Inflate(e.CellBounds, -1, -1));
                 gv.RaiseCustomDraw(args);
                 if (args.Handled) { e.Handled = true; return; }
                 if (!(GridControl.Grid.Rows[e.RowIndex].Cells[e.ColumnIndex] is DataGridViewTextBoxCell)) return;
