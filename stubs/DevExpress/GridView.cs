@@ -274,7 +274,26 @@ namespace DevExpress.XtraGrid.Views.Base
             if (e.ListChangedType == ListChangedType.PropertyDescriptorChanged || e.ListChangedType == ListChangedType.PropertyDescriptorAdded)
                 props = ListBindingHelper.GetListItemProperties(list);
             UpdateFooter();
-            int prev = focused;
+            // The focus stays on its data row when rows move (a sort key changed), come or go before it.
+            int f0 = focused;
+            if (focused >= 0)
+                switch (e.ListChangedType)
+                {
+                    case ListChangedType.ItemMoved:
+                        if (e.OldIndex == focused) focused = e.NewIndex;
+                        else if (e.OldIndex < focused && e.NewIndex >= focused) focused--;
+                        else if (e.OldIndex > focused && e.NewIndex <= focused) focused++;
+                        break;
+                    case ListChangedType.ItemAdded: if (e.NewIndex <= focused && RowCount > 1) focused++; break;
+                    case ListChangedType.ItemDeleted: if (e.NewIndex < focused) focused--; break;
+                }
+            // The inner grid moves its own current row on these changes: until the queued sync, the view's focus leads.
+            if (!listChanging && GridControl != null && GridControl.Grid.IsHandleCreated)
+            {
+                listChanging = true;
+                GridControl.Grid.BeginInvoke((Action)(() => { listChanging = false; SyncGridFocus(); }));
+            }
+            int prev = focused;   // a shifted handle of the same row is no focus change
             if (RowCount == 0) focused = GridControl.InvalidRowHandle;
             else if (focused >= RowCount) focused = RowCount - 1;
             else if (focused < 0) focused = 0;
@@ -778,9 +797,10 @@ namespace DevExpress.XtraGrid.Views.Base
             var g = GridControl.Grid;
             return columnIndex >= 0 && columnIndex < g.Columns.Count && byGridCol.TryGetValue(g.Columns[columnIndex], out var c) ? c : null;
         }
+        bool listChanging;
         void G_CurrentCellChanged(object s, EventArgs e)
         {
-            if (syncing) return;
+            if (syncing || listChanging) return;
             var cell = GridControl.Grid.CurrentCell;
             if (cell == null) return;
             var col = ColOf(cell.ColumnIndex);
