@@ -225,6 +225,19 @@ namespace DevExpress.XtraGrid.Views.Base
         internal IEnumerable<GridColumn> Ordered() => Columns.Where(c => c.Visible && c.VisibleIndex >= 0 && (ShowGrouped || c.GroupIndex < 0)).OrderBy(c => c.VisibleIndex);
         internal virtual bool ShowGrouped => true;
         internal IEnumerable<GridColumn> GroupColumns => Columns.Where(c => c.GroupIndex >= 0).OrderBy(c => c.GroupIndex);
+        /// <summary>The grid's columns on screen: grouped columns first (the group's value and summaries
+        /// on its first row, as there are no group rows here), then the visible ones.</summary>
+        internal IEnumerable<GridColumn> ShownColumns() => (ShowGrouped ? Enumerable.Empty<GridColumn>() : GroupColumns).Concat(Ordered());
+        string GroupKey(int h, GridColumn upTo) => string.Join("\u0002", GroupColumns.TakeWhile(g => g.GroupIndex <= upTo.GroupIndex).Select(g => Convert.ToString(GetRowCellValue(h, g))));
+        /// <summary>The text of grouped column <paramref name="c"/> in row <paramref name="h"/>: on a group's first row its value and the group summaries, else nothing.</summary>
+        internal string GroupCellText(int h, GridColumn c)
+        {
+            var key = GroupKey(h, c);
+            if (h > 0 && GroupKey(h - 1, c) == key) return "";
+            var members = Enumerable.Range(h, RowCount - h).TakeWhile(x => GroupKey(x, c) == key).ToList();
+            var sums = (this as GridView)?.GroupSummary ?? new GridGroupSummaryItemCollection();
+            return GetRowCellDisplayText(h, c) + string.Concat(sums.Select(si => si.Compute(members.Select(x => GetRowCellValue(x, si.FieldName)))));
+        }
 
         /// <summary>The footer summary text of a column over the given rows (null when it has none).</summary>
         internal string FooterText(GridColumn c, IEnumerable<int> handles) =>
@@ -658,7 +671,7 @@ namespace DevExpress.XtraGrid.Views.Base
                 g.Columns.Clear();
                 byGridCol.Clear();
                 ApplyOptions(g);
-                foreach (var c in Ordered())
+                foreach (var c in ShownColumns())
                 {
                     var ft = FieldType(c.FieldName);
                     var gc = c.ColumnEdit != null ? MakeColumn(c.ColumnEdit) : ft == typeof(bool) ? new DataGridViewCheckBoxColumn()
@@ -667,7 +680,7 @@ namespace DevExpress.XtraGrid.Views.Base
                     gc.Name = string.IsNullOrEmpty(c.Name) ? c.FieldName : c.Name;
                     gc.HeaderText = c.OptionsColumn.ShowCaption ? c.Caption : "";
                     gc.ReadOnly = !c.OptionsColumn.AllowEdit || c.OptionsColumn.ReadOnly;
-                    gc.SortMode = c.OptionsColumn.AllowSort && AllowSort ? DataGridViewColumnSortMode.Automatic : DataGridViewColumnSortMode.NotSortable;
+                    gc.SortMode = c.OptionsColumn.AllowSort && AllowSort && !GroupColumns.Any() ? DataGridViewColumnSortMode.Automatic : DataGridViewColumnSortMode.NotSortable;   // a header sort would break the groups
                     gc.Frozen = c.Fixed == FixedStyle.Left;
                     gc.Resizable = c.OptionsColumn.AllowSize ? DataGridViewTriState.True : DataGridViewTriState.False;
                     if (AutoWidth && !c.OptionsColumn.FixedWidth) { gc.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill; gc.FillWeight = Math.Max(1, c.Width); }
@@ -825,6 +838,7 @@ namespace DevExpress.XtraGrid.Views.Base
                 return;
             }
             if (!(cell is DataGridViewTextBoxCell)) return;
+            if (col.GroupIndex >= 0 && !ShowGrouped) { e.Value = GroupCellText(e.RowIndex, col); e.FormattingApplied = true; return; }
             var v = GetRowCellValue(e.RowIndex, col);
             var item = CellItem(cell);
             string def = item != null && col.DisplayFormat.IsEmpty ? ItemText(item, v) : DefaultText(col, v), text = DisplayText(e.RowIndex, col, v, def);
