@@ -26,15 +26,18 @@ Public Class frmSQLInstancesOnNetwork
         dt.Columns.Add("INSTANCENAME", GetType(String))
         dt.Columns.Add("VERSION", GetType(String))
         Dim strHost As String = Dns.GetHostName().Trim
+        ' This machine's instances are named through "localhost": Mono resolves the host's own name to its
+        ' network address, which a SQL Server on loopback does not listen on.
+        Dim strLocal As String = "localhost"
         Try
             Using searcher As New ManagementObjectSearcher("SELECT * FROM Win32_Service")
                 For Each mo As ManagementObject In searcher.Get()
                     Dim strName As String = CStr(mo("Name"))
                     If strName Is Nothing Then Continue For
                     If strName.StartsWith("MSSQL$", StringComparison.OrdinalIgnoreCase) Then
-                        AddInstance(dt, strHost & "\" & strName.Substring(6), "")
+                        AddInstance(dt, strLocal & "\" & strName.Substring(6), "")
                     ElseIf strName.Equals("MSSQLSERVER", StringComparison.OrdinalIgnoreCase) Then
-                        AddInstance(dt, strHost, "")
+                        AddInstance(dt, strLocal, "")
                     End If
                 Next
             End Using
@@ -59,7 +62,7 @@ Public Class frmSQLInstancesOnNetwork
                         Next
                         If values.ContainsKey("ServerName") AndAlso values.ContainsKey("InstanceName") Then
                             Dim strServer As String = values("ServerName")
-                            If strServer.Equals(strHost, StringComparison.OrdinalIgnoreCase) Then strServer = strHost
+                            If strServer.Equals(strHost, StringComparison.OrdinalIgnoreCase) Then strServer = strLocal
                             AddInstance(dt, If(values("InstanceName").Equals("MSSQLSERVER", StringComparison.OrdinalIgnoreCase), strServer, strServer & "\" & values("InstanceName")),
                                         If(values.ContainsKey("Version"), values("Version"), ""))
                         End If

@@ -149,7 +149,9 @@ Partial Public Class frmSetup
                         Exit Sub
                     End If
                 End If
-                If Not wpdocs_PageValidating() Then
+                ' The documents location belongs to the own instance (its box is on pnlSA); an
+                ' existing instance keeps the documents beside its database.
+                If rgdatabaseMelranexInstance.SelectedIndex = 0 AndAlso Not wpdocs_PageValidating() Then
                     e.Cancel = True
                     Exit Sub
                 End If
@@ -266,8 +268,8 @@ Partial Public Class frmSetup
                     ' Two trailing path segments are cut off. "C:\A\B\C" becomes "C:\A". With
                     ' fewer than two backslashes, LastIndexOf returns -1 and Substring throws,
                     ' which the outer handler logs.
-                    databasepath = databasepath.ToString.Substring(0, databasepath.ToString.LastIndexOf("\"))
-                    databasepath = databasepath.ToString.Substring(0, databasepath.ToString.LastIndexOf("\"))
+                    databasepath = databasepath.ToString.Substring(0, databasepath.ToString.LastIndexOfAny({"\"c, "/"c}))
+                    databasepath = databasepath.ToString.Substring(0, databasepath.ToString.LastIndexOfAny({"\"c, "/"c}))
                     lblDocsLoc_summary.Text = "<b>" & databasepath & "</b>"
                     lblDocsLoc_summary.ToolTip = databasepath
                 End If
@@ -337,8 +339,8 @@ Partial Public Class frmSetup
                     Else
 
                         databasepath = getDBPath(txtInstanceName.Text.Trim, txtpwd.Text.Trim, ledatabase.EditValue.ToString.Trim, "DB", txtDBUser.Text.Trim, False)
-                        databasepath = databasepath.ToString.Substring(0, databasepath.ToString.LastIndexOf("\"))
-                        databasepath = databasepath.ToString.Substring(0, databasepath.ToString.LastIndexOf("\"))
+                        databasepath = databasepath.ToString.Substring(0, databasepath.ToString.LastIndexOfAny({"\"c, "/"c}))
+                        databasepath = databasepath.ToString.Substring(0, databasepath.ToString.LastIndexOfAny({"\"c, "/"c}))
                         lblDocsLoc_summary.Text = "<b>" & databasepath & "</b>"
                         lblDocsLoc_summary.ToolTip = databasepath
                     End If

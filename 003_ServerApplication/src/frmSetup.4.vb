@@ -159,9 +159,10 @@ Partial Public Class frmSetup
             If Me.rgdatabaseMelranexInstance.SelectedIndex = 0 Then
                 blnInstallDBbyUs = True
                 filepwd = Trim(Me.txtSApwd.Text.Trim())
-                ' A new instance is always named after this host, for example "SRV01\Melranex",
-                ' with database "DVSB" and user "sa".
-                DVSQLInstance = System.Net.Dns.GetHostName().ToString().Trim() + "\Melranex"
+                ' A new instance is always this machine's, "localhost\Melranex", with database "DVSB"
+                ' and user "sa" (Mono resolves the host's own name to its network address, which
+                ' the SQL Server on loopback does not listen on).
+                DVSQLInstance = "localhost\Melranex"
                 fileDBname = "DVSB"
                 DVSBSa = Trim(Me.txtSApwd.Text.Trim)
                 DBuser = "sa"
@@ -186,7 +187,7 @@ Partial Public Class frmSetup
                 ' Strips the file name from the database file path. For example,
                 ' "C:\Data\DVSB.mdf" becomes "C:\Data". A path with no backslash makes Substring
                 ' throw, and the Catch below logs it.
-                DBPath = DBPath.Substring(0, DBPath.LastIndexOf("\"))
+                DBPath = DBPath.Substring(0, DBPath.LastIndexOfAny({"\"c, "/"c}))
 
             End If
 

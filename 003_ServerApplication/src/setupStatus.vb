@@ -289,8 +289,8 @@ Public Class setupStatus
                         cmd.Parameters.AddWithValue("@DBNAME", DBName & "")
                         cmd.Connection = conn
                         Dim FSPath As String = cmd.ExecuteScalar
-                        FSPath = FSPath.Substring(0, FSPath.LastIndexOf("\"))
-                        FSPath = FSPath.Substring(0, FSPath.LastIndexOf("\")) & "\DVFStream"
+                        FSPath = FSPath.Substring(0, FSPath.LastIndexOfAny({"\"c, "/"c}))
+                        FSPath = FSPath.Substring(0, FSPath.LastIndexOfAny({"\"c, "/"c})) & "\DVFStream"
                         cmd = New SqlCommand
                         cmd.CommandText = "ALTER database " & QuoteName(DBName) & " ADD FILEGROUP DVFStream CONTAINS FILESTREAM ALTER database " & QuoteName(DBName) & " ADD FILE ( NAME= 'DVFStream', FILENAME = '" & FSPath.Replace("'", "''") & "' ) TO FILEGROUP DVFStream "
                         cmd.Connection = conn
@@ -751,7 +751,7 @@ Public Class setupStatus
                             cmd.Parameters.AddWithValue("@DBNAME", DBName & "")
                             cmd.Connection = conn
                             Dim FSPath As String = cmd.ExecuteScalar
-                            FSPath = FSPath.Substring(0, FSPath.LastIndexOf("\")) & "\DVFStream"
+                            FSPath = FSPath.Substring(0, FSPath.LastIndexOfAny({"\"c, "/"c})) & "\DVFStream"
                             cmd = New SqlCommand
                             cmd.CommandText = "ALTER database " & QuoteName(DBName) & " ADD FILEGROUP DVFStream CONTAINS FILESTREAM ALTER database " & QuoteName(DBName) & " ADD FILE ( NAME= 'DVFStream', FILENAME = '" & FSPath.Replace("'", "''") & "' ) TO FILEGROUP DVFStream "
                             cmd.Connection = conn
