@@ -467,7 +467,8 @@ Partial Public Class frmSetup
             ' CopyFromScreen copies whatever is visible at the form's screen position, so
             ' overlapping windows or off-screen parts appear in the image as shown.
             RightgrImage.CopyFromScreen(Me.Location.X, Me.Location.Y, 0, 0, New Size(captureBounds.Width, captureBounds.Height))
-            RightgdImage.Save(System.IO.Path.GetTempPath() + "Melranex\DVConfigSummary.JPG", System.Drawing.Imaging.ImageFormat.Jpeg)
+            ' GDI+ takes the file name as it is (no backslash mapping under Mono), so it is built with Path.Combine.
+            RightgdImage.Save(IO.Path.Combine(IO.Path.GetTempPath(), "Melranex", "DVConfigSummary.JPG"), System.Drawing.Imaging.ImageFormat.Jpeg)
             RightgdImage.Dispose()
 
 
@@ -495,7 +496,7 @@ Partial Public Class frmSetup
             lik = xPDF.NewPDF()
             ' Bitmap.FromFile keeps the JPG locked until the bitmap is disposed. The Dispose below
             ' must come before the temporary files are deleted.
-            mybitmap = Bitmap.FromFile(IO.Path.GetTempPath() + "Melranex\DVConfigSummary.JPG")
+            mybitmap = Bitmap.FromFile(IO.Path.Combine(IO.Path.GetTempPath(), "Melranex", "DVConfigSummary.JPG"))
 
             xPDF.AddImageFromBitmap(mybitmap, False, True)
             xPDF.SaveToFile(IO.Path.GetTempPath() + "Melranex\DVConfigSummary.PDF")
