@@ -11,6 +11,7 @@ Public MustInherit Class RtnTestBase
     Protected ReadOnly ui As New Ui
     Protected ReadOnly main As Form
     Protected Const Admin As String = "UR0001"
+    Public Const AdminId As String = Admin
 
     Protected Sub New(ByVal fixture As RtnDatabase, Optional ByVal userId As String = Admin)
         db = fixture
