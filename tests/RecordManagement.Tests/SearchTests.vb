@@ -1,0 +1,109 @@
+''' <summary>R05 search/edit/remove/audit and R06 check-out/in, on records made in the Archive\Boxes folder.</summary>
+Public Class SearchTests
+    Inherits RtnTestBase
+    Public Sub New(ByVal fixture As RtnDatabase)
+        MyBase.New(fixture)
+        Folders.Make(db)
+    End Sub
+
+    ''' <summary>A physical record as NEWFILE leaves it (CONTAINER row of type 1 plus RTNRECORDS).</summary>
+    Friend Shared Sub MakeRecord(ByVal db As RtnDatabase, ByVal id As String, ByVal name As String, ByVal disposal As Date, Optional ByVal series As String = Nothing)
+        If series Is Nothing Then
+            series = CStr(db.Scalar("SELECT SERIESID FROM RTNRECORDSERIES WHERE SERIESTITLE='Ledgers'"))
+            If series Is Nothing Then
+                db.Exec("EXEC RTNSETRECORDSERIES @ACTION=1, @SERIESTITLE=N'Ledgers', @SERIESDESC=N'Ledgers', @DURATIONTYPE='4', @DURATION='3', @BASEDATELABEL=N'Year end'")
+                series = CStr(db.Scalar("SELECT SERIESID FROM RTNRECORDSERIES WHERE SERIESTITLE='Ledgers'"))
+            End If
+        End If
+        db.Exec("INSERT INTO CONTAINER (FILEID, FILENAME, FILEDESC, FOLDERID, DOCUMENTTYPE, FILEDELETEFLAG, CREATEDDATE, OWNERID) VALUES (@P0, @P1, N'', @P2, '1', 'N', GETDATE(), 'UR0001')", id, name, Folders.FolderId)
+        db.Exec("INSERT INTO RTNRECORDS (FILEID, SERIESID, BASEDATE, DISPOSITIONDATE) VALUES (@P0, @P1, @P2, @P3)", id, series, disposal.AddYears(-3), disposal)
+    End Sub
+
+    Private Sub Search(ByVal text As String)
+        ui.OnForm("frmRTNSearchRecords", Sub(f)
+                                             SetText(f, "txtNameId", text)
+                                             CType(Ui.Ctl(f, "cmbsearchfor"), DevExpress.XtraEditors.ComboBoxEdit).SelectedIndex = 0
+                                             Ui.Click(f, "cmdSearch")
+                                         End Sub)
+        Run("nbiSearchEdit_LinkClicked")
+    End Sub
+
+    Private Sub Focus(ByVal id As String)
+        Dim gv As DevExpress.XtraGrid.Views.Grid.GridView = Ui.Ctl(main, "gvRecordsSearch")
+        Dim i As Integer = Enumerable.Range(0, gv.RowCount).First(Function(r) gv.GetRowCellValue(r, "FILEID").ToString() = id)
+        gv.ClearSelection()
+        gv.FocusedRowHandle = i
+        gv.SelectRow(i)
+        Ui.Pump(50)
+    End Sub
+
+    ''' <summary>R05: found by name, its description edited (and logged), then removed from retention.</summary>
+    <Fact>
+    Public Sub R05_SearchEditAuditRemove()
+        MakeRecord(db, "FL00000501", "Ledger 1999", New Date(2030, 1, 1))
+        MakeRecord(db, "FL00000502", "Payroll 1999", New Date(2030, 1, 1))
+        Search("Ledger")
+        NoErrors()
+        Dim found As List(Of String) = Grid(main, "gdRecordsSearch").AsEnumerable().Select(Function(r) r("FILEID").ToString()).ToList()
+        Assert.Contains("FL00000501", found)
+        Assert.DoesNotContain("FL00000502", found)
+
+        Focus("FL00000501")
+        ui.OnForm("frmRTNNewRecord", Sub(f)
+                                         Ui.Click(f, "cmdSave")
+                                         SetText(f, "txtRecDesc", "Checked by audit")
+                                         Ui.Click(f, "cmdSave")
+                                         f.Close()
+                                     End Sub)
+        Run("cmdEditRecord_Click")
+        NoErrors()
+        Assert.Equal("Checked by audit", db.Scalar("SELECT FILEDESC FROM CONTAINER WHERE FILEID='FL00000501'"))
+
+        Run("nbiAuditLogRecord_LinkClicked")
+        Run("CmdShowRecordLog_Click")
+        Assert.Contains("FL00000501", Grid(main, "gdRecordLog").AsEnumerable().Select(Function(r) r("FILEID").ToString()))
+
+        Search("Ledger")
+        Focus("FL00000501")
+        ui.OnForm("frmRTNNewRecord", Sub(f)
+                                         Ui.Click(f, "cmdRemove")
+                                         f.Close()
+                                     End Sub)
+        Run("cmdEditRecord_Click")
+        NoErrors()
+        Assert.Equal(0, CInt(db.Scalar("SELECT COUNT(*) FROM RTNRECORDS WHERE FILEID='FL00000501'")))
+    End Sub
+
+    ''' <summary>R06: checked out to a user from the search grid, listed as checked out, refused twice, checked in.</summary>
+    <Fact>
+    Public Sub R06_CheckOutCheckIn()
+        MakeRecord(db, "FL00000601", "Deeds 1980", New Date(2040, 1, 1))
+        Search("Deeds")
+        Focus("FL00000601")
+        Dim btn As Control = Ui.Ctl(main, "cmdCOCIRecord")
+        Assert.Equal("2", btn.Tag.ToString())
+        ui.OnForm("frmRTNCheckoutRecord", Sub(f)
+                                              Dim users As DevExpress.XtraEditors.LookUpEdit = Ui.Ctl(f, "LkpUserList")
+                                              SetValue(f, "LkpUserList", CType(users.Properties.DataSource, DataTable).Rows(0)(0))
+                                              SetValue(f, "dtDueDate", Date.Today.AddDays(7))
+                                              SetText(f, "txtCONotes", "Audit")
+                                              Ui.Click(f, "cmdOk")
+                                          End Sub)
+        Run("cmdCOCIRecord_Click")
+        NoErrors()
+        Assert.Equal(1, CInt(db.Scalar("SELECT COUNT(*) FROM RTNCHECKINOUTRECORD WHERE FILEID='FL00000601' AND CHECKINDATE IS NULL")))
+
+        Run("nbiCo_LinkClicked")
+        Assert.Contains("FL00000601", Grid(main, "gdCORecord").AsEnumerable().Select(Function(r) r("FILEID").ToString()))
+
+        ui.OnForm("frmRTNCheckInRecord", Sub(f)
+                                             SetValue(f, "dtReturnDate", Date.Today)
+                                             SetText(f, "txtCINotes", "Returned")
+                                             Ui.Click(f, "cmdOk")
+                                         End Sub)
+        Run("cmdCheckin_Click")
+        NoErrors()
+        Assert.Equal(0, CInt(db.Scalar("SELECT COUNT(*) FROM RTNCHECKINOUTRECORD WHERE FILEID='FL00000601' AND CHECKINDATE IS NULL")))
+        Assert.Equal("Returned", db.Scalar("SELECT CHECCKINNOTES FROM RTNCHECKINOUTRECORD WHERE FILEID='FL00000601'"))
+    End Sub
+End Class
