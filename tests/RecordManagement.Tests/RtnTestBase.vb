@@ -36,11 +36,11 @@ Public MustInherit Class RtnTestBase
         Return CType(ds, DataTable)
     End Function
 
-    Protected Shared Sub SetText(ByVal owner As Object, ByVal name As String, ByVal text As String)
+    Public Shared Sub SetText(ByVal owner As Object, ByVal name As String, ByVal text As String)
         CType(Ui.Ctl(owner, name), Control).Text = text
     End Sub
 
-    Protected Shared Sub SetValue(ByVal owner As Object, ByVal name As String, ByVal value As Object)
+    Public Shared Sub SetValue(ByVal owner As Object, ByVal name As String, ByVal value As Object)
         CallByName(Ui.Ctl(owner, name), "EditValue", CallType.Let, value)
     End Sub
 

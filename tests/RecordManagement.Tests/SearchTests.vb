@@ -106,4 +106,26 @@ Public Class SearchTests
         Assert.Equal(0, CInt(db.Scalar("SELECT COUNT(*) FROM RTNCHECKINOUTRECORD WHERE FILEID='FL00000601' AND CHECKINDATE IS NULL")))
         Assert.Equal("Returned", db.Scalar("SELECT CHECCKINNOTES FROM RTNCHECKINOUTRECORD WHERE FILEID='FL00000601'"))
     End Sub
+
+    ''' <summary>R03: a record is put on hold with a reason from its form, then released.</summary>
+    <Fact>
+    Public Sub R03_HoldAndReleaseRecord()
+        MakeRecord(db, "FL00000301", "Claims 2001", New Date(2035, 1, 1))
+        db.Exec("EXEC RTNSETHOLDTYPE @INTSAVEMOD='1', @HOLDTYPEID=NULL, @HOLDNAME=N'Audit hold'")
+        Dim hold As String = CStr(db.Scalar("SELECT HOLDTYPEID FROM RTNHOLDTYPE WHERE HOLDTYPENAME='Audit hold'"))
+        For Each value As Object In {CObj(hold), Nothing}
+            Search("Claims")
+            Focus("FL00000301")
+            ui.OnForm("frmRTNNewRecord", Sub(f)
+                                             Ui.Click(f, "cmdSave")
+                                             SetValue(f, "LkpHoldtype", value)
+                                             SetText(f, "txtHoldReason", If(value Is Nothing, "", "Tax audit"))
+                                             Ui.Click(f, "cmdSave")
+                                             f.Close()
+                                         End Sub)
+            Run("cmdEditRecord_Click")
+            NoErrors()
+            Assert.Equal(If(value Is Nothing, "", hold), db.Scalar("SELECT ISNULL(HOLDID,'') FROM RTNRECORDS WHERE FILEID='FL00000301'").ToString())
+        Next
+    End Sub
 End Class
