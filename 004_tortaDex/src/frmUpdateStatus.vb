@@ -1457,12 +1457,12 @@ Public Class frmUpdateStatus
                 sqlCmd.Parameters.AddWithValue("@NAME", DBName)
                 sqlCmd.Connection = conn
                 FileStramLocation = sqlCmd.ExecuteScalar
-                'Update reg for filestram location
+                'Update reg for filestram location (the server may answer with "/" as separator, as on Linux)
                 If blnInstallDBbyUs = False Then
-                    FileStramLocation = FileStramLocation.Substring(0, FileStramLocation.LastIndexOf("\")) & "\DVFStream"
+                    FileStramLocation = FileStramLocation.Substring(0, FileStramLocation.LastIndexOfAny("\/".ToCharArray)) & "\DVFStream"
                 Else
-                    FileStramLocation = FileStramLocation.Substring(0, FileStramLocation.LastIndexOf("\"))  'to remove database filename
-                    FileStramLocation = FileStramLocation.Substring(0, FileStramLocation.LastIndexOf("\")) & "\DVFStream"
+                    FileStramLocation = FileStramLocation.Substring(0, FileStramLocation.LastIndexOfAny("\/".ToCharArray))  'to remove database filename
+                    FileStramLocation = FileStramLocation.Substring(0, FileStramLocation.LastIndexOfAny("\/".ToCharArray)) & "\DVFStream"
                 End If
                 Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("UpdaterDBLocation", FileStramLocation)
             Catch ex As Exception

@@ -69,7 +69,7 @@ Public Class UpdaterDatabase
     Private Sub CreateDatabase(ByVal withFileStream As Boolean)
         Dim scripts As String = Path.GetDirectoryName(FindUp(Path.Combine("003_ServerApplication", "src", "Scripts"), "DVSBDATABASE.sql"))
         Dim create As String = File.ReadAllText(Path.Combine(scripts, "DVSBDATABASE.sql"))
-        If Not withFileStream Then create = Regex.Replace(create, "FILEGROUP \[DVFStream\][^)]*\)\r?\n", "")
+        If Not withFileStream Then create = Regex.Replace(create, ",\s*FILEGROUP \[DVFStream\][^)]*\)", "")
         Using con As New SqlConnection(ConnectionString("master", "sa", SaPassword))
             con.Open()
             RunScript(con, create.Replace("C:\DVSB Data\DB", DataDir).Replace("C:\DVSB Data", DataDir))

@@ -19,11 +19,15 @@ Public Class UpdaterTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub OlderDatabaseIsBroughtToTheCurrentSchema()
+    <Theory>
+    <InlineData("Old5.1.1416.sql")>
+    <InlineData("Old5.1.1416.sql", "Old5.0.0930.sql")>
+    Public Sub OlderDatabaseIsBroughtToTheCurrentSchema(ByVal ParamArray oldScripts() As String)
         Using db As New UpdaterDatabase
             Dim current As List(Of String) = db.Schema()
-            db.RunTestScript("Old5.1.1416.sql")
+            For Each script As String In oldScripts
+                db.RunTestScript(script)
+            Next
             Assert.NotEqual(current, db.Schema())
 
             db.RunUpdater("U")

@@ -1,0 +1,96 @@
+Imports System.IO
+Imports System.Text
+Imports System.Data.SqlClient
+
+''' <summary>
+''' The FILESTREAM migration wizard frmUpdateStatus (U02), resumed at UpdateStep 5 (SQL Server
+''' installed, database attached): upper-casing, the 5.0.0930 scripts, the documents copied into the
+''' database through UPDATEFILESTREAM, DBVERSION set. It runs in this process so that the test can
+''' press its OK button and read the list frmFileNotTransferred shows.
+''' </summary>
+Public Class FileStreamWizardTests
+
+    <Fact>
+    Public Sub FileThatCannotBeCopiedIsListed()
+        Using db As New UpdaterDatabase(withFileStream:=False)
+            db.RunTestScript("Old5.1.1416.sql")
+            db.RunTestScript("Old5.0.0930.sql")
+            db.RunTestScript("Old4.5.0515.sql")
+            Dim docs As String = Path.Combine(db.DataDir, "Docs")
+            Dim folder As String = Path.Combine(docs, "FL00000001", "FL00000002")
+            Directory.CreateDirectory(folder)
+            File.WriteAllText(Path.Combine(folder, "FL00000003.txt"), "hello")
+            ' Larger than a byte array can hold: GetBytesFromFile fails on it (a sparse file, no disk used).
+            Using fs As New FileStream(Path.Combine(folder, "FL00000004.bin"), FileMode.Create)
+                fs.SetLength(3L * 1024 * 1024 * 1024)
+            End Using
+            Directory.CreateDirectory(Path.Combine(docs, "WF"))
+            File.WriteAllText(Path.Combine(docs, "WF", "scan.txt"), "scanned")
+            Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(UpdaterDatabase.ServerKey)
+            key.SetValue("UpdateStep", "5")
+            key.Close()
+
+            Dim listed As DataTable = Nothing
+            Dim messages As New List(Of String)
+            Dim result As DialogResult
+            Dim pressed As Boolean = False
+            Dim until As DateTime = DateTime.Now.AddSeconds(180)
+            Using wizard As New tortaDex.frmUpdateStatus, timer As New Timer With {.Interval = 200}
+                AddHandler timer.Tick,
+                    Sub()
+                        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                            If f.GetType().Name = "frmFileNotTransferred" Then
+                                listed = CType(CType(f.Controls.Find("gdFiles", True)(0), DevExpress.XtraGrid.GridControl).DataSource, DataTable).Copy()
+                                f.DialogResult = DialogResult.OK
+                                Return
+                            ElseIf f.GetType().Name.Contains("MessageBox") Then
+                                messages.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+                                f.DialogResult = DialogResult.OK
+                                Return
+                            End If
+                        Next
+                        ' The OK button opens frmFileNotTransferred as a dialog: pressed after this tick, so
+                        ' that the timer goes on ticking while it is open.
+                        Dim ok As Button = CType(wizard.Controls.Find("btnOK", True)(0), Button)
+                        If Not pressed AndAlso ok.Enabled Then
+                            pressed = True
+                            wizard.BeginInvoke(New MethodInvoker(AddressOf ok.PerformClick))
+                        ElseIf DateTime.Now > until Then
+                            timer.Stop()
+                            wizard.DialogResult = DialogResult.Abort
+                        End If
+                    End Sub
+                timer.Start()
+                result = wizard.ShowDialog()
+            End Using
+
+            Dim log As String = UpdaterDatabase.ReadLog()
+            Assert.True(result = DialogResult.OK, result.ToString & " " & String.Join("; ", messages) & vbLf & log)
+            Assert.Equal("5.0.0930", db.Scalar("SELECT DBVERSION FROM SETTING"))
+            Assert.Equal("hello", Encoding.UTF8.GetString(CType(db.Scalar("SELECT DOCUMENT FROM CONTAINER WHERE FILEID = 'FL00000003'"), Byte())))
+            Assert.Equal("scanned", Encoding.UTF8.GetString(CType(db.Scalar("SELECT DOCUMENT FROM WATCHFILEFOLDERSTRUCTURE WHERE FFID = 'WF00000001'"), Byte())))
+            Assert.True(IsDBNull(db.Scalar("SELECT DOCUMENT FROM CONTAINER WHERE FILEID = 'FL00000004'")))
+
+            ' The file that could not be copied, as frmFileNotTransferred showed it and ERROR.XML keeps it.
+            Assert.NotNull(listed)
+            Assert.Equal(1, listed.Rows.Count)
+            Assert.Equal("FL00000004", listed.Rows(0)("ID"))
+            Assert.Equal("big.bin", listed.Rows(0)("NAME"))
+            Assert.EndsWith("FL00000004.bin", listed.Rows(0)("PATH").ToString)
+            Assert.Equal("Cabinet\Folder\big.bin", listed.Rows(0)("NAMEPATH"))
+            Assert.True(File.Exists(Path.Combine(docs, "ERROR.XML")))
+
+            ' Upper-cased names, the 5.0.0930 columns, the DVSBSA login made with the sa password.
+            Dim columns As List(Of String) = db.Table("SELECT c.name FROM sys.all_columns c, sys.all_objects t WHERE t.object_id = c.object_id AND t.name = 'FOLDERSTRUCTURE'").Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString).ToList()
+            Assert.Contains("NOTES", columns)
+            Assert.DoesNotContain("Notes", columns)
+            key = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(UpdaterDatabase.ServerKey)
+            Assert.Equal("6", key.GetValue("UpdateStep").ToString)
+            Assert.Equal(db.DataDir & "\DVFStream", key.GetValue("UpdaterDBLocation"))
+            Using con As New SqlConnection(db.ConnectionString(UpdaterDatabase.DBName, "DVSBSA", UpdaterDatabase.SaPassword))
+                con.Open()
+            End Using
+        End Using
+    End Sub
+
+End Class
