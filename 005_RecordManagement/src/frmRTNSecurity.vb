@@ -75,7 +75,7 @@ Public Class FrmRTNSecurity
                 ' remaining items as they were.
                 For CLD As Integer = 1 To dsUser.Tables(0).Rows(0).Item("RTNRIGHT").ToString().Trim().Length
                     Dim strindex As String
-                    strindex = CLD
+                    strindex = CLD - 1 ' position of the CLD-th right (the items are indexed from 0)
                     clbxRTNRight.Items.Item(strindex).CheckState = IIf(dsUser.Tables(0).Rows(0).Item("RTNRIGHT").ToString().Substring(CLD - 1, 1),
                                         CheckState.Checked, CheckState.Unchecked)
                 Next
@@ -125,7 +125,7 @@ Public Class FrmRTNSecurity
                 ' the first and third checked this gives "101000".
                 For CLD As Integer = 0 To clbxRTNRight.ItemCount - 1
                     Dim strindex As String
-                    strindex = CLD + 1
+                    strindex = CLD ' position of the item (indexed from 0)
                     strRRight = strRRight & IIf(clbxRTNRight.Items.Item(strindex).CheckState = CheckState.Checked, 1, 0)
                 Next
                 arrParam.Add("ID")
