@@ -128,4 +128,15 @@ Public Class SearchTests
             Assert.Equal(If(value Is Nothing, "", hold), db.Scalar("SELECT ISNULL(HOLDID,'') FROM RTNRECORDS WHERE FILEID='FL00000301'").ToString())
         Next
     End Sub
+
+    ''' <summary>R13 (grid printing): the search result prints to a landscape preview.</summary>
+    <Fact>
+    Public Sub R13_PrintSearchResult()
+        MakeRecord(db, "FL00001301", "Maps 1950", New Date(2045, 1, 1))
+        Search("Maps")
+        Run("cmdPrint_Click")
+        NoErrors()
+        Dim preview As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.GetType().Name.Contains("Preview"))
+        Assert.NotNull(preview)
+    End Sub
 End Class
