@@ -92,4 +92,23 @@ Public Class RightsTests
         Assert.Empty(ui.Messages)
         Assert.Equal(1, CInt(db.Scalar("SELECT COUNT(*) FROM RTNHOLDTYPE WHERE HOLDTYPENAME='Rights hold'")))
     End Sub
+
+    ''' <summary>Batch state: a user who may create batches but not approve them is refused, and the batch stays open.</summary>
+    <Fact>
+    Public Sub BatchApproval_NeedsTheApproveRight()
+        db.Exec("EXEC RTNSETSECURITY @ID='UR0020', @RIGHT='100100'")
+        SearchTests.MakeRecord(db, "FL00002001", "Rights ledger", New Date(2002, 2, 2))
+        db.Exec("EXEC RTNCREATEBATCH @INTMODE=1, @BATCHNO='2002-01', @BATCHNAME=N'Rights batch', @UID='UR0001', @STARTDATE='2002-01-01', @ENDDATE='2002-12-31', @RECORDIDCOLLECTION='FL00002001', @BATCHTYPE=0")
+        Dim batch As String = CStr(db.Scalar("SELECT BATCHID FROM RTNBATCHMASTER WHERE BATCHNAME='Rights batch'"))
+        Run("nbiOpenBatch_LinkClicked")
+        Dim gv As DevExpress.XtraGrid.Views.Grid.GridView = Ui.Ctl(main, "gvOpenBatch")
+        gv.FocusedRowHandle = Enumerable.Range(0, gv.RowCount).First(Function(r) gv.GetRowCellValue(r, "BATCHID").ToString() = batch)
+        ui.OnForm("frmRTNViewBatch", Sub(f)
+                                         Ui.Click(f, "cmdBatchStatus")
+                                         f.Close()
+                                     End Sub)
+        Run("cmdViewOpenBatch_Click")
+        Assert.Contains("You do not have the right to perform this operation.", ui.Messages)
+        Assert.Equal(1, CInt(db.Scalar("SELECT STATUS FROM RTNBATCHMASTER WHERE BATCHID=@P0", batch)))
+    End Sub
 End Class

@@ -74,7 +74,7 @@ Public Class SearchTests
         Assert.Equal(0, CInt(db.Scalar("SELECT COUNT(*) FROM RTNRECORDS WHERE FILEID='FL00000501'")))
     End Sub
 
-    ''' <summary>R06: checked out to a user from the search grid, listed as checked out, refused twice, checked in.</summary>
+    ''' <summary>R06: checked out to a user from the search grid, listed as checked out, checked in from that list.</summary>
     <Fact>
     Public Sub R06_CheckOutCheckIn()
         MakeRecord(db, "FL00000601", "Deeds 1980", New Date(2040, 1, 1))
