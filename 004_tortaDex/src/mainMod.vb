@@ -1710,11 +1710,13 @@ Module mainMod
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function dbAttach() As Boolean
-        ' Connects with Windows authentication, and an already present database counts as success.
+        ' An already present database counts as success.
         Try
             Dim cmd As SqlCommand
             Dim sqlConn As SqlConnection
-            sqlConn = New SqlConnection("Data Source='" & InstanceName & "';Integrated Security=True")
+            ' Windows sign-in to SQL Server can't be had here (Mono's client asks for Kerberos): the
+            ' attach goes in as sa with the sa password, as the updater's other server calls do.
+            sqlConn = New SqlConnection("Data Source='" & InstanceName & "';User ID=sa;Password=" & saPwd)
             sqlConn.Open()
             cmd = New SqlCommand("SELECT COUNT(*) FROM SYS.DATABASES WHERE [NAME] = @DBNAME")
             cmd.Connection = sqlConn

@@ -3,9 +3,9 @@ Imports System.Text
 Imports System.Data.SqlClient
 
 ''' <summary>
-''' The FILESTREAM migration wizard frmUpdateStatus (U02), resumed at UpdateStep 5 (SQL Server
-''' installed, database attached): upper-casing, the 5.0.0930 scripts, the documents copied into the
-''' database through UPDATEFILESTREAM, DBVERSION set. It runs in this process so that the test can
+''' The FILESTREAM migration wizard frmUpdateStatus (U02), resumed at UpdateStep 4 (new SQL Server
+''' installed): the database attached from its files, upper-casing, the 5.0.0930 scripts, the
+''' documents copied into the database through UPDATEFILESTREAM, DBVERSION set. It runs in this process so that the test can
 ''' press its OK button and read the list frmFileNotTransferred shows.
 ''' </summary>
 Public Class FileStreamWizardTests
@@ -27,8 +27,10 @@ Public Class FileStreamWizardTests
             Directory.CreateDirectory(Path.Combine(docs, "WF"))
             File.WriteAllText(Path.Combine(docs, "WF", "scan.txt"), "scanned")
             Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(UpdaterDatabase.ServerKey)
-            key.SetValue("UpdateStep", "5")
+            key.SetValue("UpdateStep", "4")
             key.Close()
+            db.Detach()
+            DecryptAsMainDoes()
 
             Dim listed As DataTable = Nothing
             Dim messages As New List(Of String)
@@ -86,11 +88,20 @@ Public Class FileStreamWizardTests
             Assert.DoesNotContain("Notes", columns)
             key = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(UpdaterDatabase.ServerKey)
             Assert.Equal("6", key.GetValue("UpdateStep").ToString)
-            Assert.Equal(db.DataDir & "\DVFStream", key.GetValue("UpdaterDBLocation"))
+            Assert.Equal(Path.Combine(db.DataDir, "DB") & "\DVFStream", key.GetValue("UpdaterDBLocation"))
             Using con As New SqlConnection(db.ConnectionString(UpdaterDatabase.DBName, "DVSBSA", UpdaterDatabase.SaPassword))
                 con.Open()
             End Using
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' What main does before it opens the wizard. Apart from the test so that the updater's module, which
+    ''' reads the registry when it is first touched, is touched only once the database's values are set.
+    ''' </summary>
+    <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.NoInlining)>
+    Private Shared Sub DecryptAsMainDoes()
+        tortaDex.mainMod.saPwd = tortaDex.mainMod.Decrypt(tortaDex.mainMod.saPwd, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
     End Sub
 
 End Class

@@ -72,7 +72,8 @@ Public Class UpdaterDatabase
         If Not withFileStream Then create = Regex.Replace(create, ",\s*FILEGROUP \[DVFStream\][^)]*\)", "")
         Using con As New SqlConnection(ConnectionString("master", "sa", SaPassword))
             con.Open()
-            RunScript(con, create.Replace("C:\DVSB Data\DB", DataDir).Replace("C:\DVSB Data", DataDir))
+            Directory.CreateDirectory(Path.Combine(DataDir, "DB"))
+            RunScript(con, create.Replace("C:\DVSB Data\DB", Path.Combine(DataDir, "DB")).Replace("C:\DVSB Data", DataDir))
             RunScript(con, File.ReadAllText(Path.Combine(scripts, "CREATEMELRANEXLOGIN.sql")).Replace("DVSBSA_8uSr@CLd8", DVSBSAPassword))
         End Using
         Dim table As String = File.ReadAllText(Path.Combine(scripts, "DVSBTABLE.sql"))
@@ -96,6 +97,16 @@ Public Class UpdaterDatabase
         Using con As New SqlConnection(ConnectionString(DBName, "sa", SaPassword))
             con.Open()
             RunScript(con, File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, name)))
+        End Using
+    End Sub
+
+    ''' <summary>The database's files left in DataDir/DB, as a SQL Server reinstall leaves them for the attach.</summary>
+    Public Sub Detach()
+        SqlConnection.ClearAllPools()
+        Using con As New SqlConnection(ConnectionString("master", "sa", SaPassword)), cmd As New SqlCommand("EXEC sp_detach_db @dbname", con)
+            cmd.Parameters.AddWithValue("@dbname", DBName)
+            con.Open()
+            cmd.ExecuteNonQuery()
         End Using
     End Sub
 
