@@ -17,12 +17,13 @@ Public Class RecordTests
                                             CType(Ui.Ctl(f, "rdgRetDepOn"), DevExpress.XtraEditors.RadioGroup).SelectedIndex = 0
                                             SetText(f, "txtBasedate", "Closing date")
                                             Ui.Click(f, "cmdSave")
+                                            f.Close()
                                         End Sub)
         Run("CmdNewRecordSeriesRoot_Click")
         Return CStr(db.Scalar("SELECT SERIESID FROM RTNRECORDSERIES WHERE SERIESTITLE=@P0", title))
     End Function
 
-    ''' <summary>R01: a series is added and listed, a series with records can't be deleted, an unused one is.</summary>
+    ''' <summary>R01: a series is added and listed, a child added under it, the series renamed; a series with children or records can't be deleted, an unused one is.</summary>
     <Fact>
     Public Sub R01_RecordSeries_AddListDelete()
         Dim id As String = NewSeries("Invoices", 4, 7)
@@ -35,6 +36,37 @@ Public Class RecordTests
         Dim tree As DevExpress.XtraTreeList.TreeList = Ui.Ctl(main, "trvRecordSeries")
         Dim node As DevExpress.XtraTreeList.Nodes.TreeListNode = tree.Nodes.Cast(Of DevExpress.XtraTreeList.Nodes.TreeListNode)().First(Function(n) n.GetValue("SERIESID").ToString() = id)
 
+        ' A child series under it, then the parent renamed through the edit dialog.
+        tree.FocusedNode = node
+        ui.OnForm("frmRTNRecordSeries", Sub(f)
+                                            SetText(f, "txtTitle", "Supplier invoices")
+                                            SetValue(f, "LkpDurationType", 1)
+                                            SetText(f, "spnDuration", "90")
+                                            SetText(f, "txtBasedate", "Paid date")
+                                            Ui.Click(f, "cmdSave")
+                                            f.Close()
+                                        End Sub)
+        Run("CmdNewRecordSeries_Click")
+        NoErrors()
+        Assert.Equal(id, db.Scalar("SELECT SERIESPARENTID FROM RTNRECORDSERIES WHERE SERIESTITLE='Supplier invoices'").ToString())
+        tree.FocusedNode = tree.Nodes.Cast(Of DevExpress.XtraTreeList.Nodes.TreeListNode)().First(Function(n) n.GetValue("SERIESID").ToString() = id)
+        Run("cmdEditDeleteSeries_Click")
+        Assert.Contains("This record series can't be deleted because it has child series.", ui.Messages)
+        db.Exec("DELETE FROM RTNRECORDSERIES WHERE SERIESTITLE='Supplier invoices'")
+        Run("nbiRecordSeriesViewEdit_LinkClicked")
+        node = tree.Nodes.Cast(Of DevExpress.XtraTreeList.Nodes.TreeListNode)().First(Function(n) n.GetValue("SERIESID").ToString() = id)
+        tree.FocusedNode = node
+        ui.OnForm("frmRTNRecordSeries", Sub(f)
+                                            Assert.Equal("Invoices", CType(Ui.Ctl(f, "txtTitle"), Control).Text)
+                                            SetText(f, "txtTitle", "Customer invoices")
+                                            Ui.Click(f, "cmdSave")
+                                            f.Close()
+                                        End Sub)
+        Run("cmdEditRecordSeries_Click")
+        NoErrors()
+        Assert.Equal("Customer invoices", db.Scalar("SELECT SERIESTITLE FROM RTNRECORDSERIES WHERE SERIESID=@P0", id))
+        node = tree.Nodes.Cast(Of DevExpress.XtraTreeList.Nodes.TreeListNode)().First(Function(n) n.GetValue("SERIESID").ToString() = id)
+
         db.Exec("INSERT INTO RTNRECORDS (FILEID, SERIESID) VALUES ('FL00000999', @P0)", id)
         tree.FocusedNode = node
         Run("cmdEditDeleteSeries_Click")
@@ -44,6 +76,7 @@ Public Class RecordTests
         Run("cmdEditDeleteSeries_Click")
         NoErrors()
         Assert.Equal(0, CInt(db.Scalar("SELECT COUNT(*) FROM RTNRECORDSERIES WHERE SERIESID=@P0", id)))
+        Assert.Empty(ui.LeftOpen)
     End Sub
 
     ''' <summary>R04: New Record opens the picker, then the record form; the physical record is saved with its series, dates and custom field.</summary>

@@ -74,7 +74,7 @@ Public Class SearchTests
         Assert.Equal(0, CInt(db.Scalar("SELECT COUNT(*) FROM RTNRECORDS WHERE FILEID='FL00000501'")))
     End Sub
 
-    ''' <summary>R06: checked out to a user from the search grid, listed as checked out, checked in from that list.</summary>
+    ''' <summary>R06: checked out to a user from the search grid, listed as checked out, checked in from that list, shown in the circulation audit.</summary>
     <Fact>
     Public Sub R06_CheckOutCheckIn()
         MakeRecord(db, "FL00000601", "Deeds 1980", New Date(2040, 1, 1))
@@ -105,6 +105,10 @@ Public Class SearchTests
         NoErrors()
         Assert.Equal(0, CInt(db.Scalar("SELECT COUNT(*) FROM RTNCHECKINOUTRECORD WHERE FILEID='FL00000601' AND CHECKINDATE IS NULL")))
         Assert.Equal("Returned", db.Scalar("SELECT CHECCKINNOTES FROM RTNCHECKINOUTRECORD WHERE FILEID='FL00000601'"))
+
+        Run("nbiAuditlogCircu_LinkClicked")
+        Run("cmdShowCheckoutLog_Click")
+        Assert.Contains("FL00000601", Grid(main, "gdCOlog").AsEnumerable().Select(Function(r) r("FILEID").ToString()))
     End Sub
 
     ''' <summary>R03: a record is put on hold with a reason from its form, then released.</summary>
