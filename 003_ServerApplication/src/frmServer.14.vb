@@ -98,13 +98,13 @@ Partial Public Class frmServer
             Dim lang As String = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("LNCULTURE").ToString()
             ' Turkish culture is sent to the regional contact page whatever the key state.
             If lang = "tr-TR" Then '"tr-TR" Turkey language shortcode.
-                System.Diagnostics.Process.Start("http://www.reseller.example/IletisimFormu.aspx")
+                OpenUrl("http://www.reseller.example/IletisimFormu.aspx")
             Else
                 ' An empty key opens the purchase page; an existing key opens the client centre.
                 If Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DVSBKEY") = "" Then
-                    System.Diagnostics.Process.Start("http://www.vendor.example/purchase.php")
+                    OpenUrl("http://www.vendor.example/purchase.php")
                 Else
-                    System.Diagnostics.Process.Start("https://www.vendor.example/ClientCenter/")
+                    OpenUrl("https://www.vendor.example/ClientCenter/")
                 End If
             End If
         Catch ex As Exception
@@ -112,6 +112,42 @@ Partial Public Class frmServer
             If Show_Error = True Then
                 MessageBox.Show(ex.ToString())
             End If
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Opens a web page with the system's URL handler. Mono here cannot open a URL through
+    ''' Process.Start, so the page is handed to xdg-open when that fails.
+    ''' </summary>
+    Private Sub OpenUrl(ByVal url As String)
+        Try
+            Process.Start(url)
+        Catch ex As System.ComponentModel.Win32Exception
+            Process.Start(New ProcessStartInfo("xdg-open", """" & url & """") With {.UseShellExecute = False})
+        End Try
+    End Sub
+
+    ''' <summary>The licence grid's keys in detail (additional-users keys and their user counts).</summary>
+    Private Sub gcLicense_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles gcLicense.DoubleClick
+        Try
+            Using frm As New FrmKeyDetails
+                frm.ShowDialog()
+            End Using
+        Catch ex As Exception
+            WriteLogServer(ex.ToString())
+            If Show_Error = True Then MessageBox.Show(ex.ToString())
+        End Try
+    End Sub
+
+    ''' <summary>The trial's days left: a click offers the trial extension; the days are read again after it.</summary>
+    Private Sub lblDaysRemaing_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblDaysRemaing.Click, lblDays.Click
+        Try
+            Using frm As New frmExtendTrial
+                If frm.ShowDialog() = Windows.Forms.DialogResult.OK AndAlso Not IsTrialPeriodExpired() Then Licensekey("S")
+            End Using
+        Catch ex As Exception
+            WriteLogServer(ex.ToString())
+            If Show_Error = True Then MessageBox.Show(ex.ToString())
         End Try
     End Sub
 

@@ -79,9 +79,9 @@ Partial Public Class frmServer
             ' the default one.
             Dim cultureName As String = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("LNCULTURE").ToString
             If cultureName = "tr-TR" Then
-                Process.Start("http://support.reseller.example/index.php?_m=knowledgebase&_a=viewarticle&kbarticleid=52&nav=0,9")
+                OpenUrl("http://support.reseller.example/index.php?_m=knowledgebase&_a=viewarticle&kbarticleid=52&nav=0,9")
             Else
-                Process.Start("http://www.vendor.example/redir/sb/fulltextindexing.TS.redir.htm")
+                OpenUrl("http://www.vendor.example/redir/sb/fulltextindexing.TS.redir.htm")
             End If
         Catch ex As Exception
             WriteLogServer(ex.ToString)
@@ -96,9 +96,9 @@ Partial Public Class frmServer
         Try
             Dim cultureName As String = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("LNCULTURE").ToString
             If cultureName = "tr-TR" Then
-                Process.Start("http://support.reseller.example/index.php?_m=knowledgebase&_a=viewarticle&kbarticleid=51&nav=0,9")
+                OpenUrl("http://support.reseller.example/index.php?_m=knowledgebase&_a=viewarticle&kbarticleid=51&nav=0,9")
             Else
-                Process.Start("http://www.vendor.example/redir/sb/connection.TS.redir.htm")
+                OpenUrl("http://www.vendor.example/redir/sb/connection.TS.redir.htm")
             End If
         Catch ex As Exception
             WriteLogServer(ex.ToString)
@@ -113,9 +113,9 @@ Partial Public Class frmServer
         Try
             Dim cultureName As String = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("LNCULTURE").ToString
             If cultureName = "tr-TR" Then
-                Process.Start("http://support.reseller.example/")
+                OpenUrl("http://support.reseller.example/")
             Else
-                Process.Start("http://www.vendor.example/redir/sb/OnlineHelp-SB.html")
+                OpenUrl("http://www.vendor.example/redir/sb/OnlineHelp-SB.html")
             End If
         Catch ex As Exception
             WriteLogServer(ex.ToString)
@@ -130,9 +130,9 @@ Partial Public Class frmServer
         Try
             Dim cultureName As String = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("LNCULTURE").ToString
             If cultureName = "tr-TR" Then
-                Process.Start("http://support.reseller.example")
+                OpenUrl("http://support.reseller.example")
             Else
-                Process.Start("http://www.vendor.example/redir/shared/Support.redir.html")
+                OpenUrl("http://www.vendor.example/redir/shared/Support.redir.html")
             End If
         Catch ex As Exception
             WriteLogServer(ex.ToString)
@@ -147,9 +147,9 @@ Partial Public Class frmServer
         Try
             Dim cultureName As String = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("LNCULTURE").ToString
             If cultureName = "tr-TR" Then
-                Process.Start("http://www.reseller.example/product.asp?menu=1")
+                OpenUrl("http://www.reseller.example/product.asp?menu=1")
             Else
-                Process.Start("http://www.vendor.example/redir/shared/Resources.redir.html")
+                OpenUrl("http://www.vendor.example/redir/shared/Resources.redir.html")
             End If
         Catch ex As Exception
             WriteLogServer(ex.ToString)
@@ -164,9 +164,9 @@ Partial Public Class frmServer
         Try
             Dim cultureName As String = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("LNCULTURE").ToString
             If cultureName = "tr-TR" Then
-                Process.Start("http://www.reseller.example/ProductYenilikler.asp")
+                OpenUrl("http://www.reseller.example/ProductYenilikler.asp")
             Else
-                Process.Start("http://www.vendor.example/redir/sb/What'sNew.redir.html")
+                OpenUrl("http://www.vendor.example/redir/sb/What'sNew.redir.html")
             End If
         Catch ex As Exception
             WriteLogServer(ex.ToString)

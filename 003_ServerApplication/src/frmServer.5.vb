@@ -85,7 +85,7 @@ Partial Public Class frmServer
                 If drServerSetting(0).Item("TAGVAL").ToString <> "" Then
                     ' Only non-empty values are decrypted. An empty stored password loads as
                     ' an empty field.
-                    txtSMTPPwd.Text = Decrypt(drServerSetting(0).Item("TAGVAL").ToString, "<PASSPHRASE>", "<SALT>", "MD5", 9, "<INIT_VECTOR>", 192)
+                    txtSMTPPwd.Text = Decrypt(drServerSetting(0).Item("TAGVAL").ToString, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
                 Else
                     txtSMTPPwd.Text = ""
                 End If
@@ -247,7 +247,7 @@ Partial Public Class frmServer
             ElseIf UpdateAlertFlag("SMTPUSERNAME", txtSMTPUserName.Text, DBNull.Value) = False Then
                 txtSMTPUserName.Focus()
                 blnErrorOccured = True
-            ElseIf UpdateAlertFlag("SMTPPWD", Encrypt(txtSMTPPwd.Text, "<PASSPHRASE>", "<SALT>", "MD5", 9, "<INIT_VECTOR>", 192), DBNull.Value) = False Then
+            ElseIf UpdateAlertFlag("SMTPPWD", Encrypt(txtSMTPPwd.Text, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192), DBNull.Value) = False Then
                 txtSMTPPwd.Focus()
                 blnErrorOccured = True
             ElseIf UpdateAlertFlag("ENABLEDSSL", chkEnabledSSL.Checked, DBNull.Value) = False Then

@@ -1,0 +1,238 @@
+Imports System.IO
+Imports Microsoft.Win32
+Imports Server_Application
+Imports Xunit
+
+''' <summary>
+''' The main window's jobs S17-S26 (shared/JOBS.md), used through frmServer as a user would, on the
+''' SQL Server stand-in, behind the licence check.
+''' </summary>
+Public Class MainWindowS17S26Tests
+    Implements IClassFixture(Of MainWindowS17S26Window)
+
+    Private ReadOnly w As MainWindowS17S26Window
+
+    Public Sub New(ByVal w As MainWindowS17S26Window)
+        Me.w = w
+    End Sub
+
+    <Fact>
+    Public Sub S17_VersionCountIsSavedAndDeletedFilesArePurged()
+        w.Db.Exec("INSERT INTO CONTAINER (FILEID,FILENAME,FOLDERID,DOCUMENTTYPE,FILEDELETEFLAG,MODIFIEDDATE) VALUES ('FL9000001','old.txt','FD0000001','0','Y','2020-01-01')")
+        w.Db.Exec("INSERT INTO CONTAINER (FILEID,FILENAME,FOLDERID,DOCUMENTTYPE,FILEDELETEFLAG,MODIFIEDDATE) VALUES ('FL9000002','kept.txt','FD0000001','0','N','2020-01-01')")
+        Using f As frmServer = w.Open("OTHER"), d As New MainWindowS17S26Dialogs(Sub(dlg) CType(dlg, frmPurgeFiles).cmdPurge.PerformClick())
+            f.txtVersion.Text = "3"
+            MainWindowS17S26Dialogs.Raise(f.txtVersion, "OnKeyUp", New KeyEventArgs(Keys.D3))
+            Assert.Equal("3", CStr(w.Db.Scalar("SELECT TAGVAL FROM SERVERSETTINGS WHERE TAGNAME='VERDEL'")))
+            f.btnFilePurge.PerformClick()
+            Assert.Equal({"frmPurgeFiles"}, d.Windows)
+            Assert.Equal(2, d.Messages.Count)
+            Assert.EndsWith(" 1", d.Messages(1))
+        End Using
+        Assert.Equal(0, CInt(w.Db.Scalar("SELECT COUNT(*) FROM CONTAINER WHERE FILEID='FL9000001'")))
+        Assert.Equal(1, CInt(w.Db.Scalar("SELECT COUNT(*) FROM CONTAINER WHERE FILEID='FL9000002'")))
+    End Sub
+
+    <Fact>
+    Public Sub S18_LicenceShowsTheCountsAndRefusesKeysNotMade()
+        Using f As frmServer = w.Open("LICENCE"), d As New MainWindowS17S26Dialogs(AddressOf TryKey)
+            Assert.Equal("1", f.lblUserLogin.Text)
+            f.cmdActivate.PerformClick()
+            f.cmdOCRActivate.PerformClick()
+            MainWindowS17S26Dialogs.Raise(f.gcLicense, "OnDoubleClick", EventArgs.Empty)
+            f.lblDaysRemaing.Visible = True
+            MainWindowS17S26Dialogs.Raise(f.lblDaysRemaing, "OnClick", EventArgs.Empty)
+            Assert.Equal({"frmActivation", "frmActivation", "FrmKeyDetails", "frmExtendTrial"}, d.Windows)
+            Assert.Equal({Message("LC5"), Message("LC5"), Message("LC5")}, d.Messages)
+        End Using
+        Assert.Null(Registry.LocalMachine.OpenSubKey(SuiteDatabase.ServerKey).GetValue("DVSBKEY"))
+        Assert.Null(Registry.LocalMachine.OpenSubKey(SuiteDatabase.ServerKey).GetValue("OCRKey"))
+    End Sub
+
+    ''' <summary>Types names and a key no one made into the key dialogs, tries it once, then cancels.</summary>
+    Private Shared Sub TryKey(ByVal dlg As Form)
+        For Each t As DevExpress.XtraEditors.TextEdit In AllControls(dlg).OfType(Of DevExpress.XtraEditors.TextEdit)()
+            t.Text = If(t.Name.ToLower().Contains("email"), "ann@example.com", "Ann")
+        Next
+        Dim key As Control = AllControls(dlg).FirstOrDefault(Function(c) c.Name = "txtkey")
+        If key IsNot Nothing Then key.Text = "ABCDE-FGHIJ-KLMNO-PQRST-UVWXY"
+        Dim buttons = AllControls(dlg).OfType(Of Button)().ToList()
+        Dim activate As Button = buttons.FirstOrDefault(Function(b) b.Name = "CmdActivate")
+        If activate IsNot Nothing Then
+            activate.PerformClick()
+            dlg.BeginInvoke(New Action(Sub() dlg.Close()))
+        Else
+            dlg.Close()
+        End If
+    End Sub
+
+    ''' <summary>A value under the server key as this process sees it.</summary>
+    Private Shared Function Reg(ByVal name As String) As String
+        Return CStr(Registry.LocalMachine.OpenSubKey(SuiteDatabase.ServerKey).GetValue(name))
+    End Function
+
+    Friend Shared Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
+    End Function
+
+    <Fact>
+    Public Sub S18_PurchaseLinksHandTheUrlToTheSystem()
+        Using f As frmServer = w.Open("LICENCE")
+            f.hplnkPurchase.ShowBrowser()
+        End Using
+        Assert.Equal({"http://www.vendor.example/purchase.php"}, w.OpenedUrls())
+    End Sub
+
+    <Fact>
+    Public Sub S19_OcrSettingsCountsAndDrillDown()
+        w.Db.Exec("INSERT INTO CONTAINER (FILEID,FILENAME,FOLDERID,DOCUMENTTYPE,OCR_FLAG,DOCUMENTEXTENSION) VALUES ('FL9100001','scan.tif','FD0000001','0',1,'.tif')")
+        Using f As frmServer = w.Open("OCR"), d As New MainWindowS17S26Dialogs(Sub(dlg) If TypeOf dlg Is frmWarningForm Then dlg.DialogResult = DialogResult.OK Else dlg.Close())
+            f.rgOCRService.SelectedIndex = 0
+            Assert.Equal("True", Reg("OCRService"))
+            f.rgOCRService.SelectedIndex = 1
+            Assert.Equal("False", Reg("OCRService"))
+            f.teTo.EditValue = New DateTime(2026, 1, 1, 22, 30, 0)
+            Assert.Equal("2", Reg("OCRRunMode"))
+            Assert.Equal("22:30", Reg("OCRStart"))
+            f.ceOCRPDF.Checked = True
+            Assert.Equal("True", Reg("OCRPDFImports"))
+            f.ceOCRVer.Checked = True
+            Assert.Equal({"frmWarningForm"}, d.Windows)
+            f.hlePendingOCR.ShowBrowser()
+            Assert.Equal({"frmWarningForm", "frmOCRSummary"}, d.Windows)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub S20_BackupNowWritesAVerifiedBackup()
+        Dim folder As String = w.TempFolder()
+        Using f As frmServer = w.Open("BR"), d As New MainWindowS17S26Dialogs(Sub(dlg) dlg.Close())
+            f.txtBackupLoc.Text = folder
+            f.btnBackup.PerformClick()
+            MainWindowS17S26Dialogs.WaitFor(Function() d.Messages.Count > 0, 60)
+            Assert.Equal({Message("BR46")}, d.Messages)
+        End Using
+        Assert.Single(Directory.GetFiles(folder, "*.bak", SearchOption.AllDirectories))
+        Assert.Equal("manual", Reg("backupflag"))
+    End Sub
+
+    <Fact>
+    Public Sub S20_BackupIsRefusedWhileAScheduledBackupRuns()
+        Using sched As Process = w.FakeScheduledBackup(), f As frmServer = w.Open("BR"), d As New MainWindowS17S26Dialogs(Sub(dlg) dlg.Close())
+            f.txtBackupLoc.Text = w.TempFolder()
+            f.btnBackup.PerformClick()
+            Assert.Equal({Message("BR55")}, d.Messages)
+            sched.Kill()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub S22_SmtpSettingsTestMailAndAlerts()
+        Dim smtp As New SmtpListener()
+        Using f As frmServer = w.Open("EMAILSETUP"), d As New MainWindowS17S26Dialogs(Sub(dlg)
+                                                                                        CType(dlg, frmRecepientAddress).txtEmail.Text = "admin@example.com"
+                                                                                        dlg.DialogResult = DialogResult.OK
+                                                                                    End Sub)
+            f.btnSaveSMTP.PerformClick()
+            f.txtSenderName.Text = "Server"
+            f.txtSender.Text = "server@example.com"
+            f.txtSMTPName.Text = "127.0.0.1"
+            f.txtPortNo.Text = CStr(smtp.Port)
+            f.txtSMTPUserName.Text = "mailer"
+            f.txtSMTPPwd.Text = "secret"
+            f.btnSaveSMTP.PerformClick()
+            f.btnTest.PerformClick()
+            smtp.WaitDone()
+            Assert.Equal({Message("EA9"), Message("EA13")}, d.Messages)
+            Assert.Contains("<admin@example.com>", smtp.Recipients)
+        End Using
+        Assert.Equal("127.0.0.1", CStr(w.Db.Scalar("SELECT TAGVAL FROM SERVERSETTINGS WHERE TAGNAME='SMTPHOST'")))
+        Using f As frmServer = w.Open("EMAILALERT"), d As New MainWindowS17S26Dialogs(Sub(dlg) dlg.Close())
+            f.chkEnableEmailAlerts.Checked = True
+            f.txtEmailCheckFreq.Text = "15"
+            MainWindowS17S26Dialogs.Raise(f.txtEmailCheckFreq, "OnValidating", New ComponentModel.CancelEventArgs())
+            f.txtTO.Text = "alerts@example.com"
+            f.chkAlertServiceDown.Checked = True
+            f.btnApplyEmailAlert.PerformClick()
+            f.chkClientSideAlert.Checked = True
+            f.btnBroadcast.PerformClick()
+            Assert.Equal({"frmBroadcastEmail"}, d.Windows)
+        End Using
+        Assert.Equal("15", Reg("EMAILCHECKFREQ"))
+        Assert.Equal("alerts@example.com", CStr(w.Db.Scalar("SELECT TAGVAL FROM SERVERSETTINGS WHERE TAGNAME='EMAILTO'")))
+        Assert.Equal("True", CStr(w.Db.Scalar("SELECT TAGVAL FROM SERVERSETTINGS WHERE TAGNAME='CLIENTSIDEALERT'")))
+    End Sub
+
+    <Fact>
+    Public Sub S22_IncompleteSmtpSettingsAreRefused()
+        Using f As frmServer = w.Open("EMAILSETUP"), d As New MainWindowS17S26Dialogs(Sub(dlg) dlg.Close())
+            f.txtSender.Text = "server@example.com"
+            f.txtSMTPName.Text = ""
+            f.btnTest.PerformClick()
+            Assert.Empty(d.Windows)
+            Assert.Equal({Message("EA14")}, d.Messages)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub S23_FullTextTrackingRebuildAndReload()
+        Dim res = Global.Server_Application.My.Resources.Resources.ResourceManager
+        Using f As frmServer = w.Open("FS"), d As New MainWindowS17S26Dialogs(Sub(dlg) dlg.Close())
+            Assert.True(f.gvDocType.RowCount > 0)
+            Assert.Equal(res.GetString("Full_Text_Lbl_Enable1"), f.lblEnableDisable.Text)
+            f.cmdEnableDisable.PerformClick()
+            f.cmdRebuild.PerformClick()
+            f.cmdReload.PerformClick()
+            Assert.Equal({Message("IN1")}, d.Messages.Take(1))
+        End Using
+        Using f As frmServer = w.Open("FS")
+            Assert.Equal(res.GetString("Full_Text_Lbl_Disable1"), f.lblEnableDisable.Text)
+            Assert.True(f.gvDocType.RowCount > 0)
+            f.cmdEnableDisable.PerformClick()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub S24_ExportWritesTheRepositoryToAFolder()
+        w.Db.Exec("INSERT INTO FOLDERSTRUCTURE (FOLDERID,FOLDERNAME) VALUES ('FD9200001','Cabinet')")
+        w.Db.Exec("INSERT INTO CONTAINER (FILEID,FILENAME,FOLDERID,DOCUMENTTYPE,DOCUMENT) VALUES ('FL9200001','a.txt','FD9200001','0',0x68656C6C6F)")
+        Dim folder As String = w.TempFolder()
+        Using f As frmServer = w.Open("EX"), d As New MainWindowS17S26Dialogs(Sub(dlg) dlg.Close())
+            f.txtExportLocation.Text = folder
+            f.cmdExport.PerformClick()
+        End Using
+        Assert.Equal("hello", File.ReadAllText(Path.Combine(folder, "Melranex", "Cabinet", "a.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub S24_RetentionModuleOpens()
+        Using f As frmServer = w.Open("RT"), d As New MainWindowS17S26Dialogs(Sub(dlg) dlg.Close())
+            f.cmdRetentionOpen.PerformClick()
+            MainWindowS17S26Dialogs.WaitFor(Function() d.Windows.Count > 0, 10)
+            Assert.NotEmpty(d.Windows)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub S25_ReportsShowAPrintPreview()
+        Using f As frmServer = w.Open("Reports"), d As New MainWindowS17S26Dialogs(Sub(dlg) dlg.Close())
+            For Each b As Button In {f.btnExtReport, f.btnCabinetReport, f.btnOCRReport, f.cmdOwnerReport, f.btnCheckedoutReport, f.btnAssignedProfileReport, f.btnVersionReport, f.btnCheckoutFileReport}
+                b.PerformClick()
+            Next
+            Assert.Equal(8, d.Windows.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub S26_HelpLinksAndAbout()
+        Using f As frmServer = w.Open("HP")
+            f.lnkOnlineHelp.ShowBrowser()
+            f.lnkFullText.ShowBrowser()
+            Assert.Contains("5.7.1025", f.lblAbout.Text)
+        End Using
+        Dim urls As String() = w.OpenedUrls()
+        Assert.Equal(2, urls.Length)
+        Assert.Equal("http://www.vendor.example/redir/sb/fulltextindexing.TS.redir.htm", urls(1))
+    End Sub
+
+End Class

@@ -1,0 +1,123 @@
+Imports System.Globalization
+Imports System.IO
+Imports Microsoft.Win32
+Imports Server_Application
+
+''' <summary>
+''' The main window for the S17-S26 tests, opened behind the licence check: the suite database, the
+''' registry values setup leaves, the SQL Server stand-in and the OCR service registered as
+''' services, the globals MainModule.Main sets before the check, then the server login with the
+''' stored admin user and New frmServer.
+''' </summary>
+Public Class MainWindowS17S26Window
+    Implements IDisposable
+
+    Public ReadOnly Db As New SuiteDatabase()
+    Private ReadOnly fullText As Object
+    ''' <summary>A folder of this run: the URL handler stand-in, backups, exports.</summary>
+    Public ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "s17s26_" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        ' The system's URL handler (xdg-open) notes the address it is handed.
+        Directory.CreateDirectory(Work)
+        File.WriteAllText(Path.Combine(Work, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" >> """ & Path.Combine(Work, "urls") & """" & vbLf)
+        Process.Start("chmod", "+x """ & Path.Combine(Work, "xdg-open") & """").WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", Work & ":" & Environment.GetEnvironmentVariable("PATH"))
+        ' The SQL Server stand-in as a registered service (running on its port), and the OCR service.
+        Dim sql As String = Path.Combine(SuiteDatabase.RegistryDir, "services", "MSSQL$MELRANEX")
+        Directory.CreateDirectory(sql)
+        File.WriteAllText(Path.Combine(sql, "service.conf"), "Name=MSSQL$MELRANEX" & vbLf & "Aliases=SQLBrowser" & vbLf &
+                          "Command=true" & vbLf & "Port=" & Db.Port & vbLf & "StartMode=Auto" & vbLf & "StartName=LocalSystem" & vbLf)
+        ' The full-text launcher as a service of its own (restarting it must leave SQL Server running).
+        Dim fd As String = Path.Combine(SuiteDatabase.RegistryDir, "services", "MSSQLFDLauncher$MELRANEX")
+        Directory.CreateDirectory(fd)
+        File.WriteAllText(Path.Combine(fd, "service.conf"), "Name=MSSQLFDLauncher$MELRANEX" & vbLf & "Command=sleep 86400" & vbLf & "StartMode=Auto" & vbLf & "StartName=LocalSystem" & vbLf)
+        Dim outDir As String = Path.GetDirectoryName(SuiteDatabase.FindUp("out", "dvSvrMgr.exe"))
+        Using p As Process = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" /name=MelranexOCRSB /account=localsystem",
+                                                     Path.Combine(outDir, "InstallUtil.exe"), Path.Combine(outDir, "bin", "dvOCRSB.exe"))) With {.UseShellExecute = False})
+            p.WaitForExit()
+        End Using
+        SuiteDatabase.SetValue("InstallDBbyUs", "True")
+        SuiteDatabase.SetValue("Version", "5.7.1025")
+        Registry.LocalMachine.CreateSubKey("Software\SYSDSBK").Close()
+
+        Dim pwd As String = DVCommon.ModMain.Encrypt(SuiteDatabase.SaPassword, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
+        SuiteDatabase.SetValue("SAPwd", pwd)
+        SuiteDatabase.SetValue("Adminpwd", pwd)
+        SuiteDatabase.SetValue("UserID", "UR0001")
+        SuiteDatabase.SetValue("RemPass", "True")
+        Cl_En = New CultureInfo("en-US")
+        newImage = Global.Server_Application.My.Resources.Resources.AppIcon
+        FSname = "DVFStream"
+        dtServerSettings = New DataTable("SERVERSETTINGS")
+        CheckMelranexRegitryEntries()
+        blnSQLhandleByUS = True
+        dbUserName = "DVSBSA"
+        SApwd = Decrypt(SApwd, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
+        DVsa = SuiteDatabase.DVSBSAPassword
+        ' The Service Control Manager stand-in compiled into dvSvrMgr (its name is also the framework's).
+        Dim sc As Type = GetType(frmServer).Assembly.GetType("System.ServiceProcess.ServiceController")
+        docsFileServer = Activator.CreateInstance(sc, "MelranexFileServer")
+        docsOCR = Activator.CreateInstance(sc, "MelranexOCRSB")
+        docsMISC = Activator.CreateInstance(sc, "MelranexJobs")
+        docsAlert = Activator.CreateInstance(sc, "MelranexAlerts")
+        docsSQL = Activator.CreateInstance(sc, "MSSQL$MELRANEX")
+        fullText = Activator.CreateInstance(sc, "MSSQLFDLauncher$MELRANEX")
+        fullText.Start()
+        ServerLogin(False)
+    End Sub
+
+    ''' <summary>A new main window, shown, on the tab with the given Tag (its loader run).</summary>
+    Public Function Open(ByVal tag As String) As frmServer
+        Dim f As New frmServer
+        f.Show()
+        Application.DoEvents()
+        For Each page As DevExpress.XtraTab.XtraTabPage In f.tcServer.TabPages
+            If CStr(page.Tag) = tag Then f.tcServer.SelectedTabPage = page
+        Next
+        Application.DoEvents()
+        Return f
+    End Function
+
+    ''' <summary>The addresses handed to the URL handler since the last call.</summary>
+    Public Function OpenedUrls() As String()
+        Dim urls As String = Path.Combine(Work, "urls")
+        Dim until As DateTime = DateTime.Now.AddSeconds(5)
+        Do Until File.Exists(urls) OrElse DateTime.Now > until
+            Threading.Thread.Sleep(100)
+        Loop
+        Threading.Thread.Sleep(300)
+        If Not File.Exists(urls) Then Return New String() {}
+        Dim opened As String() = File.ReadAllLines(urls)
+        File.Delete(urls)
+        Return opened
+    End Function
+
+    Public Function TempFolder() As String
+        Return Directory.CreateDirectory(Path.Combine(Work, Guid.NewGuid().ToString("N"))).FullName
+    End Function
+
+    ''' <summary>A process named as the scheduled backup program, running.</summary>
+    Public Function FakeScheduledBackup() As Process
+        Dim exe As String = Path.Combine(Work, "dvScheduleBackup")
+        If Not File.Exists(exe) Then File.Copy("/bin/sleep", exe)
+        Return Process.Start(New ProcessStartInfo(exe, "60") With {.UseShellExecute = False})
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            fullText.Refresh()
+            If CInt(fullText.Status) = ServiceProcess.ServiceControllerStatus.Running Then fullText.Stop()
+        Catch ex As Exception
+        End Try
+        Try
+            CObj(docsOCR).Stop()
+        Catch ex As Exception
+        End Try
+        Db.Dispose()
+        Try
+            Directory.Delete(Work, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+End Class
