@@ -3878,9 +3878,9 @@ Partial Class frmServer
         Me.chkAssignProfile.Properties.TextEditStyle = DevExpress.XtraEditors.Controls.TextEditStyles.DisableTextEditor
         Me.cmbFullRestoreFile.Properties.TextEditStyle = DevExpress.XtraEditors.Controls.TextEditStyles.DisableTextEditor
         Me.cmbIncRestoreFile.Properties.TextEditStyle = DevExpress.XtraEditors.Controls.TextEditStyles.DisableTextEditor
-        Me.rgOCRService.Properties.Items.AddRange(New DevExpress.XtraEditors.Controls.RadioGroupItem() {New DevExpress.XtraEditors.Controls.RadioGroupItem(Nothing, "Enabled"), New DevExpress.XtraEditors.Controls.RadioGroupItem(Nothing, "Disabled")})
+        Me.rgOCRService.Properties.Items.AddRange(New DevExpress.XtraEditors.Controls.RadioGroupItem() {New DevExpress.XtraEditors.Controls.RadioGroupItem(0, "Enabled"), New DevExpress.XtraEditors.Controls.RadioGroupItem(1, "Disabled")})
         Me.rgOCRService.Properties.Columns = 2
-        Me.rgOCRProcess.Properties.Items.AddRange(New DevExpress.XtraEditors.Controls.RadioGroupItem() {New DevExpress.XtraEditors.Controls.RadioGroupItem(Nothing, "Always"), New DevExpress.XtraEditors.Controls.RadioGroupItem(Nothing, "Between the times below"), New DevExpress.XtraEditors.Controls.RadioGroupItem(Nothing, "While the CPU load is below")})
+        Me.rgOCRProcess.Properties.Items.AddRange(New DevExpress.XtraEditors.Controls.RadioGroupItem() {New DevExpress.XtraEditors.Controls.RadioGroupItem(0, "Always"), New DevExpress.XtraEditors.Controls.RadioGroupItem(1, "Between the times below"), New DevExpress.XtraEditors.Controls.RadioGroupItem(2, "While the CPU load is below")})
         Me.rgOCRProcess.Properties.Columns = 1
         Me.rdoExit.Properties.Items.AddRange(New DevExpress.XtraEditors.Controls.RadioGroupItem() {New DevExpress.XtraEditors.Controls.RadioGroupItem(Nothing, "Minimise to tray"), New DevExpress.XtraEditors.Controls.RadioGroupItem(Nothing, "Exit")})
         Me.rdoExit.Properties.Columns = 2
