@@ -1,3 +1,4 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmPurgeAudit
     Inherits DevExpress.XtraEditors.XtraForm
 

@@ -31,8 +31,8 @@ Partial Public Class frmServer
     ''' The registry key is opened during field initialization, before the Try in New. If the key is
     ''' missing, OpenSubKey returns Nothing and creating the form throws here.
     ''' </summary>
-    Dim backupflag As String = CStr(Registry.LocalMachine.OpenSubKey("Software\Melranex\TORRIVEL\Server").GetValue("backupflag"))
-    Dim strDocsLocation As String = CStr(Registry.LocalMachine.OpenSubKey("Software\Melranex\TORRIVEL\Server").GetValue("DocsLocation"))
+    Dim backupflag As String = CStr(Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("backupflag"))
+    Dim strDocsLocation As String = CStr(Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DocsLocation"))
     Dim RenameSafeFolder As String = "TORRIVEL Data_temp"
     Dim exception_flag As Boolean = False
     Dim dtstart As New DevExpress.XtraEditors.Repository.RepositoryItemDateEdit
@@ -89,14 +89,14 @@ Partial Public Class frmServer
     ''' These settings are read once, when the form is created. Registry changes made while the form
     ''' is open are not seen until it is created again.
     ''' </summary>
-    Dim sqlinstance As String = CStr(Registry.LocalMachine.OpenSubKey("Software\Melranex\TORRIVEL\Server").GetValue("SQLInstanceName"))
-    Dim dbpswd As String = CStr(Registry.LocalMachine.OpenSubKey("Software\Melranex\TORRIVEL\Server").GetValue("SAPwd"))
-    Dim databasename As String = CStr(Registry.LocalMachine.OpenSubKey("Software\Melranex\TORRIVEL\Server").GetValue("DBName"))
-    Dim strdocs As String = CStr(Registry.LocalMachine.OpenSubKey("Software\Melranex\TORRIVEL\Server").GetValue("DocsLocation"))
+    Dim sqlinstance As String = CStr(Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SQLInstanceName"))
+    Dim dbpswd As String = CStr(Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SAPwd"))
+    Dim databasename As String = CStr(Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DBName"))
+    Dim strdocs As String = CStr(Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DocsLocation"))
     ''' <summary>
     ''' A missing InstallDBbyUs value converts to False. A DWORD value converts as nonzero = True.
     ''' </summary>
-    Dim sqlinstancebyus As Boolean = CBool(Registry.LocalMachine.OpenSubKey("Software\Melranex\TORRIVEL\Server").GetValue("InstallDBbyUs"))
+    Dim sqlinstancebyus As Boolean = CBool(Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("InstallDBbyUs"))
     Dim blnMoverepositoryMessage As Boolean = True
     Dim strTempNetworkFolder As String = "dvWriteChk"
     Dim blnForException As Boolean = True

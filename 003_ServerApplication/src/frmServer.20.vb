@@ -164,9 +164,8 @@ Partial Public Class frmServer
             Dim i As Integer
             For i = 0 To chkAudit.Properties.Items.Count - 1
                 If chkAudit.Properties.Items.Item(i).CheckState = CheckState.Checked Then
-                    ' Sends the list position plus 2 instead of reading the EventID value member;
-                    ' position 0 gives 2, the first event's ID.
-                    auditEvent.Add(i + 2)
+                    ' The item's value is its EventID (FillUser skips ID 19 and numbers the share-link events from 124).
+                    auditEvent.Add(chkAudit.Properties.Items.Item(i).Value)
                 End If
             Next i
             For i = 0 To chkUser.Properties.Items.Count - 1
@@ -177,6 +176,22 @@ Partial Public Class frmServer
 
             Dim objAudit As New frmAuditNew(FromDate, Traildate, UserName, auditEvent, strFileId)
             objAudit.ShowDialog()
+        Catch exp As Exception
+            WriteLogServer(exp.ToString)
+            If Show_Error Then MessageBox.Show(exp.ToString)
+        End Try
+    End Sub
+
+    Friend WithEvents btnAuditPurge As DevExpress.XtraEditors.SimpleButton
+
+    ''' <summary>
+    ''' Purges the audit trail recorded before a chosen date (frmPurgeAudit).
+    ''' </summary>
+    Private Sub btnAuditPurge_Click(sender As System.Object, e As System.EventArgs) Handles btnAuditPurge.Click
+        Try
+            Using objPurge As New frmPurgeAudit
+                objPurge.ShowDialog()
+            End Using
         Catch exp As Exception
             WriteLogServer(exp.ToString)
             If Show_Error Then MessageBox.Show(exp.ToString)

@@ -189,22 +189,22 @@ Partial Public Class frmServer
             If chkStartup.Checked Then
                 ' The Alluser value picks the machine-wide Run key or the current user's Run key.
                 If Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", False).GetValue("Alluser") = True Then
-                    key = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\currentversion\run", True)
+                    key = Registry.LocalMachine.CreateSubKey("Software\Microsoft\Windows\currentversion\run")
                     ' The value is the quoted exe path followed by a quoted S argument, e.g.
                     ' "C:\App\dvSvrMgr.exe" "S".
                     key.SetValue("DVSMBSvr", Chr(34) & Application.StartupPath & "\dvSvrMgr.exe" & Chr(34) & " " & Chr(34) & "S" & Chr(34))
                 Else
-                    key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\currentversion\run", True)
+                    key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\currentversion\run")
                     key.SetValue("DVSMBSvr", Chr(34) & Application.StartupPath & "\dvSvrMgr.exe" & Chr(34) & " " & Chr(34) & "S" & Chr(34))
                 End If
             Else
                 If Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", False).GetValue("Alluser") = True Then
-                    key = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\currentversion\run", True)
+                    key = Registry.LocalMachine.CreateSubKey("Software\Microsoft\Windows\currentversion\run")
                     ' Turning the option off writes an empty string rather than deleting the
                     ' value.
                     key.SetValue("DVSMBSvr", "")
                 Else
-                    key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\currentversion\run", True)
+                    key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\currentversion\run")
                     key.SetValue("DVSMBSvr", "")
                 End If
             End If

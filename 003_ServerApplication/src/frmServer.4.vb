@@ -73,7 +73,7 @@ Partial Public Class frmServer
                             ' then runs it with EXEC. For example, sessions 53 and 57 give "KILL
                             ' 53; KILL 57; ". The batch is held in VARCHAR(8000).
                             objDB.cmdExecuteNonQuery("DECLARE @SQL VARCHAR(8000) SELECT @SQL=COALESCE(@SQL,'')+'KILL '+CAST(SPID AS VARCHAR(10))+ '; ' FROM SYS.SYSPROCESSES WHERE DBID=DB_ID('" & Replace(DBName, "'", "''") & "') AND HOSTNAME='" & Replace(strCompName, "'", "''") & "' EXEC(@SQL)  ", Nothing, Nothing, Nothing, Nothing)
-                            objDB.cmdExecuteNonQuery("UPDATE USERMASTER SET LOGIN='0' WHERE USERID='" & Replace(strUserId, "'", "''") & "'", Nothing, Nothing, Nothing, Nothing)
+                            objDB.cmdExecuteNonQuery("UPDATE USERMASTER SET LOGIN='0' WHERE USERID='" & Replace(strUID, "'", "''") & "'", Nothing, Nothing, Nothing, Nothing)
                         End If
                     Catch ex As Exception
                     End Try

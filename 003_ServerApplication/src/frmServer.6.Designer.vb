@@ -2043,6 +2043,15 @@ Partial Class frmServer
         Me.btnAuditQuery.Name = "btnAuditQuery"
         Me.btnAuditQuery.Text = "Query"
         '
+        'btnAuditPurge
+        '
+        Me.btnAuditPurge = New DevExpress.XtraEditors.SimpleButton()
+        Me.btnAuditPurge.Location = New System.Drawing.Point(108, 143)
+        Me.btnAuditPurge.Size = New System.Drawing.Size(90, 25)
+        Me.btnAuditPurge.Name = "btnAuditPurge"
+        Me.btnAuditPurge.Text = "Purge..."
+        Me.pnlAudit.Controls.Add(Me.btnAuditPurge)
+        '
         'pnlAuditNote
         '
         Me.pnlAuditNote.Controls.Add(Me.lblATNote)
