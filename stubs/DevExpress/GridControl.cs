@@ -97,7 +97,7 @@ namespace DevExpress.XtraGrid
         public bool UseEmbeddedNavigator { get; set; }
         public bool ShowOnlyPredefinedDetails { get; set; }
         public DevExpress.LookAndFeel.UserLookAndFeel LookAndFeel { get; } = new DevExpress.LookAndFeel.UserLookAndFeel(null);
-        public object EmbeddedNavigator { get; } = new object();
+        public GridControlNavigator EmbeddedNavigator { get; } = new GridControlNavigator();
 
         [DefaultValue(null)]
         public object DataSource
@@ -170,6 +170,9 @@ namespace DevExpress.XtraGrid
             return IsCurrentCellInEditMode && Owner.RaiseProcessGridKey(new KeyEventArgs(keyData)) || base.ProcessDialogKey(keyData);
         }
     }
+
+    /// <summary>The grid's record navigator (not shown here: UseEmbeddedNavigator is off in the parts); designers set its Margin.</summary>
+    public class GridControlNavigator { public Padding Margin { get; set; } }
 
     public class GridLevelTree { public List<GridLevelNode> Nodes { get; } = new List<GridLevelNode>(); }
     public class GridLevelNode { public string RelationName { get; set; } public BaseView LevelTemplate { get; set; } }
