@@ -615,9 +615,26 @@ namespace DevExpress.XtraEditors
         {
             var a = PropertiesCore.Appearance;
             Control c = inner ?? this;
-            if (!a.BackColor.IsEmpty) { c.BackColor = a.BackColor; if (inner != null) BackColor = a.BackColor; }
+            if (a.BackColor.A < 255 && !a.BackColor.IsEmpty)
+            {
+                // WinForms controls here refuse a transparent back colour: show the parent's colour instead.
+                BackColor = Color.Empty;
+                if (inner != null) inner.BackColor = Parent != null ? Parent.BackColor : Color.Empty;
+            }
+            else if (!a.BackColor.IsEmpty) { c.BackColor = a.BackColor; if (inner != null) BackColor = a.BackColor; }
             if (!a.ForeColor.IsEmpty) c.ForeColor = a.ForeColor;
             if (a.Font != null) { c.Font = a.Font; Font = a.Font; }
+        }
+
+        protected override void OnParentBackColorChanged(EventArgs e)
+        {
+            base.OnParentBackColorChanged(e);
+            if (PropertiesCore.Appearance.BackColor.A < 255 && !PropertiesCore.Appearance.BackColor.IsEmpty) ApplyAppearance();
+        }
+        protected override void OnParentChanged(EventArgs e)
+        {
+            base.OnParentChanged(e);
+            if (PropertiesCore.Appearance.BackColor.A < 255 && !PropertiesCore.Appearance.BackColor.IsEmpty) ApplyAppearance();
         }
 
         public event EventHandler EditValueChanged;

@@ -200,6 +200,7 @@ namespace DevExpress.XtraNavBar
     public class NavBarControl : Control, ISupportInitialize
     {
         NavBarGroup activeGroup; int init; NavBarItemLink hot;
+        bool scrollShown; // the scroll bar wanted; scroll.Visible reads false while the form is not shown yet
         readonly VScrollBar scroll = new VScrollBar { Dock = DockStyle.Right, Visible = false };
         public NavBarControl()
         {
@@ -258,8 +259,8 @@ namespace DevExpress.XtraNavBar
         internal void LayoutChanged()
         {
             if (init > 0) return;
-            int y = -(scroll.Visible ? scroll.Value : 0);
-            int w = Width - (scroll.Visible ? scroll.Width : 0);
+            int y = -(scrollShown ? scroll.Value : 0);
+            int w = Width - (scrollShown ? scroll.Width : 0);
             foreach (var g in ShownGroups())
             {
                 if (!HideGroupCaptions) { g.CaptionBounds = new Rectangle(0, y, w, CaptionHeight); y += CaptionHeight; }
@@ -274,9 +275,9 @@ namespace DevExpress.XtraNavBar
                     y += h;
                 }
             }
-            int total = y + (scroll.Visible ? scroll.Value : 0);
+            int total = y + (scrollShown ? scroll.Value : 0);
             bool need = total > Height;
-            if (need != scroll.Visible) { scroll.Visible = need; LayoutChanged(); return; }
+            if (need != scrollShown) { scrollShown = need; scroll.Visible = need; LayoutChanged(); return; }
             if (need) { scroll.Maximum = total; scroll.LargeChange = Math.Max(1, Height); }
             Invalidate();
         }
