@@ -17,6 +17,8 @@ Public Class frmDBChange
     Private saPwd As String
     Private sqlInstanceName As String
     Private DBName As String
+    ''' <summary>The dialog's own connections; the program's connectionString is rebuilt by the caller after OK.</summary>
+    Private connectionString As String
     Private dbAdminpwd As String
     Dim objsqlInstance As SQLINSTANCES.SQLInfoEnumerator
     Dim connWait As DevExpress.Utils.WaitDialogForm
