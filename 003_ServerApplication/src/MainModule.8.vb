@@ -3,14 +3,6 @@ Imports System.Runtime.InteropServices
 Imports Microsoft.Win32
 
 ''' <summary>
-''' Form types passed to RecordManagement.ClsRecordMgt (2 = client, 3 = server).
-''' </summary>
-Public Enum FORMTYPE
-    Client = 2
-    Server = 3
-End Enum
-
-''' <summary>
 ''' Kinds of index offered by frmAddProperties.rdgprop: a typed drop-down (index 0) or a static list (index 1).
 ''' </summary>
 Public Enum RadioType
