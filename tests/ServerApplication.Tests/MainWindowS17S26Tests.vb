@@ -127,6 +127,55 @@ Public Class MainWindowS17S26Tests
     End Sub
 
     <Fact>
+    Public Sub S20_FullAndIncrementalBackupsAreScheduledAndCancelled()
+        SuiteDatabase.SetValue("bkWarning", "True")
+        Using f As frmServer = w.Open("BR"), d As New MainWindowS17S26Dialogs(AddressOf Schedule)
+            f.txtBackupSchLoc.Text = w.TempFolder()
+            f.btnFullbackup.PerformClick()
+            f.brnIncBackup.PerformClick()
+            Assert.Equal({"frmUserInformation", "ScheduleForm", "frmUserInformation", "ScheduleForm"}, d.Windows)
+            Dim cron As String = w.Crontab()
+            Assert.Contains("dvScheduleBackup.exe' '\F'", cron)
+            Assert.Contains("dvScheduleBackup.exe' '\I'", cron)
+            f.btnCancelMain.PerformClick()
+            f.btnIncreCancel.PerformClick()
+            Assert.DoesNotContain("dvScheduleBackup.exe", w.Crontab())
+            Assert.True(f.hypLnkBackupWarning.Visible)
+            f.hypLnkBackupWarning.ShowBrowser()
+            Assert.Equal("FrmBackupWarning", d.Windows.Last())
+            Assert.False(f.hypLnkBackupWarning.Visible)
+        End Using
+    End Sub
+
+    ''' <summary>Runs the task under the signed-in account, keeps the offered schedule, asks not to be warned again.</summary>
+    Private Shared Sub Schedule(ByVal dlg As Form)
+        If TypeOf dlg Is frmUserInformation Then
+            CType(dlg, frmUserInformation).chkSkipBackup.Checked = True
+            CType(dlg, frmUserInformation).cmdOK.PerformClick()
+        ElseIf TypeOf dlg Is FrmBackupWarning Then
+            CType(dlg, FrmBackupWarning).chkDontShow.Checked = True
+            CType(dlg, FrmBackupWarning).cmdOK.PerformClick()
+        Else
+            AllControls(dlg).OfType(Of Button)().First(Function(b) b.Name = "ok").PerformClick()
+        End If
+    End Sub
+
+    <Fact>
+    Public Sub S21_RestoreOfABackupThatFailsVerificationIsRefused()
+        Dim folder As String = w.TempFolder()
+        Dim full As String = Directory.CreateDirectory(Path.Combine(folder, "Melranex backup 01-Jan-2026 10.00", "Full")).FullName
+        File.WriteAllText(Path.Combine(full, "01-Jan-2026 10.00.bak"), "not a backup")
+        SuiteDatabase.SetValue("backupflag", "manual")
+        SuiteDatabase.SetValue("Full_backuplocation", folder)
+        Using f As frmServer = w.Open("RESTORE"), d As New MainWindowS17S26Dialogs(Sub(dlg) CType(dlg, frmRestoreLog).cmdOK.PerformClick())
+            Assert.Equal(1, f.cmbFullRestoreFile.Properties.Items.Count)
+            f.btnRestore.PerformClick()
+            Assert.Equal({"frmRestoreLog"}, d.Windows)
+        End Using
+        Assert.Equal(1, CInt(w.Db.Scalar("SELECT COUNT(*) FROM USERMASTER WHERE USERID='UR0001'")))
+    End Sub
+
+    <Fact>
     Public Sub S22_SmtpSettingsTestMailAndAlerts()
         Dim smtp As New SmtpListener()
         Using f As frmServer = w.Open("EMAILSETUP"), d As New MainWindowS17S26Dialogs(Sub(dlg)
@@ -216,10 +265,14 @@ Public Class MainWindowS17S26Tests
     <Fact>
     Public Sub S25_ReportsShowAPrintPreview()
         Using f As frmServer = w.Open("Reports"), d As New MainWindowS17S26Dialogs(Sub(dlg) dlg.Close())
+            f.chkAssignProfile.SelectedIndex = 0
             For Each b As Button In {f.btnExtReport, f.btnCabinetReport, f.btnOCRReport, f.cmdOwnerReport, f.btnCheckedoutReport, f.btnAssignedProfileReport, f.btnVersionReport, f.btnCheckoutFileReport}
+                Dim shown As Integer = d.Windows.Count
                 b.PerformClick()
+                MainWindowS17S26Dialogs.WaitFor(Function() d.Windows.Count > shown AndAlso Application.OpenForms.Count = 1, 10)
+                Assert.True(d.Windows.Count = shown + 1, b.Name & " showed no preview")
             Next
-            Assert.Equal(8, d.Windows.Count)
+            Assert.Equal(Enumerable.Repeat("PrintPreviewFormEx", 8), d.Windows)
         End Using
     End Sub
 

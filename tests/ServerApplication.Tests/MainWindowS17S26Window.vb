@@ -93,6 +93,15 @@ Public Class MainWindowS17S26Window
         Return opened
     End Function
 
+    ''' <summary>The signed-in account's crontab, where the Task Scheduler stand-in puts the tasks.</summary>
+    Public Function Crontab() As String
+        Using p As Process = Process.Start(New ProcessStartInfo("crontab", "-l") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            Dim text As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return text
+        End Using
+    End Function
+
     Public Function TempFolder() As String
         Return Directory.CreateDirectory(Path.Combine(Work, Guid.NewGuid().ToString("N"))).FullName
     End Function
@@ -114,6 +123,15 @@ Public Class MainWindowS17S26Window
             CObj(docsOCR).Stop()
         Catch ex As Exception
         End Try
+        ' Tasks a failed test left in the crontab (tagged with this run's task folder).
+        Dim left As String = Crontab()
+        If left.Contains(SuiteDatabase.RegistryDir) Then
+            Using p As Process = Process.Start(New ProcessStartInfo("crontab", "-") With {.UseShellExecute = False, .RedirectStandardInput = True})
+                p.StandardInput.Write(String.Join(vbLf, left.Split(ControlChars.Lf).Where(Function(l) Not l.Contains(SuiteDatabase.RegistryDir))))
+                p.StandardInput.Close()
+                p.WaitForExit()
+            End Using
+        End If
         Db.Dispose()
         Try
             Directory.Delete(Work, True)
