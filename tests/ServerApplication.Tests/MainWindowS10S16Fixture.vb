@@ -16,12 +16,19 @@ Public Class MainWindowS10S16Fixture
     Public ReadOnly OutDir As String = Path.GetDirectoryName(SuiteDatabase.FindUp("out", "dvSvrMgr.exe"))
 
     Public Sub New()
+        ' The Windows calls (UNCPath, LogonUser ...) go through dvSvrMgr.exe's dllmap to libwinapi.so, which must sit beside it.
+        Dim winApi As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "libwinapi.so")
+        If Not File.Exists(winApi) Then File.Copy(Path.Combine(OutDir, "libwinapi.so"), winApi)
         For Each svc As String() In {New String() {"dvServer.exe", "MelranexFileServer"}, New String() {"dvJbs.exe", "MelranexJobs"},
                                      New String() {"dvAlerts.exe", "MelranexAlerts"}, New String() {Path.Combine("bin", "dvOCRSB.exe"), "MelranexOCRSB"}}
             Using p As Process = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" /name={2} /account=localsystem", Path.Combine(OutDir, "InstallUtil.exe"), Path.Combine(OutDir, svc(0)), svc(1))) With {.UseShellExecute = False})
                 p.WaitForExit()
             End Using
         Next
+        ' FILESTREAM enabled at the instance level, as SQL Server's configuration manager records it for the instance.
+        Dim sqlService As String = Path.Combine(SuiteDatabase.RegistryDir, "services", "MSSQL$MELRANEX")
+        Directory.CreateDirectory(sqlService)
+        File.WriteAllText(Path.Combine(sqlService, "FilestreamSettings.conf"), "EnableFilestream=True" & vbLf & "AccessLevel=2" & vbLf)
         SuiteDatabase.SetValue("Version", "5.7.1025")
         SuiteDatabase.SetValue("UserID", "UR0001")
         SuiteDatabase.SetValue("OCRService", "False")

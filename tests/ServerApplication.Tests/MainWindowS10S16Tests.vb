@@ -69,12 +69,24 @@ Public Class MainWindowS10S16Tests
     End Sub
 
     <Fact>
-    Public Sub S10_LogOutAndExitFromTheWindow()
+    Public Sub S10_LogOutAndInAgain()
+        fx.Db.Exec("UPDATE USERMASTER SET PASSWARD=@P0 WHERE USERID='UR0001'", DVCommon.ModMain.Encrypt("Adm#1", "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192))
         Using frm As frmServer = fx.OpenWindow("Services")
             Assert.True(frm.dvpNotifyIcon.Visible)
-            Dim seen = F.Answering(Sub() frm.btnLogout.PerformClick(), Function(d) If(TypeOf d Is frmLogin, DialogResult.Ignore, DialogResult.Yes))
+            Dim modeWhileAsked As String = Nothing
+            Dim seen = F.Answering(Sub() frm.btnLogout.PerformClick(),
+                                   Function(d)
+                                       Dim login = TryCast(d, frmLogin)
+                                       If login Is Nothing Then Return DialogResult.OK
+                                       modeWhileAsked = CStr(strConnectMode)
+                                       login.txtUserName.Text = "admin" : login.txtPassword.Text = "Adm#1"
+                                       F.Click(login.cmdLogin)
+                                       Return Nothing
+                                   End Function)
+            Assert.Equal("3", modeWhileAsked)
+            Assert.Equal("1", CStr(strConnectMode))
             Assert.Equal("False", F.Reg("RemPass"))
-            Assert.Equal("3", CStr(strConnectMode))
+            Assert.True(frm.Visible, String.Join(" / ", seen))
         End Using
     End Sub
 
@@ -87,6 +99,26 @@ Public Class MainWindowS10S16Tests
             frm.cmbOptInterval.SelectedIndex = 1
             Application.DoEvents()
             Assert.Equal("30", F.Reg("optimizeDays"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub S11_ChangeTheDatabaseConnection()
+        Using frm As frmServer = fx.OpenWindow(R.frmServer_trvLeft_Node15)
+            Dim seen = F.Answering(Sub() frm.btnDatabse.PerformClick(),
+                        Function(d)
+                            Dim c = TryCast(d, frmDBChange)
+                            If c Is Nothing Then Return DialogResult.OK
+                            c.txtInstanceName.Text = "127.0.0.1," & fx.Db.Port : c.txtDBUser.Text = "sa" : c.txtpwd.Text = SuiteDatabase.SaPassword
+                            F.Handler(c, "lnkVerify_OpenLink")
+                            c.ledatabase.EditValue = SuiteDatabase.DBName
+                            F.Click(c.btnOk)
+                            Return Nothing
+                        End Function)
+            Assert.True(F.Reg("DBUser") = "sa", String.Join(" / ", seen))
+            Assert.Equal(SuiteDatabase.SaPassword, DVsa)
+            Assert.Contains("User ID=DVSBSA;password=" & SuiteDatabase.SaPassword, connectionString)
+            Assert.Equal(1, CInt(objDB.cmdExecuteScalar("SELECT COUNT(*) FROM USERMASTER WHERE USERID='UR0001'", False)))
         End Using
     End Sub
 
@@ -248,6 +280,17 @@ Public Class MainWindowS10S16Tests
             Dim prf As String = CStr(fx.Db.Scalar("SELECT PROFILEID FROM PROFILE WHERE PROFILENAME='Invoices'"))
             Assert.True(prf IsNot Nothing, String.Join(" / ", seen))
             Assert.Equal(1, CInt(fx.Db.Scalar("SELECT COUNT(*) FROM PROFILEPROPERTIES WHERE PROFILEID='" & prf & "' AND PROPERTYID='" & pid & "'")))
+
+            Focus(frm.gvProfile, "PROFILEID", prf)
+            F.Answering(Sub() frm.cmdEditProf.PerformClick(),
+                        Function(d)
+                            Dim p = TryCast(d, frmAddProfile)
+                            If p Is Nothing Then Return DialogResult.OK
+                            p.txtDescr.Text = "Supplier invoices"
+                            F.Click(p.cmdSave)
+                            Return Nothing
+                        End Function)
+            Assert.Equal("Supplier invoices", CStr(fx.Db.Scalar("SELECT PROFILEDESC FROM PROFILE WHERE PROFILEID='" & prf & "'")))
 
             ' An index a profile uses is refused.
             frm.tcProfileProperty.SelectedTabPage = frm.XtraTabPage3
