@@ -75,7 +75,8 @@ namespace DevExpress.XtraEditors.Controls
     {
         internal Action Changed;
         public new void Add(EditorButton b) { b.Index = Count; base.Add(b); Changed?.Invoke(); }
-        public void AddRange(EditorButton[] buttons) { foreach (var b in buttons) { b.Index = Count; base.Add(b); } Changed?.Invoke(); }
+        internal EditorButton Default;   // the button an editor starts with: the designer's AddRange replaces it
+        public void AddRange(EditorButton[] buttons) { if (Count == 1 && this[0] == Default) base.Clear(); Default = null; foreach (var b in buttons) { b.Index = Count; base.Add(b); } Changed?.Invoke(); }
         public new void Clear() { base.Clear(); Changed?.Invoke(); }
         public new void RemoveAt(int i) { base.RemoveAt(i); Changed?.Invoke(); }
         public int VisibleCount => FindAll(b => b.Visible).Count;
@@ -316,8 +317,10 @@ namespace DevExpress.XtraEditors.Mask
     /// <summary>Input mask of a text editor: RegEx and Numeric masks are checked as keys are typed.</summary>
     public class MaskProperties
     {
-        public MaskType MaskType { get; set; }
-        public string EditMask { get; set; } = "";
+        internal Action Changed;
+        MaskType type; string mask = "";
+        public MaskType MaskType { get => type; set { type = value; Changed?.Invoke(); } }
+        public string EditMask { get => mask; set { mask = value ?? ""; Changed?.Invoke(); } }
         public bool UseMaskAsDisplayFormat { get; set; }
         public bool IgnoreMaskBlank { get; set; } = true;
         public bool SaveLiteral { get; set; } = true;
@@ -447,6 +450,7 @@ namespace DevExpress.XtraEditors.Repository
         public char PasswordChar { get => passwordChar; set { passwordChar = value; OnPropertiesChanged(); } }
         public bool UseSystemPasswordChar { get => usePwd; set { usePwd = value; OnPropertiesChanged(); } }
         public CharacterCasing CharacterCasing { get => casing; set { casing = value; OnPropertiesChanged(); } }
+        public RepositoryItemTextEdit() { Mask.Changed = OnPropertiesChanged; }
         public Mask.MaskProperties Mask { get; } = new Mask.MaskProperties();
         public string EditMask { get => Mask.EditMask; set => Mask.EditMask = value; }
         public bool ValidateOnEnterKey { get; set; }
@@ -469,7 +473,7 @@ namespace DevExpress.XtraEditors.Repository
         public RepositoryItemButtonEdit()
         {
             Buttons.Changed = OnPropertiesChanged;
-            Buttons.Add(new EditorButton());
+            Buttons.Add(Buttons.Default = new EditorButton());
         }
         public override BaseEdit CreateEditor() => new ButtonEdit();
         public EditorButtonCollection Buttons { get; } = new EditorButtonCollection();
@@ -724,7 +728,7 @@ namespace DevExpress.XtraEditors
         protected TextEdit(TextBox box)
         {
             Box = box;
-            box.TextChanged += (s, e) => { if (!Updating) { Updating = true; try { SetEditValue(ParseText(box.Text), false); } finally { Updating = false; } } };
+            box.TextChanged += (s, e) => { if (!Updating && ValueFollowsTyping) { Updating = true; try { SetEditValue(ParseText(box.Text), false); } finally { Updating = false; } } };
             box.KeyPress += (s, e) => CheckMask(e);
             Inner = box;
             OnPropertiesChanged();
@@ -732,6 +736,8 @@ namespace DevExpress.XtraEditors
         protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemTextEdit();
         public new RepositoryItemTextEdit Properties => (RepositoryItemTextEdit)PropertiesCore;
 
+        /// <summary>Whether the value follows each typed key (a date editor takes its text when left).</summary>
+        protected virtual bool ValueFollowsTyping => true;
         /// <summary>The value for a typed text (a text editor's value is its text).</summary>
         protected virtual object ParseText(string text) => text;
 

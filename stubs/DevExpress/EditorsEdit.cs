@@ -256,7 +256,7 @@ namespace DevExpress.XtraEditors.Repository
         public bool Use24HourFormat { get; set; } = true;
         public string TimeFormat { get; set; } = "T";
         public override string GetDisplayText(FormatInfo format, object editValue) =>
-            editValue is DateTime d && (format ?? DisplayFormat).IsEmpty ? d.ToString("T") : base.GetDisplayText(format, editValue);
+            editValue is DateTime d && (format ?? DisplayFormat).IsEmpty ? d.ToString(string.IsNullOrEmpty(Mask.EditMask) ? "T" : Mask.EditMask) : base.GetDisplayText(format, editValue);
     }
 
     public class RepositoryItemSpinEdit : RepositoryItemButtonEdit
@@ -629,7 +629,25 @@ namespace DevExpress.XtraEditors
     /// <summary>Base of the list editors on a WinForms ComboBox: items, SelectedIndex/EditValue.</summary>
     public abstract class ComboEditBase : BaseEdit
     {
-        protected readonly ComboBox Combo = new ComboBox { IntegralHeight = false };
+        protected readonly ComboBox Combo = new StickyComboBox { IntegralHeight = false };
+        /// <summary>Mono's ComboBox closes its open list on Enter without taking the highlighted item
+        /// (the selection falls back to the first item): the item highlighted at Enter is selected.</summary>
+        class StickyComboBox : ComboBox
+        {
+            static readonly System.Reflection.FieldInfo listField = typeof(ComboBox).GetField("listbox_ctrl", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
+            int Highlighted()
+            {
+                var list = listField?.GetValue(this);
+                var prop = list?.GetType().GetProperty("HighlightedIndex", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Instance);
+                return prop != null && prop.GetValue(list) is int i ? i : -1;
+            }
+            protected override void OnKeyDown(KeyEventArgs e)
+            {
+                int h = e.KeyCode == Keys.Enter && DroppedDown ? Highlighted() : -1;
+                base.OnKeyDown(e);
+                if (h >= 0 && h < Items.Count && SelectedIndex != h) SelectedIndex = h;
+            }
+        }
         protected ComboEditBase()
         {
             Combo.SelectedIndexChanged += (s, e) => { if (!Updating) { Updating = true; try { SetEditValue(Combo.SelectedItem, false); } finally { Updating = false; } RaiseSelectedIndexChanged(); } };
@@ -879,17 +897,17 @@ namespace DevExpress.XtraEditors
         protected override string DisplayTextFor(object value) => Properties.RaiseQueryDisplayText(this, value, base.DisplayTextFor(value));
     }
 
-    public class DateEdit : BaseEdit
+    /// <summary>A date box: typed text is taken (parsed in the culture) when the box is left or Enter is
+    /// pressed; the drop-down is a month of day buttons with Today and Clear (Mono's DateTimePicker
+    /// and MonthCalendar neither take typed dates nor draw their days).</summary>
+    public class DateEdit : PopupBaseEdit
     {
-        readonly DateTimePicker picker = new DateTimePicker { Format = DateTimePickerFormat.Short };
+        CalendarPanel calendar;
+        object picked;
         public DateEdit()
         {
-            picker.ValueChanged += (s, e) => { if (!Updating) { Updating = true; try { SetEditValue(Properties.VistaEditTime == DefaultBoolean.True ? picker.Value : picker.Value.Date, false); ShowFormat(); } finally { Updating = false; } } };
-            picker.KeyDown += (s, e) => { if ((e.KeyCode == Keys.Delete || e.KeyCode == Keys.Back) && !Properties.ReadOnly) EditValue = null; };
-            // Picking the date the empty box already holds raises no ValueChanged: take it on close.
-            picker.CloseUp += (s, e) => { if (EditValue == null || EditValue is DBNull) EditValue = Properties.VistaEditTime == DefaultBoolean.True ? picker.Value : picker.Value.Date; };
-            Inner = picker;
-            OnPropertiesChanged();
+            Box.KeyDown += (s, e) => { if (e.KeyCode == Keys.Enter) TakeText(); };
+            Box.Leave += (s, e) => TakeText();
         }
         protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemDateEdit();
         public new RepositoryItemDateEdit Properties => (RepositoryItemDateEdit)PropertiesCore;
@@ -904,33 +922,118 @@ namespace DevExpress.XtraEditors
             get => base.EditValue;
             set => base.EditValue = value is string s && DateTime.TryParse(s, out var d) ? d : value is string s2 && s2 == "" ? null : value;
         }
-        protected override void UpdateDisplay()
+        protected override bool ValueFollowsTyping => false;
+        bool WithTime => Properties.VistaEditTime == DefaultBoolean.True;
+
+        /// <summary>The typed text becomes the value: blank clears it, a date the culture reads sets it,
+        /// anything else shows the value again.</summary>
+        void TakeText()
         {
-            bool was = Updating; Updating = true;
-            try { if (EditValue is DateTime d && d > picker.MinDate && d < picker.MaxDate) picker.Value = d; ShowFormat(); }
-            finally { Updating = was; }
+            if (Properties.ReadOnly || Box.Text == DisplayTextFor(EditValue)) return;
+            string t = Box.Text.Trim();
+            if (t.Length == 0) EditValue = null;
+            else if (TryParse(t, out var d)) EditValue = WithTime ? d : d.Date;
+            else UpdateDisplay();
         }
-        void ShowFormat()
+        bool TryParse(string t, out DateTime d)
         {
-            bool empty = !(EditValue is DateTime d) || d == DateTime.MinValue;
+            var c = CultureInfo.CurrentCulture;
+            string f = Pattern();
+            return DateTime.TryParseExact(t, f, c, DateTimeStyles.AllowWhiteSpaces, out d) || DateTime.TryParse(t, c, DateTimeStyles.AllowWhiteSpaces, out d);
+        }
+        /// <summary>The format shown: DisplayFormat, else EditFormat, else the short date ("g" with time); a
+        /// one-letter standard format is expanded to the culture's pattern.</summary>
+        string Pattern()
+        {
             var f = Properties.DisplayFormat.IsEmpty ? Properties.EditFormat : Properties.DisplayFormat;
-            string fmt = f.FormatString;
-            // Empty shows a blank; a one-letter standard format is expanded to its pattern.
-            if (string.IsNullOrEmpty(fmt)) fmt = Properties.VistaEditTime == DefaultBoolean.True ? "g" : "d";
-            picker.Format = DateTimePickerFormat.Custom;
-            picker.CustomFormat = empty ? " " : fmt.Length == 1 ? CultureInfo.CurrentCulture.DateTimeFormat.GetAllDateTimePatterns(fmt[0])[0] : fmt;
+            string fmt = f.FormatString ?? "";
+            if (fmt.StartsWith("{0:") && fmt.EndsWith("}")) fmt = fmt.Substring(3, fmt.Length - 4);
+            if (fmt.Length == 0) fmt = WithTime ? "g" : "d";
+            return fmt.Length == 1 ? CultureInfo.CurrentCulture.DateTimeFormat.GetAllDateTimePatterns(fmt[0])[0] : fmt;
         }
-        protected internal override void OnPropertiesChanged()
+        protected override string DisplayTextFor(object value)
         {
-            base.OnPropertiesChanged();
-            var p = Properties;
-            picker.Enabled = !p.ReadOnly && p.Enabled && Enabled;
-            if (p.MinValue > DateTimePicker.MinimumDateTime) picker.MinDate = p.MinValue;
-            if (p.MaxValue > DateTimePicker.MinimumDateTime && p.MaxValue < DateTimePicker.MaximumDateTime) picker.MaxDate = p.MaxValue;
-            ShowFormat();
+            if (!(value is DateTime d)) return value == null || value is DBNull ? "" : Convert.ToString(value);
+            if (d == DateTime.MinValue || d == Properties.NullDate) return "";
+            return d.ToString(Pattern(), CultureInfo.CurrentCulture);
         }
-        public override string Text { get => Properties.GetDisplayText(EditValue); set => EditValue = value; }
-        public void ShowPopup() { picker.Focus(); SendKeys.Send("%{DOWN}"); }
+        protected override void OnValidating(CancelEventArgs e) { TakeText(); base.OnValidating(e); }
+        public override string Text { get => Box.Text; set => EditValue = value; }
+
+        protected override Control CreatePopupContent()
+        {
+            calendar = new CalendarPanel();
+            calendar.Picked += v => { picked = v; ClosePopup(PopupCloseMode.Normal, true); };
+            return calendar;
+        }
+        protected override void BeforePopup(PopupContainerForm f)
+        {
+            TakeText();
+            picked = EditValue;
+            var p = Properties;
+            calendar.Show(EditValue is DateTime d && d != DateTime.MinValue ? d : DateTime.Today, p.MinValue, p.MaxValue, p.ShowToday, p.ShowClear);
+        }
+        public override void ShowPopup()
+        {
+            base.ShowPopup();
+            if (IsPopupOpen) PopupWindow.Size = new Size(Math.Max(PopupWindow.Width, 230), Math.Max(PopupWindow.Height, 220));
+        }
+        protected override object GetPopupValue() => picked is DateTime d && WithTime && EditValue is DateTime old ? d.Date + old.TimeOfDay : picked;
+        protected override void OnPopupClosed(bool accepted) => Box.Focus();
+
+        /// <summary>The drop-down: month caption with previous/next, the days of the month, Today and Clear.</summary>
+        class CalendarPanel : Panel
+        {
+            readonly Label caption = new Label { Dock = DockStyle.Fill, TextAlign = ContentAlignment.MiddleCenter };
+            readonly TableLayoutPanel days = new TableLayoutPanel { Dock = DockStyle.Fill, ColumnCount = 7, RowCount = 7 };
+            readonly Button today = new Button { Text = "Today", AutoSize = true }, clear = new Button { Text = "Clear", AutoSize = true };
+            DateTime month, selected, min, max;
+            public event Action<object> Picked;
+            public CalendarPanel()
+            {
+                var head = new TableLayoutPanel { Dock = DockStyle.Top, Height = 26, ColumnCount = 3 };
+                head.ColumnStyles.Add(new ColumnStyle(SizeType.Absolute, 28)); head.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 100)); head.ColumnStyles.Add(new ColumnStyle(SizeType.Absolute, 28));
+                var prev = new Button { Text = "<", Dock = DockStyle.Fill, TabStop = false }; var next = new Button { Text = ">", Dock = DockStyle.Fill, TabStop = false };
+                prev.Click += (s, e) => Fill(month.AddMonths(-1)); next.Click += (s, e) => Fill(month.AddMonths(1));
+                head.Controls.Add(prev, 0, 0); head.Controls.Add(caption, 1, 0); head.Controls.Add(next, 2, 0);
+                for (int i = 0; i < 7; i++) { days.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 100f / 7)); days.RowStyles.Add(new RowStyle(SizeType.Percent, 100f / 7)); }
+                var foot = new FlowLayoutPanel { Dock = DockStyle.Bottom, Height = 30, FlowDirection = FlowDirection.RightToLeft };
+                today.Click += (s, e) => Picked?.Invoke(DateTime.Today);
+                clear.Click += (s, e) => Picked?.Invoke(null);
+                foot.Controls.Add(clear); foot.Controls.Add(today);
+                Controls.Add(days); Controls.Add(foot); Controls.Add(head);
+            }
+            public void Show(DateTime value, DateTime min, DateTime max, bool showToday, bool showClear)
+            {
+                selected = value.Date; this.min = min; this.max = max;
+                today.Visible = showToday; clear.Visible = showClear;
+                Fill(value);
+            }
+            bool Allowed(DateTime d) => (min == DateTime.MinValue || d >= min.Date) && (max == DateTime.MinValue || d <= max.Date);
+            void Fill(DateTime m)
+            {
+                var fmt = CultureInfo.CurrentCulture.DateTimeFormat;
+                month = new DateTime(m.Year, m.Month, 1);
+                caption.Text = month.ToString("MMMM yyyy", CultureInfo.CurrentCulture);
+                days.SuspendLayout();
+                foreach (Control c in days.Controls) c.Dispose();
+                days.Controls.Clear();
+                int first = (int)fmt.FirstDayOfWeek;
+                for (int i = 0; i < 7; i++) days.Controls.Add(new Label { Text = fmt.ShortestDayNames[(first + i) % 7], Dock = DockStyle.Fill, TextAlign = ContentAlignment.MiddleCenter, Margin = Padding.Empty }, i, 0);
+                int offset = ((int)month.DayOfWeek - first + 7) % 7;
+                for (int day = 1; day <= DateTime.DaysInMonth(month.Year, month.Month); day++)
+                {
+                    var d = month.AddDays(day - 1);
+                    int cell = offset + day - 1;
+                    var b = new Button { Text = day.ToString(), Dock = DockStyle.Fill, Margin = Padding.Empty, FlatStyle = FlatStyle.Flat, Enabled = Allowed(d), Tag = d };
+                    b.FlatAppearance.BorderSize = d == selected ? 1 : 0;
+                    if (d == DateTime.Today) b.ForeColor = Color.Red;
+                    b.Click += (s, e) => Picked?.Invoke(d);
+                    days.Controls.Add(b, cell % 7, 1 + cell / 7);
+                }
+                days.ResumeLayout();
+            }
+        }
     }
 
     public class TimeEdit : BaseEdit
@@ -940,6 +1043,7 @@ namespace DevExpress.XtraEditors
         {
             picker.ValueChanged += (s, e) => { if (!Updating) { Updating = true; try { SetEditValue(picker.Value, false); } finally { Updating = false; } } };
             Inner = picker;
+            OnPropertiesChanged();
         }
         protected override RepositoryItem CreateRepositoryItem() => new RepositoryItemTimeEdit();
         public new RepositoryItemTimeEdit Properties => (RepositoryItemTimeEdit)PropertiesCore;
@@ -950,7 +1054,18 @@ namespace DevExpress.XtraEditors
             try { if (EditValue is DateTime d && d > picker.MinDate) picker.Value = d; else if (TimeSpan.TryParse(Convert.ToString(EditValue), out var t)) picker.Value = DateTime.Today + t; }
             finally { Updating = was; }
         }
-        protected internal override void OnPropertiesChanged() { base.OnPropertiesChanged(); picker.Enabled = !Properties.ReadOnly && Enabled; }
+        protected internal override void OnPropertiesChanged()
+        {
+            base.OnPropertiesChanged();
+            picker.Enabled = !Properties.ReadOnly && Enabled;
+            // The edit mask (else the display format, else the culture's long time) is the shown format.
+            string f = Properties.Mask.EditMask;
+            if (string.IsNullOrEmpty(f)) f = Properties.DisplayFormat.FormatString;
+            if (string.IsNullOrEmpty(f)) f = Properties.TimeFormat;
+            if (f.Length == 1) f = CultureInfo.CurrentCulture.DateTimeFormat.GetAllDateTimePatterns(f[0])[0];
+            picker.Format = DateTimePickerFormat.Custom;
+            picker.CustomFormat = f;
+        }
     }
 
     public class SpinEdit : BaseEdit
