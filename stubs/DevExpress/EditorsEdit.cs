@@ -69,9 +69,11 @@ namespace DevExpress.XtraEditors.Repository
         public object DataSource { get => dataSource; set { dataSource = value; OnPropertiesChanged(); } }
         public string DisplayMember { get => displayMember; set { displayMember = value ?? ""; OnPropertiesChanged(); } }
         public string ValueMember { get => valueMember; set { valueMember = value ?? ""; OnPropertiesChanged(); } }
-        public event ProcessNewValueEventHandler ProcessNewValue;
-        internal bool HasProcessNewValue => ProcessNewValue != null;
-        protected internal bool RaiseProcessNewValue(object s, ProcessNewValueEventArgs e) { ProcessNewValue?.Invoke(s, e); return e.Handled; }
+        ProcessNewValueEventHandler processNewValue;
+        /// <summary>A handler makes the text box take free text (offered to it on validation).</summary>
+        public event ProcessNewValueEventHandler ProcessNewValue { add { processNewValue += value; OnPropertiesChanged(); } remove { processNewValue -= value; OnPropertiesChanged(); } }
+        internal bool HasProcessNewValue => processNewValue != null;
+        protected internal bool RaiseProcessNewValue(object s, ProcessNewValueEventArgs e) { processNewValue?.Invoke(s, e); return e.Handled; }
 
         /// <summary>The rows of the data source as a list (DataTable, DataView, DataSet's first table, IList).</summary>
         public IList GetRows()
