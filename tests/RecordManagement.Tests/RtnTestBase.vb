@@ -15,6 +15,8 @@ Public MustInherit Class RtnTestBase
 
     Protected Sub New(ByVal fixture As RtnDatabase, Optional ByVal userId As String = Admin)
         db = fixture
+        ' Each test reads only what it logged itself.
+        IO.File.Delete(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Melranex", "DVClient_Log.log"))
         Dim rm As New ClsRecordMgt(Server_Application.FORMTYPE.Server, userId)
         rm.CallRetentionModule(userId)
         Ui.Pump(300)
