@@ -174,6 +174,7 @@ namespace DevExpress.XtraWizard
             SelectedPageChanging?.Invoke(this, e);
             if (e.Cancel || e.Page == null || e.Page == selected) return;
             var prev = selected;
+            if (dir == Direction.Forward) prev.RaisePageCommit();   // the step left forward is committed, then the next page inits
             Show(e.Page);
             SelectedPageChanged?.Invoke(this, new WizardPageChangedEventArgs(prev, e.Page, dir));
         }
