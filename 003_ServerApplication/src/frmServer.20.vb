@@ -463,9 +463,9 @@ Partial Public Class frmServer
         Try
             MainModule.RepoLocation = CStr(LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DocsLocation"))
             txtDocsLocation1.Properties.ReadOnly = True
-            ' Shows the parent of the stored location, e.g. "D:\Repo\DVSB Data" gives "D:\Repo". A
-            ' value without a backslash makes Substring throw, and the handler below logs it.
-            txtDocsLocation1.Text = MainModule.RepoLocation.Substring(0, MainModule.RepoLocation.LastIndexOf("\"))
+            ' Shows the parent of the stored location, e.g. "D:\Repo\DVSB Data" gives "D:\Repo" (on Linux it splits at the last "/"). A
+            ' value without a separator makes Substring throw, and the handler below logs it.
+            txtDocsLocation1.Text = MainModule.RepoLocation.Substring(0, MainModule.RepoLocation.LastIndexOfAny(New Char() {"\"c, "/"c}))
 
             ' "SRV\SQLEXPRESS" shows server SRV and instance SQLEXPRESS. A default instance shows
             ' the same name in both labels.

@@ -15,6 +15,8 @@ Public Class MainWindowS10S16Fixture
     Public ReadOnly Db As New SuiteDatabase()
     Public ReadOnly OutDir As String = Path.GetDirectoryName(SuiteDatabase.FindUp("out", "dvSvrMgr.exe"))
 
+    Private ReadOnly wasTrial As Boolean, wasUsers As Short
+
     Public Sub New()
         ' The Windows calls (UNCPath, LogonUser ...) go through dvSvrMgr.exe's dllmap to libwinapi.so, which must sit beside it.
         Dim winApi As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "libwinapi.so")
@@ -49,6 +51,7 @@ Public Class MainWindowS10S16Fixture
         strUserId = "UR0001"
         strUserName = "admin"
         blnSilent = False
+        wasTrial = blnTrail : wasUsers = strNoOfUsers
         blnTrail = True
         strNoOfUsers = TRIAL_USER
         docsFileServer = Service("MelranexFileServer")
@@ -171,6 +174,8 @@ Public Class MainWindowS10S16Fixture
             End Try
         Next
         Db.Dispose()
+        ' The trial state is the licence check's; other tests' windows start from theirs.
+        blnTrail = wasTrial : strNoOfUsers = wasUsers
     End Sub
 
 End Class

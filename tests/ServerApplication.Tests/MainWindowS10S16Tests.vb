@@ -96,6 +96,8 @@ Public Class MainWindowS10S16Tests
     Public Sub S11_RepositorySettingsAndOptimisationInterval()
         Using frm As frmServer = fx.OpenWindow(R.frmServer_trvLeft_Node15)
             Assert.Contains(fx.Db.Port.ToString, frm.txtDatabase.Text)
+            Assert.Equal(SuiteDatabase.DBName, frm.lblDatabase_summary.Text)
+            Assert.Equal(Path.GetDirectoryName(fx.Db.DataDir), frm.txtDocsLocation1.Text)
             frm.cmbOptInterval.SelectedIndex = 1
             Application.DoEvents()
             Assert.Equal("30", F.Reg("optimizeDays"))
