@@ -368,6 +368,10 @@ Public Class MainWindowS10S16Tests
             F.Answering(Sub() F.Handler(frm, "popStopSer_ItemClick"), Function(d) DialogResult.Yes)
             Assert.Equal(1, CInt(F.Service("MelranexFileServer").Status))
             F.Answering(Sub() F.Handler(frm, "popStartSer_ItemClick"), Function(d) DialogResult.Yes)
+            frm.Close()
+            Assert.False(frm.Visible)
+            F.Handler(frm, "dvpNotifyIcon_DoubleClick")
+            Assert.True(frm.Visible)
             Assert.Equal(4, CInt(F.Service("MelranexFileServer").Status))
             Assert.Equal(4, CInt(F.Service("MelranexAlerts").Status))
         End Using
@@ -404,19 +408,30 @@ Public Class MainWindowS10S16Tests
 
     <Fact>
     Public Sub S15_NewAndEditAWatchFolder()
+        fx.Db.Exec("INSERT INTO PROPERTIES (PROPERTYID, PROPERTYNAME, DATATYPE, PROPERTYFLAG) VALUES ('PR9001', 'Batch', 'TEXT', '1')")
         Dim source As String = Path.Combine(fx.Db.DataDir, "inbox")
         Directory.CreateDirectory(source)
         Using frm As frmServer = fx.OpenWindow(R.frmServer_trvLeft_Node9)
             Dim seen = F.Answering(Sub() frm.cmdNewWatchFolder.PerformClick(),
                         Function(d)
+                            Dim pick = TryCast(d, frmPropertySelect)
+                            If pick IsNot Nothing Then
+                                For Each n As DevExpress.XtraTreeList.Nodes.TreeListNode In pick.trvProperty.Nodes
+                                    n.Checked = CStr(n("PROPERTYID")) = "PR9001"
+                                Next
+                                F.Click(pick.btnOk)
+                                Return Nothing
+                            End If
                             Dim w = TryCast(d, frmWatchFolderWizard)
                             If w Is Nothing Then Return DialogResult.OK
                             w.txtName.Text = "Inbox" : w.txtwatchfolderpath.Text = source : w.RbtnDestOpt.SelectedIndex = 0
                             F.Click(w.btnNext)
-                            F.Click(w.btnFinish, 700)
+                            F.Click(w.btnAdd, 700)
+                            F.Click(w.btnFinish, 2500)
                             Return Nothing
                         End Function)
             Assert.Equal(1, CInt(fx.Db.Scalar("SELECT COUNT(*) FROM WATCHFOLDER WHERE FOLDERNAME='Inbox' AND INCLUDESUBFOL=1")))
+            Assert.Equal(1, CInt(fx.Db.Scalar("SELECT COUNT(*) FROM WATCHFOLDERPROPERTY P, WATCHFOLDER W WHERE P.WFID=W.WFID AND W.FOLDERNAME='Inbox' AND P.PROPERTYID='PR9001'")))
             Assert.True(frm.gvSWF.LocateByValue("FOLDERNAME", "Inbox") >= 0, String.Join(" / ", seen))
             Focus(frm.gvSWF, "FOLDERNAME", "Inbox")
             seen = F.Answering(Sub() frm.cmdEditWatchFolder.PerformClick(),
