@@ -470,6 +470,20 @@ Public Class MainWindowS10S16Tests
     End Sub
 
     <Fact>
+    Public Sub S16_PickTheWholeRepositoryWithTheOpenVaultPicker()
+        Using frm As frmServer = fx.OpenWindow(R.frmServer_trvLeft_Node10)
+            Dim seen = F.Answering(Sub() frm.btnAuditBrowse.PerformClick(),
+                                   Function(d)
+                                       Dim ov = TryCast(d, OpenVault.frmOpenvault)
+                                       If ov Is Nothing Then Return DialogResult.OK
+                                       F.Click(ov.btnOk)
+                                       Return Nothing
+                                   End Function)
+            Assert.True(frm.txtDocsLocation.Text = "Melranex", String.Join(" / ", seen))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub S16_PurgeTheAuditTrail()
         fx.Db.Exec("INSERT INTO AUDITEVENT (USERID, USERNAME, EVENT, EVENTTIME) VALUES ('UR0001', 'admin', 'old', '2001-01-01')")
         fx.Db.Exec("INSERT INTO PERMANENTDELTRAIL (USERID, EVENTTIME) VALUES ('UR0001', '2001-01-01')")
