@@ -15,7 +15,7 @@ Public Class MainWindowS10S16Fixture
     Public ReadOnly Db As New SuiteDatabase()
     Public ReadOnly OutDir As String = Path.GetDirectoryName(SuiteDatabase.FindUp("out", "dvSvrMgr.exe"))
 
-    Private ReadOnly wasTrial As Boolean, wasUsers As Short
+    Private ReadOnly wasTrial As Boolean, wasUsers As Short, wasOurSql As Boolean
 
     Public Sub New()
         ' The Windows calls (UNCPath, LogonUser ...) go through dvSvrMgr.exe's dllmap to libwinapi.so, which must sit beside it.
@@ -51,7 +51,10 @@ Public Class MainWindowS10S16Fixture
         strUserId = "UR0001"
         strUserName = "admin"
         blnSilent = False
-        wasTrial = blnTrail : wasUsers = strNoOfUsers
+        wasTrial = blnTrail : wasUsers = strNoOfUsers : wasOurSql = blnSQLhandleByUS
+        ' The database is on an existing instance (the SQL Server stand-in), not one the setup installed.
+        blnSQLhandleByUS = False
+        SuiteDatabase.SetValue("InstallDBbyUs", "False")
         blnTrail = True
         strNoOfUsers = TRIAL_USER
         docsFileServer = Service("MelranexFileServer")
@@ -175,7 +178,7 @@ Public Class MainWindowS10S16Fixture
         Next
         Db.Dispose()
         ' The trial state is the licence check's; other tests' windows start from theirs.
-        blnTrail = wasTrial : strNoOfUsers = wasUsers
+        blnTrail = wasTrial : strNoOfUsers = wasUsers : blnSQLhandleByUS = wasOurSql
     End Sub
 
 End Class
