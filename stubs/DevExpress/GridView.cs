@@ -66,10 +66,17 @@ namespace DevExpress.XtraGrid.Views.Base
     public class ViewAppearances
     {
         internal Action Changed;
+        // Set on a view's PaintAppearance: each item is a copy of the view's own with the font resolved.
+        internal ViewAppearances Source; internal Func<Font> DefaultFont;
         readonly Dictionary<string, AppearanceObject> items = new Dictionary<string, AppearanceObject>();
         protected AppearanceObject Item(string name)
         {
-            if (!items.TryGetValue(name, out var a)) { items[name] = a = new AppearanceObject(); a.Changed += (s, e) => Changed?.Invoke(); }
+            if (!items.TryGetValue(name, out var a))
+            {
+                items[name] = a = new AppearanceObject();
+                if (Source == null) a.Changed += (s, e) => Changed?.Invoke();
+                else { var own = Source.Item(name); a.BackColor = own.BackColor; a.ForeColor = own.ForeColor; a.Font = own.Font ?? DefaultFont(); }
+            }
             return a;
         }
         public AppearanceObject HeaderPanel => Item("HeaderPanel");
@@ -1165,7 +1172,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         public GridOptionsFind OptionsFind { get; } = new GridOptionsFind();
         public GridViewAppearances Appearance { get; } = new GridViewAppearances();
         public GridViewPrintAppearances AppearancePrint { get; } = new GridViewPrintAppearances();
-        public GridViewAppearances PaintAppearance => Appearance;
+        public GridViewAppearances PaintAppearance => new GridViewAppearances { Source = Appearance, DefaultFont = () => GridControl?.Font ?? Control.DefaultFont };
         public DrawFocusRectStyle FocusRectStyle { get; set; } = DrawFocusRectStyle.CellFocus;
         public int RowHeight { get => rowHeight; set { rowHeight = value; LayoutChanged(); } }
         public int ColumnPanelRowHeight { get; set; } = -1;
