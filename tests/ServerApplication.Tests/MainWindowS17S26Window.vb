@@ -14,6 +14,10 @@ Public Class MainWindowS17S26Window
 
     Public ReadOnly Db As New SuiteDatabase()
     Private ReadOnly fullText As Object
+    Private ReadOnly sqlConf As String = Path.Combine(SuiteDatabase.RegistryDir, "services", "MSSQL$MELRANEX", "service.conf")
+    Private ReadOnly fullTextDir As String = Path.Combine(SuiteDatabase.RegistryDir, "services", "MSSQLFDLauncher$MELRANEX")
+    Private ReadOnly wasTrial As Boolean = blnTrail
+    Private ReadOnly wasOurSql As Boolean = blnSQLhandleByUS
     ''' <summary>A folder of this run: the URL handler stand-in, backups, exports.</summary>
     Public ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "s17s26_" & Guid.NewGuid().ToString("N"))
 
@@ -24,14 +28,12 @@ Public Class MainWindowS17S26Window
         Process.Start("chmod", "+x """ & Path.Combine(Work, "xdg-open") & """").WaitForExit()
         Environment.SetEnvironmentVariable("PATH", Work & ":" & Environment.GetEnvironmentVariable("PATH"))
         ' The SQL Server stand-in as a registered service (running on its port), and the OCR service.
-        Dim sql As String = Path.Combine(SuiteDatabase.RegistryDir, "services", "MSSQL$MELRANEX")
-        Directory.CreateDirectory(sql)
-        File.WriteAllText(Path.Combine(sql, "service.conf"), "Name=MSSQL$MELRANEX" & vbLf & "Aliases=SQLBrowser" & vbLf &
+        Directory.CreateDirectory(Path.GetDirectoryName(sqlConf))
+        File.WriteAllText(sqlConf, "Name=MSSQL$MELRANEX" & vbLf & "Aliases=SQLBrowser" & vbLf &
                           "Command=true" & vbLf & "Port=" & Db.Port & vbLf & "StartMode=Auto" & vbLf & "StartName=LocalSystem" & vbLf)
         ' The full-text launcher as a service of its own (restarting it must leave SQL Server running).
-        Dim fd As String = Path.Combine(SuiteDatabase.RegistryDir, "services", "MSSQLFDLauncher$MELRANEX")
-        Directory.CreateDirectory(fd)
-        File.WriteAllText(Path.Combine(fd, "service.conf"), "Name=MSSQLFDLauncher$MELRANEX" & vbLf & "Command=sleep 86400" & vbLf & "StartMode=Auto" & vbLf & "StartName=LocalSystem" & vbLf)
+        Directory.CreateDirectory(fullTextDir)
+        File.WriteAllText(Path.Combine(fullTextDir, "service.conf"), "Name=MSSQLFDLauncher$MELRANEX" & vbLf & "Command=sleep 86400" & vbLf & "StartMode=Auto" & vbLf & "StartName=LocalSystem" & vbLf)
         Dim outDir As String = Path.GetDirectoryName(SuiteDatabase.FindUp("out", "dvSvrMgr.exe"))
         Using p As Process = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" /name=MelranexOCRSB /account=localsystem",
                                                      Path.Combine(outDir, "InstallUtil.exe"), Path.Combine(outDir, "bin", "dvOCRSB.exe"))) With {.UseShellExecute = False})
@@ -51,7 +53,9 @@ Public Class MainWindowS17S26Window
         FSname = "DVFStream"
         dtServerSettings = New DataTable("SERVERSETTINGS")
         CheckMelranexRegitryEntries()
+        ' A licensed (not trial) server whose SQL Server was installed by the setup.
         blnSQLhandleByUS = True
+        blnTrail = False
         dbUserName = "DVSBSA"
         SApwd = Decrypt(SApwd, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
         DVsa = SuiteDatabase.DVSBSAPassword
@@ -73,9 +77,12 @@ Public Class MainWindowS17S26Window
         f.Show()
         Application.DoEvents()
         For Each page As DevExpress.XtraTab.XtraTabPage In f.tcServer.TabPages
-            If CStr(page.Tag) = tag Then f.tcServer.SelectedTabPage = page
+            ' The file server is not run here, so the window may fall back to its services-only
+            ' layout (showtab_change) at any time; the page of the job is shown regardless.
+            If CStr(page.Tag) = tag Then page.PageVisible = True : f.tcServer.SelectedTabPage = page
         Next
-        Application.DoEvents()
+        ' As a user would, wait until the window takes input (it disables itself while it checks).
+        MainWindowS17S26Dialogs.WaitFor(Function() f.Enabled AndAlso f.tcServer.SelectedTabPage.Visible, 10)
         Return f
     End Function
 
@@ -133,7 +140,11 @@ Public Class MainWindowS17S26Window
             End Using
         End If
         Db.Dispose()
+        ' Other tests' windows start from their own services and licence state.
+        File.Delete(sqlConf)
+        blnTrail = wasTrial : blnSQLhandleByUS = wasOurSql
         Try
+            Directory.Delete(fullTextDir, True)
             Directory.Delete(Work, True)
         Catch ex As IOException
         End Try
