@@ -213,9 +213,9 @@ Partial Module MainModule
         '' read my.registry
         sqlInstanceName = CType(Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SQLInstanceName"), String)
 
-        ' Uses Windows authentication and takes the instance name from the registry, not from the
+        ' Signs in as sa (Windows sign-in is not had under Mono) and takes the instance name from the registry, not from the
         ' current sqlInstanceName.
-        Dim connection As New System.Data.SqlClient.SqlConnection("Data Source='" & sqlInstanceName & "';Integrated Security=True")
+        Dim connection As New System.Data.SqlClient.SqlConnection("Data Source='" & sqlInstanceName & "';User ID=sa;Password='" & SApwd & "'")
         Dim command As System.Data.SqlClient.SqlCommand
 
         Try

@@ -225,7 +225,7 @@ Partial Public Class frmServer
         ' Parent of the data folder with its trailing backslash, e.g. "D:\DVSB Data" gives "D:\".
         ' The rollback renames the safe point back to the fixed name "DVSB Data", so it only lands
         ' where it started when strDocsLocation ends in that name.
-        strdocslocation_drive = strDocsLocation.Substring(0, strDocsLocation.LastIndexOf("\") + 1)
+        strdocslocation_drive = strDocsLocation.Substring(0, strDocsLocation.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1)
         Try
 
             If flag = True Then
@@ -320,7 +320,7 @@ Partial Public Class frmServer
 
             Dim col As New System.Collections.Specialized.StringCollection
 
-            sqlcon = New SqlConnection("Data Source='" & sqlInstanceName & "';Integrated Security=True")
+            sqlcon = New SqlConnection("Data Source='" & sqlInstanceName & "';User ID=sa;Password='" & SApwd & "'")
             sqlcon.Open()
             comm = New SqlCommand("SELECT COUNT(*) FROM SYS.DATABASES WHERE [NAME] = @dbName")
             comm.Parameters.AddWithValue("@dbName", If(DBName, String.Empty))
