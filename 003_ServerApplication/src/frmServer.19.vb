@@ -40,6 +40,8 @@ Partial Public Class frmServer
             selected_incpath_date = Date.ParseExact(incdate, "dd-MMM-yyyy HH.mm", info)
             Dim di As New IO.DirectoryInfo(path)
             Dim aryFi As IO.DirectoryInfo() = di.GetDirectories()
+            ' In name order, as Windows lists them: the full set ("Full") before its increments.
+            Array.Sort(aryFi, Function(x, y) String.CompareOrdinal(x.Name, y.Name))
 
             ' The "Full" folder must be handled before the matching increment, because
             ' fulldbrestore leaves the database restoring (NoRecovery) and restore_all_db then
