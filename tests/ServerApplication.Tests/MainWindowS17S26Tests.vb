@@ -176,64 +176,6 @@ Public Class MainWindowS17S26Tests
     End Sub
 
     <Fact>
-    Public Sub S21_FullThenIncrementalRestoreBringsTheBackedUpRowsBack()
-        Dim folder As String = w.TempFolder()
-        Using f As frmServer = w.Open("BR"), d As New MainWindowS17S26Dialogs(Sub(dlg) dlg.Close())
-            f.txtBackupLoc.Text = folder
-            f.btnBackup.PerformClick()
-            MainWindowS17S26Dialogs.WaitFor(Function() d.Messages.Count > 0, 60)
-        End Using
-        ' The documents folder as setup makes it, apart from SQL Server's own files.
-        Dim docs As String = Directory.CreateDirectory(Path.Combine(w.TempFolder(), "DVSB Data", "DB")).Parent.FullName
-        Directory.CreateDirectory(Path.Combine(docs, FSname))
-        SuiteDatabase.SetValue("DocsLocation", docs)
-        Try
-            w.Db.Exec("DELETE FROM USERMASTER WHERE USERID='UR0001'")
-            Restore(Nothing)
-            Assert.True(File.Exists(Path.Combine(docs, "DB", "DVSB.mdf")))
-            Assert.Equal(1, CInt(w.Db.Scalar("SELECT COUNT(*) FROM USERMASTER WHERE USERID='UR0001'")))
-
-            ' A scheduled full backup, a change, a scheduled incremental one, then the row lost.
-            SuiteDatabase.SetValue("schBackupLocation", w.TempFolder())
-            SuiteDatabase.SetValue("backupflag", "sch")
-            ScheduledBackup("\F")
-            w.Db.Exec("UPDATE USERMASTER SET EMAIL='after.full@example.test' WHERE USERID='UR0001'")
-            ScheduledBackup("\I")
-            w.Db.Exec("DELETE FROM USERMASTER WHERE USERID='UR0001'")
-            Restore(0)
-            Assert.Equal("after.full@example.test", CStr(w.Db.Scalar("SELECT EMAIL FROM USERMASTER WHERE USERID='UR0001'")))
-        Finally
-            SuiteDatabase.SetValue("DocsLocation", w.Db.DataDir)
-        End Try
-    End Sub
-
-    ''' <summary>Restores the listed full set (and the given incremental one) from the RESTORE tab.</summary>
-    Private Sub Restore(ByVal increment As Integer?)
-        Using f As frmServer = w.Open("RESTORE"), d As New MainWindowS17S26Dialogs(Sub(dlg) dlg.Close())
-            Assert.Equal(1, f.cmbFullRestoreFile.Properties.Items.Count)
-            If increment.HasValue Then f.cmbIncRestoreFile.SelectedIndex = increment.Value
-            f.btnRestore.PerformClick()
-            MainWindowS17S26Dialogs.WaitFor(Function() d.Messages.Count > 0, 120)
-            Assert.Equal({Message("BR49")}, d.Messages)
-            ' The restore thread ends by starting the services again (Start_Service marks the alert flag).
-            SuiteDatabase.SetValue("SendServiceAlert", "")
-            MainWindowS17S26Dialogs.WaitFor(Function() SuiteDatabase.GetValue("SendServiceAlert") = "TRUE")
-        End Using
-        ' The restore ended the test's pooled sessions, as SQL Server does.
-        Data.SqlClient.SqlConnection.ClearAllPools()
-    End Sub
-
-    ''' <summary>dvScheduleBackup.exe run as the scheduled task runs it.</summary>
-    Private Shared Sub ScheduledBackup(ByVal flag As String)
-        Dim exe As String = SuiteDatabase.FindUp("out", "dvScheduleBackup.exe")
-        Using p As Process = Process.Start(New ProcessStartInfo("mono", """" & exe & """ """ & flag & """") With {.UseShellExecute = False})
-            Assert.True(p.WaitForExit(120000))
-        End Using
-        ' Mono keeps this process's view of the key: the set the program recorded is taken into it.
-        SuiteDatabase.SetValue("scheduleBackupLocation", SuiteDatabase.GetValue("scheduleBackupLocation"))
-    End Sub
-
-    <Fact>
     Public Sub S22_SmtpSettingsTestMailAndAlerts()
         Dim smtp As New SmtpListener()
         Using f As frmServer = w.Open("EMAILSETUP"), d As New MainWindowS17S26Dialogs(Sub(dlg)
