@@ -36,6 +36,7 @@ Public Class FileStreamWizardTests
             Dim messages As New List(Of String)
             Dim result As DialogResult
             Dim pressed As Boolean = False
+            Dim versionStood As Boolean = False
             Dim until As DateTime = DateTime.Now.AddSeconds(180)
             Using wizard As New tortaDex.frmUpdateStatus, timer As New Timer With {.Interval = 200}
                 AddHandler timer.Tick,
@@ -52,14 +53,18 @@ Public Class FileStreamWizardTests
                             End If
                         Next
                         ' The OK button opens frmFileNotTransferred as a dialog: pressed after this tick, so
-                        ' that the timer goes on ticking while it is open.
+                        ' that the timer goes on ticking while it is open. The wizard enables OK just before
+                        ' it records the new version and its success, so it is pressed only once the
+                        ' version stands, a tick later, as a user would.
                         Dim ok As Button = CType(wizard.Controls.Find("btnOK", True)(0), Button)
-                        If Not pressed AndAlso ok.Enabled Then
-                            pressed = True
-                            wizard.BeginInvoke(New MethodInvoker(AddressOf ok.PerformClick))
-                        ElseIf DateTime.Now > until Then
+                        If DateTime.Now > until Then
                             timer.Stop()
                             wizard.DialogResult = DialogResult.Abort
+                        ElseIf Not pressed AndAlso ok.Enabled AndAlso Not versionStood Then
+                            versionStood = "5.0.0930".Equals(db.Scalar("SELECT DBVERSION FROM SETTING"))
+                        ElseIf Not pressed AndAlso ok.Enabled Then
+                            pressed = True
+                            wizard.BeginInvoke(New MethodInvoker(AddressOf ok.PerformClick))
                         End If
                     End Sub
                 timer.Start()
