@@ -27,10 +27,13 @@ Public Class MainWindowS17S26Window
         File.WriteAllText(Path.Combine(Work, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" >> """ & Path.Combine(Work, "urls") & """" & vbLf)
         Process.Start("chmod", "+x """ & Path.Combine(Work, "xdg-open") & """").WaitForExit()
         Environment.SetEnvironmentVariable("PATH", Work & ":" & Environment.GetEnvironmentVariable("PATH"))
-        ' The SQL Server stand-in as a registered service (running on its port), and the OCR service.
+        ' The SQL Server stand-in as a registered service (running on its port; started again on the same
+        ' data when a backup, restore or move stops and starts SQL Server), and the OCR service.
         Directory.CreateDirectory(Path.GetDirectoryName(sqlConf))
+        Dim sqlCommand As String = String.Format("dotnet '{0}' --port {1} --data '{2}' --sa-password '{3}'",
+                                                 SuiteDatabase.FindUp(Path.Combine("stubs", "SqlServer", "bin"), "SqlServer.dll"), Db.Port, Db.DataDir, SuiteDatabase.SaPassword)
         File.WriteAllText(sqlConf, "Name=MSSQL$MELRANEX" & vbLf & "Aliases=SQLBrowser" & vbLf &
-                          "Command=true" & vbLf & "Port=" & Db.Port & vbLf & "StartMode=Auto" & vbLf & "StartName=LocalSystem" & vbLf)
+                          "Command=" & sqlCommand & vbLf & "Port=" & Db.Port & vbLf & "StartMode=Auto" & vbLf & "StartName=LocalSystem" & vbLf)
         ' The full-text launcher as a service of its own (restarting it must leave SQL Server running).
         Directory.CreateDirectory(fullTextDir)
         File.WriteAllText(Path.Combine(fullTextDir, "service.conf"), "Name=MSSQLFDLauncher$MELRANEX" & vbLf & "Command=sleep 86400" & vbLf & "StartMode=Auto" & vbLf & "StartName=LocalSystem" & vbLf)
@@ -126,10 +129,6 @@ Public Class MainWindowS17S26Window
             If CInt(fullText.Status) = ServiceProcess.ServiceControllerStatus.Running Then fullText.Stop()
         Catch ex As Exception
         End Try
-        Try
-            CObj(docsOCR).Stop()
-        Catch ex As Exception
-        End Try
         ' Tasks a failed test left in the crontab (tagged with this run's task folder).
         Dim left As String = Crontab()
         If left.Contains(SuiteDatabase.RegistryDir) Then
@@ -139,6 +138,14 @@ Public Class MainWindowS17S26Window
                 p.WaitForExit()
             End Using
         End If
+        ' The services the jobs started (the SQL Server stand-in too, which the service may have started again).
+        For Each sc As Object In {docsOCR, docsFileServer, docsMISC, docsAlert, docsSQL}
+            Try
+                sc.Stop()
+                sc.WaitForStatus(ServiceProcess.ServiceControllerStatus.Stopped, TimeSpan.FromSeconds(20))
+            Catch ex As Exception
+            End Try
+        Next
         Db.Dispose()
         ' Other tests' windows start from their own services and licence state.
         File.Delete(sqlConf)
