@@ -4,7 +4,8 @@ Imports Server_Application
 Imports Xunit
 
 ''' <summary>
-''' The main window's jobs S17-S26 (shared/JOBS.md), used through frmServer as a user would, on the
+''' The main window's jobs S17-S26 (shared/JOBS.md), and S11's move of the repository, which this
+''' window's SQL Server installed by setup offers, used through frmServer as a user would, on the
 ''' SQL Server stand-in, behind the licence check.
 ''' </summary>
 Public Class MainWindowS17S26Tests
@@ -105,6 +106,13 @@ Public Class MainWindowS17S26Tests
 
     <Fact>
     Public Sub S20_BackupNowWritesAVerifiedBackup()
+        Dim folder As String = BackupNow()
+        Assert.Single(Directory.GetFiles(folder, "*.bak", SearchOption.AllDirectories))
+        Assert.Equal("manual", Reg("backupflag"))
+    End Sub
+
+    ''' <summary>Backs up now into a new folder from the BR tab; returns the folder.</summary>
+    Private Function BackupNow() As String
         Dim folder As String = w.TempFolder()
         Using f As frmServer = w.Open("BR"), d As New MainWindowS17S26Dialogs(Sub(dlg) dlg.Close())
             f.txtBackupLoc.Text = folder
@@ -112,9 +120,8 @@ Public Class MainWindowS17S26Tests
             MainWindowS17S26Dialogs.WaitFor(Function() d.Messages.Count > 0, 60)
             Assert.Equal({Message("BR46")}, d.Messages)
         End Using
-        Assert.Single(Directory.GetFiles(folder, "*.bak", SearchOption.AllDirectories))
-        Assert.Equal("manual", Reg("backupflag"))
-    End Sub
+        Return folder
+    End Function
 
     <Fact>
     Public Sub S20_BackupIsRefusedWhileAScheduledBackupRuns()
@@ -123,6 +130,7 @@ Public Class MainWindowS17S26Tests
             f.btnBackup.PerformClick()
             Assert.Equal({Message("BR55")}, d.Messages)
             sched.Kill()
+            sched.WaitForExit()
         End Using
     End Sub
 
@@ -173,6 +181,105 @@ Public Class MainWindowS17S26Tests
             Assert.Equal({"frmRestoreLog"}, d.Windows)
         End Using
         Assert.Equal(1, CInt(w.Db.Scalar("SELECT COUNT(*) FROM USERMASTER WHERE USERID='UR0001'")))
+    End Sub
+
+    <Fact>
+    Public Sub S21_FullThenIncrementalRestoreBringsTheBackedUpRowsBack()
+        BackupNow()
+        ' The documents folder as setup makes it, apart from SQL Server's own files.
+        Dim docs As String = Directory.CreateDirectory(Path.Combine(w.TempFolder(), "DVSB Data", "DB")).Parent.FullName
+        Directory.CreateDirectory(Path.Combine(docs, FSname))
+        SuiteDatabase.SetValue("DocsLocation", docs)
+        Try
+            w.Db.Exec("DELETE FROM USERMASTER WHERE USERID='UR0001'")
+            Restore(Nothing)
+            Assert.True(File.Exists(Path.Combine(docs, "DB", "DVSB.mdf")))
+            Assert.Equal(1, CInt(w.Db.Scalar("SELECT COUNT(*) FROM USERMASTER WHERE USERID='UR0001'")))
+
+            ' A scheduled full backup, a change, a scheduled incremental one, then the row lost.
+            SuiteDatabase.SetValue("schBackupLocation", w.TempFolder())
+            SuiteDatabase.SetValue("backupflag", "sch")
+            ScheduledBackup("\F")
+            w.Db.Exec("UPDATE USERMASTER SET EMAIL='after.full@example.test' WHERE USERID='UR0001'")
+            ScheduledBackup("\I")
+            w.Db.Exec("DELETE FROM USERMASTER WHERE USERID='UR0001'")
+            Restore(0)
+            Assert.Equal("after.full@example.test", CStr(w.Db.Scalar("SELECT EMAIL FROM USERMASTER WHERE USERID='UR0001'")))
+        Finally
+            SuiteDatabase.SetValue("DocsLocation", w.Db.DataDir)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub S11_MoveRepositoryCopiesTheDatabaseAndDocumentsThere()
+        ' The repository as setup lays it out: "DVSB Data" holding DB (data and log files) and the store.
+        Dim docs As String = Directory.CreateDirectory(Path.Combine(w.TempFolder(), "DVSB Data", "DB")).Parent.FullName
+        Using con As New Data.SqlClient.SqlConnection(w.Db.ConnectionString("master", "sa", SuiteDatabase.SaPassword)), cmd As New Data.SqlClient.SqlCommand("ALTER DATABASE DVSB SET SINGLE_USER WITH ROLLBACK IMMEDIATE EXEC sp_detach_db 'DVSB'", con)
+            con.Open()
+            cmd.ExecuteNonQuery()
+            For Each name As String In {"DVSB.mdf", "DVSB_log.ldf"}
+                File.Move(Path.Combine(w.Db.DataDir, name), Path.Combine(docs, "DB", name))
+            Next
+            Directory.Move(Path.Combine(w.Db.DataDir, FSname), Path.Combine(docs, FSname))
+            cmd.CommandText = "EXEC sp_attach_db 'DVSB', @P0, @P1"
+            cmd.Parameters.AddWithValue("@P0", Path.Combine(docs, "DB", "DVSB.mdf"))
+            cmd.Parameters.AddWithValue("@P1", Path.Combine(docs, "DB", "DVSB_log.ldf"))
+            cmd.ExecuteNonQuery()
+        End Using
+        ' The detach ended every session: the pools and the program's connection start anew.
+        Data.SqlClient.SqlConnection.ClearAllPools()
+        objDB = New DBOperation.clsSQLDBOperation(connectionString)
+        SuiteDatabase.SetValue("DocsLocation", docs)
+        w.Db.Exec("INSERT INTO FOLDERSTRUCTURE (FOLDERID,FOLDERNAME) VALUES ('FD9300001','Moved')")
+        Dim target As String = w.TempFolder()
+        ' The folder is chosen in the folder browser, then the move is confirmed.
+        Using f As frmServer = w.Open("REPOSITORY"), d As New MainWindowS17S26Dialogs(Sub(dlg) ChooseFolder(dlg, target))
+            Assert.True(f.cmdRepLocation.Visible)
+            f.cmdRepLocation.PerformClick()
+            Assert.Equal({Message("ER7"), Message("ER10")}, d.Messages)
+            ' The program joins the folder and "DVSB Data" with a backslash, which Mono maps.
+            Assert.Equal(target & "\DVSB Data", f.txtRepository.Text)
+        End Using
+        Data.SqlClient.SqlConnection.ClearAllPools()
+        Assert.Equal(target & "\DVSB Data", Reg("DocsLocation"))
+        Dim moved As String = Path.Combine(target, "DVSB Data")
+        Assert.Equal(Path.Combine(moved, "DB", "DVSB.mdf"), CStr(w.Db.Scalar("SELECT FILENAME FROM MASTER..SYSDATABASES WHERE NAME='DVSB'")))
+        Assert.True(Directory.Exists(Path.Combine(moved, FSname)))
+        Assert.Equal(1, CInt(w.Db.Scalar("SELECT COUNT(*) FROM FOLDERSTRUCTURE WHERE FOLDERID='FD9300001'")))
+    End Sub
+
+    ''' <summary>Chooses the folder in Mono's folder browser (the window FolderBrowserDialog shows) and presses OK.</summary>
+    Private Shared Sub ChooseFolder(ByVal dlg As Form, ByVal folder As String)
+        If dlg.GetType().Name <> "DialogForm" Then Return
+        Dim browser As Object = dlg.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dlg)
+        CType(browser, FolderBrowserDialog).SelectedPath = folder
+        dlg.DialogResult = DialogResult.OK
+    End Sub
+
+    ''' <summary>Restores the listed full set (and the given incremental one) from the RESTORE tab.</summary>
+    Private Sub Restore(ByVal increment As Integer?)
+        Using f As frmServer = w.Open("RESTORE"), d As New MainWindowS17S26Dialogs(Sub(dlg) dlg.Close())
+            Assert.Equal(1, f.cmbFullRestoreFile.Properties.Items.Count)
+            If increment.HasValue Then f.cmbIncRestoreFile.SelectedIndex = increment.Value
+            f.btnRestore.PerformClick()
+            MainWindowS17S26Dialogs.WaitFor(Function() d.Messages.Count > 0, 120)
+            Assert.Equal({Message("BR49")}, d.Messages)
+            ' The restore thread ends by starting the services again (Start_Service marks the alert flag).
+            SuiteDatabase.SetValue("SendServiceAlert", "")
+            MainWindowS17S26Dialogs.WaitFor(Function() SuiteDatabase.GetValue("SendServiceAlert") = "TRUE")
+        End Using
+        ' The restore ended the test's pooled sessions, as SQL Server does.
+        Data.SqlClient.SqlConnection.ClearAllPools()
+    End Sub
+
+    ''' <summary>dvScheduleBackup.exe run as the scheduled task runs it.</summary>
+    Private Shared Sub ScheduledBackup(ByVal flag As String)
+        Dim exe As String = SuiteDatabase.FindUp("out", "dvScheduleBackup.exe")
+        Using p As Process = Process.Start(New ProcessStartInfo("mono", """" & exe & """ """ & flag & """") With {.UseShellExecute = False})
+            Assert.True(p.WaitForExit(120000))
+        End Using
+        ' Mono keeps this process's view of the key: the set the program recorded is taken into it.
+        SuiteDatabase.SetValue("scheduleBackupLocation", SuiteDatabase.GetValue("scheduleBackupLocation"))
     End Sub
 
     <Fact>
@@ -251,6 +358,29 @@ Public Class MainWindowS17S26Tests
             f.cmdExport.PerformClick()
         End Using
         Assert.Equal("hello", File.ReadAllText(Path.Combine(folder, "Melranex", "Cabinet", "a.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub S24_ScheduledExportNeedsAFolderAndTheAccountsPassword()
+        Dim folder As String = w.TempFolder()
+        Using f As frmServer = w.Open("EX"), d As New MainWindowS17S26Dialogs(
+                Sub(dlg)
+                    ChooseFolder(dlg, folder)
+                    Dim account = TryCast(dlg, frmUserInformation)
+                    If account Is Nothing Then Return
+                    account.txtPassword.Text = "not the password"
+                    account.cmdOK.PerformClick()
+                    account.SimpleButton1.PerformClick()
+                End Sub)
+            f.txtScheExport.Text = ""
+            f.cmdSetExpSchedule.PerformClick()
+            f.cmdScheExpLocation.PerformClick()
+            Assert.Equal(folder, Reg("schadvExportPath"))
+            f.cmdSetExpSchedule.PerformClick()
+            Assert.Equal({Message("EX1"), Message("BR17"), Message("UL1")}, d.Messages)
+            Assert.Equal({"DialogForm", "frmUserInformation"}, d.Windows)
+        End Using
+        Assert.DoesNotContain("dvExport.exe", w.Crontab())
     End Sub
 
     <Fact>
