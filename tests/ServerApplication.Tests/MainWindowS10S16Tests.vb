@@ -252,6 +252,46 @@ Public Class MainWindowS10S16Tests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub S12_DirectoryIsConnectedItsUsersAddedAndItIsTurnedOff()
+        SuiteDatabase.SetValue("ADEnabled", "False")
+        Using dir As New DirectoryServer(), frm As frmServer = fx.OpenWindow(R.frmServer_trvLeft_Node6)
+            Dim seen = F.Answering(Sub() frm.chkEnableAD.Checked = True,
+                                   Function(d)
+                                       Dim ad = TryCast(d, frmActivedirectoySetting)
+                                       If ad Is Nothing Then Return DialogResult.OK
+                                       ad.txtDomain.Text = "example.test" : ad.txtServer.Text = "127.0.0.1" : ad.txtPort.Text = dir.Port.ToString
+                                       ad.txtUser.Text = DirectoryServer.Admin : ad.txtPwd.Text = DirectoryServer.AdminPassword
+                                       F.Click(ad.cmdOK)
+                                       Return Nothing
+                                   End Function)
+            Assert.True(F.Reg("ADEnabled") = "True", String.Join(" / ", seen))
+            Assert.Equal("127.0.0.1", frm.lblADServertxt.Text)
+            ' The directory's users but those the repository has already (admin) are offered.
+            F.Visit(frm, R.frmServer_trvLeft_Node4)
+            frm.tcUsers.SelectedTabPage = frm.tpADUsers
+            Dim offered As New List(Of String)
+            seen = F.Answering(Sub() frm.cmdAddADUsers.PerformClick(),
+                               Function(d)
+                                   Dim add = TryCast(d, frmAddADUsers)
+                                   If add Is Nothing Then Return DialogResult.Yes
+                                   For h As Integer = 0 To add.gvADUsers.RowCount - 1
+                                       offered.Add(CStr(add.gvADUsers.GetRowCellValue(h, "USERNAME")))
+                                   Next
+                                   F.Click(add.cmdAdd)
+                                   Return Nothing
+                               End Function)
+            Assert.Equal({"ann"}, offered)
+            Dim added As DataTable = fx.Db.Table("SELECT FULLNAME,EMAIL,AUTHENTICATION FROM USERMASTER WHERE USERNAME='ann' AND DELFLAG='1'")
+            Assert.Equal({"Ann Lee", "ann@example.test", "1"}, added.Rows(0).ItemArray.Select(Function(v) v.ToString()))
+            ' Turning the directory off forgets its settings.
+            F.Visit(frm, R.frmServer_trvLeft_Node6)
+            F.Answering(Sub() frm.chkEnableAD.Checked = False, Function(d) DialogResult.OK)
+            Assert.Equal("False", F.Reg("ADEnabled"))
+            Assert.Equal("", F.Reg("ADServer"))
+        End Using
+    End Sub
+
     ' ---- S13 profiles and indexes ----
 
     <Fact>
