@@ -228,10 +228,7 @@ Public Class EmailAlertTests
         StartService()
         StopTimers()
         ' The watchdog's own connection now leads to a port where nothing listens.
-        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        listener.Start()
-        Dim deadPort As Integer = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
-        listener.Stop()
+        Dim deadPort As Integer = SqlServerStandIn.FreePort()
         GetType(Email).GetField("sqlcon", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(service, New SqlConnection("Data Source=127.0.0.1," & deadPort & ";connect timeout=2;User ID=DVSBSA;password=x"))
         SuiteDatabase.SetValue("SendServiceAlert", "TRUE")
         RunJob("ServiceDown_TimerCallBack")

@@ -1,6 +1,4 @@
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
 
 ''' <summary>
 ''' A real LDAP directory where the domain controller would be: OpenLDAP's slapd (Debian's package)
@@ -25,10 +23,7 @@ Public Class DirectoryServer
             "moduleload back_mdb", "database mdb", "suffix ""dc=example,dc=test""", "rootdn """ & Admin & """",
             "rootpw " & AdminPassword, "directory """ & Path.Combine(folder, "db") & """"}) & vbLf)
         Run("/usr/sbin/slapadd", String.Format("-f ""{0}"" -l ""{1}""", conf, Path.Combine(data, "Directory.ldif")))
-        Dim listener As New TcpListener(IPAddress.Loopback, 0)
-        listener.Start()
-        Port = CType(listener.LocalEndpoint, IPEndPoint).Port
-        listener.Stop()
+        Port = SqlServerStandIn.FreePort()
         ' slapd goes into the background once it listens.
         Run("/usr/sbin/slapd", String.Format("-f ""{0}"" -h ldap://127.0.0.1:{1}/", conf, Port))
     End Sub

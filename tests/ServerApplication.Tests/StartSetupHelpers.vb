@@ -117,10 +117,7 @@ Public Class StartSetupInstance
     Private ReadOnly serviceDir As String = Path.Combine(SuiteDatabase.RegistryDir, "services", "MSSQL$MELRANEX")
 
     Public Sub New(ByVal fx As StartSetupFixture)
-        Dim listener As New TcpListener(IPAddress.Loopback, 0)
-        listener.Start()
-        Port = CType(listener.LocalEndpoint, IPEndPoint).Port
-        listener.Stop()
+        Port = SqlServerStandIn.FreePort()
         Directory.CreateDirectory(Path.Combine(Dir, "sql"))
         Directory.CreateDirectory(serviceDir)
         File.WriteAllLines(Path.Combine(serviceDir, "service.conf"), {"Name=MSSQL$MELRANEX", "DisplayName=SQL Server (MELRANEX)", "StartMode=Auto", "StartName=LocalSystem", "Port=" & Port,

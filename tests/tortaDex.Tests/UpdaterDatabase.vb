@@ -1,6 +1,4 @@
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.Text
 Imports System.Text.RegularExpressions
 Imports System.Data.SqlClient
@@ -14,14 +12,12 @@ Imports Microsoft.Win32
 ''' registry values tortaDex.exe reads pointed at it.
 ''' </summary>
 Public Class UpdaterDatabase
-    Implements IDisposable
+    Inherits SqlServerStandIn
 
     Public Const SaPassword As String = "Test#Sa123"
     Public Const DVSBSAPassword As String = "Test#Dvsbsa123"
     Public Const DBName As String = "DVSB"
     Public Const ServerKey As String = "Software\Melranex\DVSB\Server"
-    Public ReadOnly Port As Integer
-    Public ReadOnly DataDir As String
     ''' <summary>Mono reads MONO_REGISTRY_PATH once, when HKLM is first opened; tortaDex.exe inherits it.</summary>
     Public Shared ReadOnly RegistryDir As String = Path.Combine(Path.GetTempPath(), "updreg_" & Guid.NewGuid().ToString("N"))
     Public Shared ReadOnly UpdateLog As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "/Melranex/Update_Log.log"
@@ -31,32 +27,13 @@ Public Class UpdaterDatabase
         Environment.SetEnvironmentVariable("MONO_SERVICES_PATH", Path.Combine(RegistryDir, "services"))
         If Environment.GetEnvironmentVariable("MONO_IOMAP") Is Nothing Then Environment.SetEnvironmentVariable("MONO_IOMAP", "all")
     End Sub
-    Private ReadOnly server As Process
-    Private ReadOnly standInLog As New StringBuilder
 
     ''' <summary>withFileStream False: the database as builds before 5.0.0930 had it, without a FILESTREAM file group.</summary>
     Public Sub New(Optional ByVal withFileStream As Boolean = True)
-        DataDir = Path.Combine(Path.GetTempPath(), "upddb_" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(DataDir)
+        MyBase.New("upddb_", SaPassword, DBName, False)
         Directory.CreateDirectory(Path.GetDirectoryName(UpdateLog))
         If File.Exists(UpdateLog) Then File.Delete(UpdateLog)
-
-        Dim listener As New TcpListener(IPAddress.Loopback, 0)
-        listener.Start()
-        Port = CType(listener.LocalEndpoint, IPEndPoint).Port
-        listener.Stop()
-        Dim psi As New ProcessStartInfo("dotnet", String.Format("""{0}"" --port {1} --data ""{2}"" --sa-password {3} --browser-port 0", FindUp(Path.Combine("stubs", "SqlServer", "bin"), "SqlServer.dll"), Port, DataDir, SaPassword))
-        psi.UseShellExecute = False
-        psi.RedirectStandardOutput = True
-        psi.RedirectStandardError = True
-        server = New Process With {.StartInfo = psi}
-        AddHandler server.OutputDataReceived, AddressOf KeepLog
-        AddHandler server.ErrorDataReceived, AddressOf KeepLog
-        server.Start()
-        server.BeginOutputReadLine()
-        server.BeginErrorReadLine()
         Try
-            WaitForPort()
             CreateDatabase(withFileStream)
             SetRegistry()
         Catch
@@ -110,15 +87,6 @@ Public Class UpdaterDatabase
         End Using
     End Sub
 
-    Private Shared Sub RunScript(ByVal con As SqlConnection, ByVal script As String)
-        For Each batch As String In Regex.Split(script, "^\s*GO\s*$", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
-            If batch.Trim() = "" Then Continue For
-            Using cmd As New SqlCommand(batch, con)
-                cmd.ExecuteNonQuery()
-            End Using
-        Next
-    End Sub
-
     ''' <summary>What 003's setup leaves in HKLM for the updater, pointed at this stand-in.</summary>
     Private Sub SetRegistry()
         Dim key As RegistryKey = Registry.LocalMachine.CreateSubKey(ServerKey)
@@ -145,25 +113,6 @@ Public Class UpdaterDatabase
             Dim data() As Byte = Encoding.UTF8.GetBytes(plainText)
             Return Convert.ToBase64String(enc.TransformFinalBlock(data, 0, data.Length))
         End Using
-    End Function
-
-    Public Function ConnectionString(ByVal database As String, ByVal login As String, ByVal password As String) As String
-        Return String.Format("Data Source=127.0.0.1,{0};Initial Catalog={1};User ID={2};password={3}", Port, database, login, password)
-    End Function
-
-    Public Function Scalar(ByVal sql As String) As Object
-        Using con As New SqlConnection(ConnectionString(DBName, "sa", SaPassword)), cmd As New SqlCommand(sql, con)
-            con.Open()
-            Return cmd.ExecuteScalar()
-        End Using
-    End Function
-
-    Public Function Table(ByVal sql As String) As DataTable
-        Dim dt As New DataTable
-        Using da As New SqlDataAdapter(sql, ConnectionString(DBName, "sa", SaPassword))
-            da.Fill(dt)
-        End Using
-        Return dt
     End Function
 
     ''' <summary>Tables with their columns and types, procedures and functions, one sorted line each.</summary>
@@ -205,72 +154,7 @@ Public Class UpdaterDatabase
     ''' process first opened it, so values the updater writes are read from Mono's file.
     ''' </summary>
     Public Shared Function GetValue(ByVal name As String) As String
-        Dim values As String = Path.Combine(RegistryDir, "LocalMachine", ServerKey.ToLowerInvariant().Replace("\", "/"), "values.xml")
-        If Not File.Exists(values) Then Return Nothing
-        Dim doc As New Xml.XmlDocument
-        doc.Load(values)
-        For Each value As Xml.XmlElement In doc.SelectNodes("/values/value")
-            If value.GetAttribute("name") = name Then Return value.InnerText
-        Next
-        Return Nothing
+        Return ValueInRegistryFolder(RegistryDir, ServerKey, name)
     End Function
-
-    Public ReadOnly Property Log() As String
-        Get
-            SyncLock standInLog
-                Return standInLog.ToString()
-            End SyncLock
-        End Get
-    End Property
-
-    Private Sub KeepLog(ByVal sender As Object, ByVal e As DataReceivedEventArgs)
-        SyncLock standInLog
-            standInLog.AppendLine(e.Data)
-        End SyncLock
-    End Sub
-
-    Private Sub WaitForPort()
-        Dim until As DateTime = DateTime.Now.AddSeconds(60)
-        Do
-            If server.HasExited Then Throw New InvalidOperationException("The SQL Server stand-in exited: " & Log)
-            Try
-                Using client As New TcpClient()
-                    client.Connect(IPAddress.Loopback, Port)
-                    Return
-                End Using
-            Catch ex As SocketException
-                If DateTime.Now > until Then Throw New TimeoutException("The SQL Server stand-in did not listen: " & Log)
-                Threading.Thread.Sleep(200)
-            End Try
-        Loop
-    End Sub
-
-    ''' <summary>A file under a folder found upwards from the test assembly (the repository root).</summary>
-    Public Shared Function FindUp(ByVal folder As String, ByVal fileName As String) As String
-        Dim dir As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        Do While dir IsNot Nothing
-            Dim candidate As String = Path.Combine(dir.FullName, folder)
-            If Directory.Exists(candidate) Then
-                For Each found As String In Directory.GetFiles(candidate, fileName, SearchOption.AllDirectories)
-                    Return found
-                Next
-            End If
-            dir = dir.Parent
-        Loop
-        Throw New FileNotFoundException(folder & "/" & fileName & " not found")
-    End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Try
-            If Not server.HasExited Then server.Kill()
-            server.WaitForExit(10000)
-        Catch ex As InvalidOperationException
-        End Try
-        SqlConnection.ClearAllPools()
-        Try
-            Directory.Delete(DataDir, True)
-        Catch ex As IOException
-        End Try
-    End Sub
 
 End Class
