@@ -72,22 +72,14 @@ Public Class frmAuditNew
             End If
             If strFolderId <> "" Then
                 ' The folder itself and everything recorded below its path.
-                Dim strPath As String = CStr(objDB.cmdExecuteScalar("SELECT dbo.NAMEPATH('" & Replace(strFolderId, "'", "''") & "','X')", False))
+                Dim strPath As String = CStr(objDB.cmdExecuteScalar("SELECT dbo.NAMEPATH(@FOLDERID,'X')", False, New ArrayList From {"FOLDERID"}, New ArrayList From {strFolderId}))
                 sql.Append(" AND (FILEFOLDERID = @FOLDERID OR LEFT(FILEPATH, LEN(@FOLDERPATH)) = @FOLDERPATH)")
                 arrP.Add("FOLDERID") : arrV.Add(strFolderId)
                 arrP.Add("FOLDERPATH") : arrV.Add(strPath & "\")
             End If
             sql.Append(" ORDER BY EVENTTIME DESC")
 
-            Dim dt As New DataTable("AUDIT")
-            Using cmd As New SqlClient.SqlCommand(sql.ToString, objDB.sqlcon)
-                For i As Integer = 0 To arrP.Count - 1
-                    cmd.Parameters.AddWithValue("@" & arrP(i), arrV(i))
-                Next
-                Using adp As New SqlClient.SqlDataAdapter(cmd)
-                    adp.Fill(dt)
-                End Using
-            End Using
+            Dim dt As DataTable = objDB.cmdDataTable(sql.ToString, arrP, arrV)
             gdAudit.DataSource = dt
             lblCount.Text = My.Resources.TotalFiles & " " & dt.Rows.Count
         Catch ex As Exception

@@ -22,7 +22,7 @@ Public Class frmGroup
         Try
             LoadApplicationIcon(Me)
             If intMode = 2 Then
-                Dim dt As DataTable = objDB.cmdDataTable("SELECT GROUPNAME,GROUPDESC FROM GROUPMASTER WHERE GROUPID='" & Replace(grId, "'", "''") & "'")
+                Dim dt As DataTable = objDB.cmdDataTable("SELECT GROUPNAME,GROUPDESC FROM GROUPMASTER WHERE GROUPID=@GROUPID", New ArrayList From {"GROUPID"}, New ArrayList From {grId})
                 If dt.Rows.Count > 0 Then
                     txtGroupName.Text = dt.Rows(0)("GROUPNAME").ToString
                     txtGroupDesc.Text = dt.Rows(0)("GROUPDESC").ToString
@@ -41,7 +41,7 @@ Public Class frmGroup
                 txtGroupName.Focus()
                 Exit Sub
             End If
-            If CInt(objDB.cmdExecuteScalar("SELECT COUNT(GROUPID) FROM GROUPMASTER WHERE UPPER(GROUPNAME)=N'" & Replace(txtGroupName.Text.Trim.ToUpper, "'", "''") & "' AND GROUPID<>'" & Replace(grId, "'", "''") & "'", False)) > 0 Then
+            If CInt(objDB.cmdExecuteScalar("SELECT COUNT(GROUPID) FROM GROUPMASTER WHERE UPPER(GROUPNAME)=@GROUPNAME AND GROUPID<>@GROUPID", False, New ArrayList From {"GROUPNAME", "GROUPID"}, New ArrayList From {txtGroupName.Text.Trim.ToUpper, If(grId, "")})) > 0 Then
                 XtraMessageBox.Show(Me, txtGroupName.Text.Trim & " " & Message("A7"), strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 txtGroupName.Focus()
                 Exit Sub

@@ -27,7 +27,7 @@ Public Class frmLogin
             cmdExit.Visible = blnShowExit
             Dim strUID As String = CStr(Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("UserID", ""))
             If strUID <> "" AndAlso objDB IsNot Nothing Then
-                Dim strName As Object = objDB.cmdExecuteScalar("SELECT USERNAME FROM USERMASTER WHERE USERID='" & Replace(strUID, "'", "''") & "' AND DELFLAG='1'", False)
+                Dim strName As Object = objDB.cmdExecuteScalar("SELECT USERNAME FROM USERMASTER WHERE USERID=@USERID AND DELFLAG='1'", False, New ArrayList From {"USERID"}, New ArrayList From {strUID})
                 If CStr(strName) <> "-1" Then txtUserName.Text = CStr(strName)
             End If
             If txtUserName.Text <> "" Then Me.ActiveControl = txtPassword
@@ -46,7 +46,7 @@ Public Class frmLogin
             End If
             If objDB Is Nothing OrElse Not objDB.blnConOpen Then objDB = New DBOperation.clsSQLDBOperation(connectionString)
             Me.Cursor = Cursors.WaitCursor
-            Dim dt As DataTable = objDB.cmdDataTable("SELECT USERID,USERNAME,AUTHENTICATION,PASSWARD FROM USERMASTER WHERE UPPER(USERNAME)=N'" & Replace(txtUserName.Text.Trim.ToUpper, "'", "''") & "' AND DELFLAG='1' AND ACTIVE=1")
+            Dim dt As DataTable = objDB.cmdDataTable("SELECT USERID,USERNAME,AUTHENTICATION,PASSWARD FROM USERMASTER WHERE UPPER(USERNAME)=@USERNAME AND DELFLAG='1' AND ACTIVE=1", New ArrayList From {"USERNAME"}, New ArrayList From {txtUserName.Text.Trim.ToUpper})
             Dim blnValid As Boolean = False
             If dt.Rows.Count > 0 Then
                 Dim dr As DataRow = dt.Rows(0)
@@ -66,7 +66,7 @@ Public Class frmLogin
             End If
             Dim strUID As String = dt.Rows(0)("USERID").ToString
             ' Only administrators may use the server manager.
-            If CStr(objDB.cmdExecuteScalar("SELECT USERID FROM USERGROUP WHERE USERID='" & Replace(strUID, "'", "''") & "' AND GROUPID='GR0001'", False)) = "-1" Then
+            If CStr(objDB.cmdExecuteScalar("SELECT USERID FROM USERGROUP WHERE USERID=@USERID AND GROUPID='GR0001'", False, New ArrayList From {"USERID"}, New ArrayList From {strUID})) = "-1" Then
                 XtraMessageBox.Show(Me, Message("UL9"), strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Exit Sub
             End If

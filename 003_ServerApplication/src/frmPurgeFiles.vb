@@ -27,10 +27,7 @@ Public Class frmPurgeFiles
             arrP.Add("PURGEDATE") : arrV.Add(dtpPurgeDate.DateTime.Date)
             Dim strWhere As String = "FILEDELETEFLAG='Y' AND DOCUMENTTYPE<>'1' AND ISNULL(MODIFIEDDATE,IMPORTDATE) < @PURGEDATE"
             Dim intCount As Integer
-            Using cmd As New SqlClient.SqlCommand("SELECT COUNT(*) FROM CONTAINER WHERE " & strWhere, objDB.sqlcon)
-                cmd.Parameters.AddWithValue("@PURGEDATE", dtpPurgeDate.DateTime.Date)
-                intCount = CInt(cmd.ExecuteScalar())
-            End Using
+            intCount = CInt(objDB.cmdExecuteScalar("SELECT COUNT(*) FROM CONTAINER WHERE " & strWhere, False, arrP, arrV))
             arrP.Add("USERID") : arrV.Add(strUserId)
             objDB.BeginTran()
             Try

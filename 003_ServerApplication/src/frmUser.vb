@@ -32,14 +32,14 @@ Public Class frmUser
                 clbGroups.Items.Add(New DevExpress.XtraEditors.Controls.CheckedListBoxItem(dr("GROUPID").ToString, dr("GROUPNAME").ToString))
             Next
             If intMode = 2 Then
-                Dim dtUser As DataTable = objDB.cmdDataTable("SELECT USERNAME,FULLNAME,EMAIL,AUTHENTICATION,ACTIVE FROM USERMASTER WHERE USERID='" & Replace(strUID, "'", "''") & "'")
+                Dim dtUser As DataTable = objDB.cmdDataTable("SELECT USERNAME,FULLNAME,EMAIL,AUTHENTICATION,ACTIVE FROM USERMASTER WHERE USERID=@USERID", New ArrayList From {"USERID"}, New ArrayList From {strUID})
                 If dtUser.Rows.Count = 0 Then Exit Sub
                 txtUserName.Text = dtUser.Rows(0)("USERNAME").ToString
                 txtFullName.Text = dtUser.Rows(0)("FULLNAME").ToString
                 txtEmail.Text = dtUser.Rows(0)("EMAIL").ToString
                 intAuthentication = CInt(dtUser.Rows(0)("AUTHENTICATION"))
                 chkActive.Checked = CBool(dtUser.Rows(0)("ACTIVE"))
-                Dim dtMember As DataTable = objDB.cmdDataTable("SELECT GROUPID FROM USERGROUP WHERE USERID='" & Replace(strUID, "'", "''") & "'")
+                Dim dtMember As DataTable = objDB.cmdDataTable("SELECT GROUPID FROM USERGROUP WHERE USERID=@USERID", New ArrayList From {"USERID"}, New ArrayList From {strUID})
                 For Each dr As DataRow In dtMember.Rows
                     For i As Integer = 0 To clbGroups.ItemCount - 1
                         If clbGroups.GetItemValue(i).ToString = dr("GROUPID").ToString Then clbGroups.SetItemChecked(i, True)
@@ -67,7 +67,7 @@ Public Class frmUser
                 txtUserName.Focus()
                 Exit Sub
             End If
-            If CInt(objDB.cmdExecuteScalar("SELECT COUNT(USERID) FROM USERMASTER WHERE DELFLAG='1' AND UPPER(USERNAME)=N'" & Replace(txtUserName.Text.Trim.ToUpper, "'", "''") & "' AND USERID<>'" & Replace(strUID, "'", "''") & "'", False)) > 0 Then
+            If CInt(objDB.cmdExecuteScalar("SELECT COUNT(USERID) FROM USERMASTER WHERE DELFLAG='1' AND UPPER(USERNAME)=@USERNAME AND USERID<>@USERID", False, New ArrayList From {"USERNAME", "USERID"}, New ArrayList From {txtUserName.Text.Trim.ToUpper, If(strUID, "")})) > 0 Then
                 XtraMessageBox.Show(Me, txtUserName.Text.Trim & " " & Message("A7"), strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 txtUserName.Focus()
                 Exit Sub

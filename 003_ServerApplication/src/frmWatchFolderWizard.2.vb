@@ -1,5 +1,3 @@
-Imports System.Data.SqlClient
-
 Partial Public Class frmWatchFolderWizard
 
     ''' <summary>
@@ -70,14 +68,7 @@ Partial Public Class frmWatchFolderWizard
 
     ''' <summary>Runs a query of this watch folder (parameter @WFID = strwfid) on objDB's connection.</summary>
     Private Function WatchFolderTable(ByVal sql As String) As DataTable
-        Dim dt As New DataTable
-        Using cmd As New SqlCommand(sql, objDB.sqlcon)
-            cmd.Parameters.AddWithValue("@WFID", CInt(strwfid))
-            Using da As New SqlDataAdapter(cmd)
-                da.Fill(dt)
-            End Using
-        End Using
-        Return dt
+        Return objDB.cmdDataTable(sql, New ArrayList From {"WFID"}, New ArrayList From {CInt(strwfid)})
     End Function
 
 End Class

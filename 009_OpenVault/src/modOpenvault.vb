@@ -46,7 +46,7 @@ Public Module modOpenvault
         If UID Is Nothing Then
             If blnIsAdmin Then Return True
             UID = strUserId
-        ElseIf CStr(objDB.cmdExecuteScalar("SELECT USERID FROM USERGROUP WHERE GROUPID='GR0001' AND USERID='" & UID.Replace("'", "''") & "'", False)) = UID Then
+        ElseIf CStr(objDB.cmdExecuteScalar("SELECT USERID FROM USERGROUP WHERE GROUPID='GR0001' AND USERID=@UID", False, New ArrayList From {"UID"}, New ArrayList From {UID})) = UID Then
             Return True
         End If
         Dim names As New ArrayList From {"FLFDID", "UID", "SETEMPID", "RIGHTID"}

@@ -128,9 +128,11 @@ Public Class clsSQLDBOperation
         Fill(NewCommand(cmdText, CommandType.Text), ds, tableName)
     End Sub
 
-    Public Function cmdDataTable(ByVal cmdText As String) As DataTable
+    Public Function cmdDataTable(ByVal cmdText As String, Optional ByVal arrayParam As ArrayList = Nothing, Optional ByVal arrayValue As ArrayList = Nothing) As DataTable
         Dim dt As New DataTable
-        Using adp As New SqlDataAdapter(NewCommand(cmdText, CommandType.Text))
+        Dim cmd As SqlCommand = NewCommand(cmdText, CommandType.Text)
+        AddParameters(cmd, arrayParam, arrayValue, Nothing, Nothing, Nothing)
+        Using adp As New SqlDataAdapter(cmd)
             adp.Fill(dt)
         End Using
         Return dt
@@ -139,8 +141,10 @@ Public Class clsSQLDBOperation
     ''' <summary>
     ''' The first column of the first row. With blnNOTNULL False, no row or NULL gives -1.
     ''' </summary>
-    Public Function cmdExecuteScalar(ByVal cmdText As String, Optional ByVal blnNOTNULL As Boolean = False) As Object
-        Dim result As Object = NewCommand(cmdText, CommandType.Text).ExecuteScalar()
+    Public Function cmdExecuteScalar(ByVal cmdText As String, Optional ByVal blnNOTNULL As Boolean = False, Optional ByVal arrayParam As ArrayList = Nothing, Optional ByVal arrayValue As ArrayList = Nothing) As Object
+        Dim cmd As SqlCommand = NewCommand(cmdText, CommandType.Text)
+        AddParameters(cmd, arrayParam, arrayValue, Nothing, Nothing, Nothing)
+        Dim result As Object = cmd.ExecuteScalar()
         If Not blnNOTNULL AndAlso (result Is Nothing OrElse result Is DBNull.Value) Then Return -1
         Return result
     End Function
