@@ -104,7 +104,15 @@ Public Class SqlServerStandIn
         Dim values As String = Path.Combine(registryDir, "LocalMachine", keyPath.ToLowerInvariant().Replace("\", "/"), "values.xml")
         If Not File.Exists(values) Then Return Nothing
         Dim doc As New Xml.XmlDocument
-        doc.Load(values)
+        ' A program may be writing the file out just now (Mono rewrites it in place): read it again.
+        For tries As Integer = 1 To 20
+            Try
+                doc.Load(values)
+                Exit For
+            Catch ex As Xml.XmlException When tries < 20
+                Threading.Thread.Sleep(100)
+            End Try
+        Next
         For Each value As Xml.XmlElement In doc.SelectNodes("/values/value")
             If value.GetAttribute("name") = name Then Return value.InnerText
         Next

@@ -553,6 +553,8 @@ Module main_module
                         '---Full backup once--- if differential fails due to lack of full backup. Probably this is the FIRST backup taken
                         ' Take a FULL backup and then attempt this differential again
                         Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("backupflag", "manual")
+                        ' Mono keeps registry writes in memory until the key is flushed; the new process reads the key's file.
+                        Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").Flush()
                         ' Relaunches this executable with "\I" after setting backupflag to
                         ' "manual", then End stops the current process. The new process sees
                         ' "manual" and runs FullBackup before continuing, so the differential is
