@@ -1,8 +1,6 @@
 Imports System.IO
-Imports System.Text
 Imports System.Text.RegularExpressions
 Imports System.Data.SqlClient
-Imports System.Security.Cryptography
 Imports Microsoft.Win32
 
 ''' <summary>
@@ -98,22 +96,13 @@ Public Class UpdaterDatabase
         key.SetValue("DocsLocation", DataDir)
         key.SetValue("InstallDBbyUs", "False")
         key.SetValue("OCRService", "False")
-        key.SetValue("SAPwd", Encrypt(SaPassword))
-        key.SetValue("DVSBSa", Encrypt(DVSBSAPassword))
+        key.SetValue("SAPwd", DVCommon.ModMain.Encrypt(SaPassword, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192))
+        key.SetValue("DVSBSa", DVCommon.ModMain.Encrypt(DVSBSAPassword, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192))
         For Each name As String In {"UpdateStep", "LastProcessedID", "UpdaterDBLocation"}
             key.DeleteValue(name, False)
         Next
         key.Close()
     End Sub
-
-    ''' <summary>A password as 003 stores it (the common placeholder key set).</summary>
-    Public Shared Function Encrypt(ByVal plainText As String) As String
-        Dim key() As Byte = New PasswordDeriveBytes("PASSPHRASE_PLACEHOLDER", Encoding.ASCII.GetBytes("SALT_PLACEHOLDER"), "MD5", 9).GetBytes(24)
-        Using aes As New RijndaelManaged With {.Mode = CipherMode.CBC}, enc As ICryptoTransform = aes.CreateEncryptor(key, Encoding.ASCII.GetBytes("IV_PLACEHOLDER16"))
-            Dim data() As Byte = Encoding.UTF8.GetBytes(plainText)
-            Return Convert.ToBase64String(enc.TransformFinalBlock(data, 0, data.Length))
-        End Using
-    End Function
 
     ''' <summary>Tables with their columns and types, procedures and functions, one sorted line each.</summary>
     Public Function Schema() As List(Of String)
