@@ -857,7 +857,7 @@ Module mainMod
                         cmd = New SqlCommand
                         cmd.CommandText = strCmd
                         cmd.Connection = conn
-                        cmd.Parameters.Add("@WEBXML", SqlDbType.VarBinary, buffer.Length).Value = buffer
+                        cmd.Parameters.Add("@WEBXML", SqlDbType.VarBinary).Value = IO.File.ReadAllBytes(Application.StartupPath & "\MelranexWeb.xml")
                         cmd.ExecuteNonQuery()
                         WriteLogServer("Setting Web xml updated successfully")
                         ' There is no WHERE clause, so every USERMASTER row gets the same web
@@ -910,7 +910,7 @@ Module mainMod
                     cmd = New SqlCommand
                     cmd.CommandText = strCmd
                     cmd.Connection = conn
-                    cmd.Parameters.Add("@WEBXML", SqlDbType.VarBinary, buffer.Length).Value = buffer
+                    cmd.Parameters.Add("@WEBXML", SqlDbType.VarBinary).Value = IO.File.ReadAllBytes(Application.StartupPath & "\MelranexWeb.xml")
                     cmd.ExecuteNonQuery()
                     WriteLogServer("Setting Web xml updated successfully")
                     cmd.CommandText = "UPDATE USERMASTER SET WEBUSERSETTING=@WEBXML"

@@ -42,8 +42,15 @@ Public Class UpdaterTests
             Assert.Equal(0, CInt(db.Scalar("SELECT COUNT(*) FROM sys.tables WHERE name = 'FLAGASSIGN'")))
             Assert.Equal(2, CInt(db.Scalar("SELECT COUNT(*) FROM SAVESEARCH WHERE SSNAME = 'SearchOptions'")))
             Assert.Equal(0, CInt(db.Scalar("SELECT COUNT(*) FROM SAVESEARCH WHERE SSNAME = 'Old options'")))
-            Assert.Equal(0, CInt(db.Scalar("SELECT COUNT(*) FROM USERMASTER WHERE WEBUSERSETTING IS NULL")))
-            Assert.Contains("<websetting>", Encoding.UTF8.GetString(CType(db.Scalar("SELECT WEBUSERSETTING FROM SETTING"), Byte())))
+            ' The web settings, in SETTING and for each user, are MelranexWeb.xml's bytes and load as XML.
+            Dim webXml() As Byte = File.ReadAllBytes(UpdaterDatabase.FindUp(Path.Combine("004_tortaDex", "src"), "MelranexWeb.xml"))
+            Dim stored As DataTable = db.Table("SELECT WEBUSERSETTING FROM SETTING UNION ALL SELECT WEBUSERSETTING FROM USERMASTER")
+            Assert.Equal(3, stored.Rows.Count)
+            Dim doc As New Xml.XmlDocument
+            For Each r As DataRow In stored.Rows
+                Assert.Equal(webXml, CType(r(0), Byte()))
+                doc.Load(New MemoryStream(CType(r(0), Byte())))
+            Next
             ' 5.7.0927: the cabinet takes its template's default profile; 5.7.1025: records tables.
             Assert.Equal("PF0001", db.Scalar("SELECT PROFID FROM FOLDERSTRUCTURE WHERE FOLDERID = 'FL00000001'"))
             Assert.Equal(4, CInt(db.Scalar("SELECT COUNT(*) FROM RTNYEARTYPE")))
