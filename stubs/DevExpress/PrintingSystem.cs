@@ -254,8 +254,15 @@ namespace DevExpress.XtraPrinting
             if (Pages.Count == 0) Pages.Add(new Page());
             Changed();
         }
-        internal int HeaderHeight() => PageHeaderFooter == null || PageHeaderFooter.Header.Content.All(string.IsNullOrEmpty) ? 0 : PageHeaderFooter.Header.Font.Height * 100 / 96 + 10;
-        internal int FooterHeight() => PageHeaderFooter == null || PageHeaderFooter.Footer.Content.All(string.IsNullOrEmpty) ? 0 : PageHeaderFooter.Footer.Font.Height * 100 / 96 + 10;
+        internal int HeaderHeight() => AreaHeight(PageHeaderFooter?.Header);
+        internal int FooterHeight() => AreaHeight(PageHeaderFooter?.Footer);
+        /// <summary>A page header or footer band is as tall as its tallest text (all its lines) in its font, and a margin.</summary>
+        int AreaHeight(PageArea a)
+        {
+            if (a == null || a.Content.All(string.IsNullOrEmpty)) return 0;
+            using (var bmp = new Bitmap(1, 1)) using (var g = Graphics.FromImage(bmp))
+                return (int)Math.Ceiling(a.Content.Max(s => g.MeasureString(PageText(s, 0), a.Font, PageSettings.ContentSize.Width).Height)) * 100 / 96 + 10;
+        }
 
         /// <summary>Draws page <paramref name="index"/> at 1 unit = 1 pixel (hundredths of an inch).</summary>
         public void DrawPage(Graphics g, int index)
