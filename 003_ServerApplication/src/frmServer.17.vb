@@ -387,6 +387,7 @@ Partial Public Class frmServer
             Else
                 'Application path doesn't contains main backup folder
                 dinames = Directory.GetDirectories(pathloc, mainFolderName & "*", SearchOption.TopDirectoryOnly)
+                Array.Sort(dinames, StringComparer.Ordinal)
                 getDinames.AddRange(dinames)
 
                 For j = 0 To dinames.Length - 1
@@ -437,6 +438,8 @@ Partial Public Class frmServer
             If dinames Is Nothing Then
                 dirinfo = New System.IO.DirectoryInfo(finalfullrestorepath)
                 fileinfo = dirinfo.GetDirectories
+                ' In name order, as Windows lists them: "Full" before its increments.
+                Array.Sort(fileinfo, Function(x, y) String.CompareOrdinal(x.Name, y.Name))
                 For i = 0 To fileinfo.Length - 1
                     If Not fileinfo(i).Name = fullFoldername Then
                         If chkBKfileExist(fileinfo(i).FullName) Then
@@ -451,6 +454,7 @@ Partial Public Class frmServer
                 combo_index = cmbFullRestoreFile.SelectedIndex
                 dirinfo = New System.IO.DirectoryInfo(dinames(combo_index))
                 fileinfo = dirinfo.GetDirectories
+                Array.Sort(fileinfo, Function(x, y) String.CompareOrdinal(x.Name, y.Name))
                 For j = 0 To fileinfo.Length - 1
                     If Not fileinfo(j).Name = fullFoldername Then
                         If chkBKfileExist(fileinfo(j).FullName) Then

@@ -260,6 +260,8 @@ Public Class MainWindowS17S26Tests
     Private Sub Restore(ByVal increment As Integer?)
         Using f As frmServer = w.Open("RESTORE"), d As New MainWindowS17S26Dialogs(Sub(dlg) dlg.Close())
             Assert.Equal(1, f.cmbFullRestoreFile.Properties.Items.Count)
+            ' The set's increments are offered (the box is enabled) whatever order the folders are listed in.
+            Assert.Equal(increment.HasValue, f.cmbIncRestoreFile.Enabled)
             If increment.HasValue Then f.cmbIncRestoreFile.SelectedIndex = increment.Value
             f.btnRestore.PerformClick()
             MainWindowS17S26Dialogs.WaitFor(Function() d.Messages.Count > 0, 120)
