@@ -9,7 +9,7 @@
 '   Name, DisplayName, Description, StartName, StartMode (Auto|Manual|Disabled), DesktopInteract,
 '   Program = the service exe, run under mono-service, or
 '   Command = a plain program line (the SQL Server stand-in), with Port = its TCP port,
-'   Aliases = further names that reach this service, separated by ";" (e.g. SQLBrowser;MSSQLFDLauncher$MELRANEX).
+'   Aliases = further names that reach this service, separated by ";" (e.g. SQLBrowser).
 ' A service is Running while the pid in its lock file is alive (or, with Port set, while a process listens on that port).
 Option Strict Off
 
