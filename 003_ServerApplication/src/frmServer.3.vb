@@ -67,7 +67,7 @@ Partial Public Class frmServer
             ' If the key is missing, OpenSubKey returns Nothing and GetValue throws. The outer
             ' Catch then logs the error and skips the rest of the load, including the creation of
             ' frmRecords.
-            strVersion = CType(Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("Version"), String)
+            strVersion = CType(Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("version"), String)
 
             Try
                 Dim key As RegistryKey

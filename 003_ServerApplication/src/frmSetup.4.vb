@@ -210,6 +210,8 @@ Partial Public Class frmSetup
 
             Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("DVSBSa", Encrypt(Trim(DVSBSa), "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192))
             Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("DBUser", DBuser)
+            Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("version", "5.7.1025")
+            Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("LNCULTURE", Application.CurrentCulture.Name)
 
             frmSetupStatus = New setupStatus
             ' The firewall choice must be set before ShowDialog, because the dialog runs modally
