@@ -36,9 +36,9 @@ Partial Module MainModule
     Public Cl_En As System.Globalization.CultureInfo
     Private m_main_Img As Integer
     Private ThumbnailID As Integer
-    Private oGdPictureImaging As GdPicture.GdPictureImaging
-    Private oGDPViewver As GdPicture.GdViewer
-    Private InputPDF As GdPicture.GdPicturePDF
+    Private oGdPictureImaging As New GdPicture.GdPictureImaging
+    Private oGDPViewver As New GdPicture.GdViewer
+    Private InputPDF As New GdPicture.GdPicturePDF
 
     ''' <summary>
     ''' Recursively copies every file and subfolder of Src into Dst, overwriting existing files. The

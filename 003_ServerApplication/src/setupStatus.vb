@@ -978,7 +978,7 @@ Public Class setupStatus
             cmd.CommandText = query
             cmd.Connection = conn
             cmd.Parameters.Add("@ADRFILE", SqlDbType.VarBinary, bytData.Length).Value = bytData
-            cmd.Parameters.Add("@ADRTHUMBNAIL", SqlDbType.VarBinary, bytData.Length).Value = CreateThumbnailNew(Application.StartupPath & "\DefaultFiles\Sample_Invoice.pdf", 170, 220, 0, 1)
+            cmd.Parameters.Add("@ADRTHUMBNAIL", SqlDbType.VarBinary).Value = CreateThumbnailNew(Application.StartupPath & "\DefaultFiles\Sample_Invoice.pdf", 170, 220, 0, 1)
             cmd.ExecuteNonQuery()
             cmd.Dispose()
             bytData = Nothing
