@@ -31,7 +31,6 @@ Public Class MainWindowS10S16Fixture
         Dim sqlService As String = Path.Combine(SuiteDatabase.RegistryDir, "services", "MSSQL$MELRANEX")
         Directory.CreateDirectory(sqlService)
         File.WriteAllText(Path.Combine(sqlService, "FilestreamSettings.conf"), "EnableFilestream=True" & vbLf & "AccessLevel=2" & vbLf)
-        SuiteDatabase.SetValue("Version", "5.7.1025")
         SuiteDatabase.SetValue("UserID", "UR0001")
         SuiteDatabase.SetValue("OCRService", "False")
         SuiteDatabase.SetValue("bkWarning", "False")

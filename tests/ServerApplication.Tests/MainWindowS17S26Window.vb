@@ -43,7 +43,6 @@ Public Class MainWindowS17S26Window
             p.WaitForExit()
         End Using
         SuiteDatabase.SetValue("InstallDBbyUs", "True")
-        SuiteDatabase.SetValue("Version", "5.7.1025")
         Registry.LocalMachine.CreateSubKey("Software\SYSDSBK").Close()
 
         Dim pwd As String = DVCommon.ModMain.Encrypt(SuiteDatabase.SaPassword, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
