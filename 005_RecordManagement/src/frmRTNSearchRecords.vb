@@ -69,8 +69,8 @@ Public Class frmRTNSearchRecords
             arrNameParts = UCase(txtNameId.Text).Trim().Split(CType(" ", Char))
             For i As Int16 = 0 To arrNameParts.Length - 1
                If Not (arrNameParts(i).ToString.Trim = "") Then
-                  If (Checkstring(txtNameId.Text.Trim, "/\:*?<>|" & Chr(34))) Then
-                     XtraMessageBox.Show(CType(Me, Windows.Forms.IWin32Window), Message("RT64") & "  /\:*?<>|" & Chr(34) & " ", strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                  If (Checkstring(txtNameId.Text.Trim, "/\:<>|" & Chr(34))) Then
+                     XtraMessageBox.Show(CType(Me, Windows.Forms.IWin32Window), Message("RT64") & "  /\:<>|" & Chr(34) & " ", strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                      Exit Sub
                   End If
                End If

@@ -42,10 +42,12 @@ Public Class SearchTests
     Public Sub R05_SearchEditAuditRemove()
         MakeRecord(db, "FL00000501", "Ledger 1999", New Date(2030, 1, 1))
         MakeRecord(db, "FL00000502", "Payroll 1999", New Date(2030, 1, 1))
-        Search("Ledger")
+        MakeRecord(db, "FL00000503", "Ledger 2000", New Date(2030, 1, 1))
+        Search("Ledger*")
         NoErrors()
         Dim found As List(Of String) = Grid(main, "gdRecordsSearch").AsEnumerable().Select(Function(r) r("FILEID").ToString()).ToList()
         Assert.Contains("FL00000501", found)
+        Assert.Contains("FL00000503", found)
         Assert.DoesNotContain("FL00000502", found)
 
         Focus("FL00000501")
