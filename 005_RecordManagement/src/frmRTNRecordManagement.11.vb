@@ -127,7 +127,7 @@ Partial Public Class frmRTNRecordManagement
 
     ''' <summary>
     ''' Draws text in red for every cell except colEMAILREMINDER in rows whose RECORDDUEDATE is
-    ''' later than Today. The text stays on one line, and anything too long ends in an ellipsis.
+    ''' earlier than Today (overdue). The text stays on one line, and anything too long ends in an ellipsis.
     ''' Setting e.Handled stops the grid from drawing the same text again over it, and rows that
     ''' fail the test keep the grid's normal drawing.
     ''' </summary>
@@ -140,9 +140,9 @@ Partial Public Class frmRTNRecordManagement
         drawformat.Trimming = StringTrimming.EllipsisCharacter
         Try
             If e.Column.Name <> "colEMAILREMINDER" Then
-                ' Today has no time part, so a due date of 2:00 PM today already counts as
-                ' greater. GetRowCellValue returns Object, so this comparison is late-bound.
-                If gvCORecord.GetRowCellValue(e.RowHandle, "RECORDDUEDATE") > Today Then
+                ' Today has no time part, so a record due at any time today is not yet overdue.
+                ' GetRowCellValue returns Object, so this comparison is late-bound.
+                If gvCORecord.GetRowCellValue(e.RowHandle, "RECORDDUEDATE") < Today Then
                     Using editFont As New Font(e.Appearance.Font, FontStyle.Regular)
                         e.Graphics.DrawString(e.DisplayText, editFont, drawBrush, layoutRectangle, drawformat)
                     End Using

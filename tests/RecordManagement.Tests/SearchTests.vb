@@ -95,8 +95,21 @@ Public Class SearchTests
         NoErrors()
         Assert.Equal(1, CInt(db.Scalar("SELECT COUNT(*) FROM RTNCHECKINOUTRECORD WHERE FILEID='FL00000601' AND CHECKINDATE IS NULL")))
 
+        ' A record due yesterday is drawn red (overdue); the one due next week is not.
+        MakeRecord(db, "FL00000602", "Deeds 1981", New Date(2040, 1, 1))
+        db.Exec("INSERT INTO RTNCHECKINOUTRECORD (FILEID, CHECKOUTDATE, CHECKOUTBY, CHECKOUTTO, RECORDDUEDATE) VALUES ('FL00000602', @P0, 'UR0001', 'UR0001', @P1)", Date.Today.AddDays(-8), Date.Today.AddDays(-1))
         Run("nbiCo_LinkClicked")
+        Ui.Pump(200)
         Assert.Contains("FL00000601", Grid(main, "gdCORecord").AsEnumerable().Select(Function(r) r("FILEID").ToString()))
+        Dim shown As DataGridView = CType(Ui.Ctl(main, "gdCORecord"), Control).Controls.OfType(Of DataGridView)().First()
+        Dim bmp As New Drawing.Bitmap(shown.Width, shown.Height)
+        shown.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, bmp.Width, bmp.Height))
+        Dim red = Function(id As String) As Boolean
+                      Dim b As Drawing.Rectangle = shown.GetRowDisplayRectangle(shown.Rows.Cast(Of DataGridViewRow)().First(Function(r) CType(r.DataBoundItem, DataRowView)("FILEID").ToString() = id).Index, True)
+                      Return Enumerable.Range(b.Left, b.Width).Any(Function(x) Enumerable.Range(b.Top, b.Height).Any(Function(y) bmp.GetPixel(x, y).R > 180 AndAlso bmp.GetPixel(x, y).G < 80 AndAlso bmp.GetPixel(x, y).B < 80))
+                  End Function
+        Assert.True(red("FL00000602"))
+        Assert.False(red("FL00000601"))
 
         ui.OnForm("frmRTNCheckInRecord", Sub(f)
                                              SetValue(f, "dtReturnDate", Date.Today)
