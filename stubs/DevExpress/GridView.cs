@@ -275,7 +275,9 @@ namespace DevExpress.XtraGrid.Views.Base
         {
             if (list is IBindingList old) old.ListChanged -= OnListChanged;
             var ds = GridControl?.DataSource;
+            var old0 = list;
             list = ds == null ? null : ListBindingHelper.GetList(ds, GridControl.DataMember) as IList;
+            if (!ReferenceEquals(list, old0)) sourceSort = (list as DataView)?.Sort ?? "";
             if (list == null && ds is IEnumerable en && !(ds is string)) list = en.Cast<object>().ToList();
             props = list == null ? null : ListBindingHelper.GetListItemProperties(list);
             if (list is IBindingList bl) bl.ListChanged += OnListChanged;
@@ -604,8 +606,10 @@ namespace DevExpress.XtraGrid.Views.Base
                 .Select(c => c.FieldName + (c.SortOrder == DevExpress.Data.ColumnSortOrder.Descending ? " DESC" : "")))
                 .Where(k => dv.Table.Columns.Contains(k.Split(' ')[0])).Select(k => "[" + k.Replace(" DESC", "] DESC").TrimEnd() + (k.EndsWith(" DESC") ? "" : "]"));
             var s = string.Join(", ", keys);
-            if (s.Length > 0 || dv.Sort.Length > 0) dv.Sort = s;
+            if (s.Length == 0) s = sourceSort;   // without sorted columns the rows keep the data source's own order
+            if (dv.Sort != s) dv.Sort = s;
         }
+        string sourceSort = "";
         public void ClearSorting() { foreach (var c in Columns) c.SortOrder = DevExpress.Data.ColumnSortOrder.None; }
         public void ClearGrouping() { foreach (var c in Columns) c.GroupIndex = -1; }
         public string ActiveFilterString

@@ -70,6 +70,22 @@ Public Class SettingsTests
         Assert.Equal({"Department", "Box Label"}, Grid(main, "gdCustomFields").AsEnumerable().Select(Function(r) r("CFNAME").ToString()).Where(Function(n) n = "Department" OrElse n = "Box Label").ToArray())
     End Sub
 
+    ''' <summary>R11: Move up puts the focused custom field above the one before it in the grid shown.</summary>
+    <Fact>
+    Public Sub R11_CustomFieldMoveUp()
+        db.Exec("INSERT INTO RTNCUSTOMFIELDS (CUSTFIELDID, CFNAME, CFDATATYPE, CFFLAG, CFREQUIRED, CFORDER) VALUES ('CF0951', 'Aisle', 'TEXT', '1', 0, 951)")
+        db.Exec("INSERT INTO RTNCUSTOMFIELDS (CUSTFIELDID, CFNAME, CFDATATYPE, CFFLAG, CFREQUIRED, CFORDER) VALUES ('CF0952', 'Bay', 'TEXT', '1', 0, 952)")
+        Run("nbiCustomFields_LinkClicked")
+        Ui.Pump(200)
+        Dim gv As DevExpress.XtraGrid.Views.Grid.GridView = Ui.Ctl(main, "gvCustomFields")
+        gv.FocusedRowHandle = gv.RowCount - 1
+        Run("cmdMoveUpCF_Click")
+        Ui.Pump(200)
+        Dim shown As DataGridView = CType(Ui.Ctl(main, "gdCustomFields"), Control).Controls.OfType(Of DataGridView)().First()
+        Dim names As String() = shown.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("colCFNAME").FormattedValue)).ToArray()
+        Assert.Equal({"Bay", "Aisle"}, names.Skip(names.Length - 2).ToArray())
+    End Sub
+
     ''' <summary>R07: a check-out user is added, refused twice, deleted; the due time is saved at once.</summary>
     <Fact>
     Public Sub R07_CirculationSettings()
