@@ -273,6 +273,7 @@ namespace DevExpress.XtraGrid.Views.Base
 
         internal override void DataChanged()
         {
+            PostRowEdit();
             if (list is IBindingList old) old.ListChanged -= OnListChanged;
             var ds = GridControl?.DataSource;
             var old0 = list;
@@ -369,6 +370,7 @@ namespace DevExpress.XtraGrid.Views.Base
                 if (item is DataRowView drv)
                 {
                     if (!drv.Row.Table.Columns.Contains(field)) return;
+                    if (h == focused && editRow != drv.Row) { PostRowEdit(); drv.Row.BeginEdit(); editRow = drv.Row; }
                     var dc = drv.Row.Table.Columns[field];
                     drv.Row[field] = value == null || (value is string s && s.Length == 0 && dc.DataType != typeof(string)) ? DBNull.Value : value;
                 }
@@ -435,6 +437,7 @@ namespace DevExpress.XtraGrid.Views.Base
             {
                 int v = value;
                 if (v != GridControl.InvalidRowHandle && !IsValidRowHandle(v)) { if (RowCount == 0) return; v = v < 0 ? 0 : RowCount - 1; }
+                if (v != focused) PostRowEdit();   // the row may move to its place now
                 if (v == focused) { SyncGridFocus(); return; }
                 int prev = focused;
                 focused = v;
@@ -494,6 +497,7 @@ namespace DevExpress.XtraGrid.Views.Base
         // ---- row changes ----
         public void DeleteRow(int h)
         {
+            PostRowEdit();
             var item = GetRow(h);
             if (item is DataRowView drv) drv.Delete();
             else if (item != null && !list.IsFixedSize && !list.IsReadOnly) list.RemoveAt(h);
@@ -509,7 +513,16 @@ namespace DevExpress.XtraGrid.Views.Base
                 FocusedRowHandle = list.IndexOf(o) >= 0 ? list.IndexOf(o) : RowCount - 1;
             }
         }
-        public bool UpdateCurrentRow() { CloseEditor(); return true; }
+        public bool UpdateCurrentRow() { CloseEditor(); PostRowEdit(); return true; }
+        // Values set in the focused row stay in the row's edit until the focus leaves it (or UpdateCurrentRow),
+        // as the grid posts a focused row's changes: until then the row keeps its place in a sorted source.
+        DataRow editRow;
+        void PostRowEdit()
+        {
+            var r = editRow;
+            editRow = null;
+            if (r != null && r.HasVersion(DataRowVersion.Proposed)) r.EndEdit();
+        }
         public override void RefreshData() { GridControl?.Grid.Refresh(); }
         public void RefreshRow(int h) { if (GridBound && IsValidRowHandle(h)) GridControl.Grid.InvalidateRow(h); }
 

@@ -70,20 +70,23 @@ Public Class SettingsTests
         Assert.Equal({"Department", "Box Label"}, Grid(main, "gdCustomFields").AsEnumerable().Select(Function(r) r("CFNAME").ToString()).Where(Function(n) n = "Department" OrElse n = "Box Label").ToArray())
     End Sub
 
-    ''' <summary>R11: Move up puts the focused custom field above the one before it in the grid shown.</summary>
+    ''' <summary>R11: Move up and Move down reorder the custom fields in the grid shown as in the database.</summary>
     <Fact>
-    Public Sub R11_CustomFieldMoveUp()
-        db.Exec("INSERT INTO RTNCUSTOMFIELDS (CUSTFIELDID, CFNAME, CFDATATYPE, CFFLAG, CFREQUIRED, CFORDER) VALUES ('CF0951', 'Aisle', 'TEXT', '1', 0, 951)")
-        db.Exec("INSERT INTO RTNCUSTOMFIELDS (CUSTFIELDID, CFNAME, CFDATATYPE, CFFLAG, CFREQUIRED, CFORDER) VALUES ('CF0952', 'Bay', 'TEXT', '1', 0, 952)")
+    Public Sub R11_CustomFieldMoveUpDown()
+        For Each f As String() In {({"CF0951", "Aisle"}), ({"CF0952", "Bay"}), ({"CF0953", "Shelf"})}
+            db.Exec("INSERT INTO RTNCUSTOMFIELDS (CUSTFIELDID, CFNAME, CFDATATYPE, CFFLAG, CFREQUIRED, CFORDER) VALUES (@P0, @P1, 'TEXT', '1', 0, @P2)", f(0), f(1), 900 + CInt(f(0).Substring(4)))
+        Next
         Run("nbiCustomFields_LinkClicked")
-        Ui.Pump(200)
         Dim gv As DevExpress.XtraGrid.Views.Grid.GridView = Ui.Ctl(main, "gvCustomFields")
         gv.FocusedRowHandle = gv.RowCount - 1
-        Run("cmdMoveUpCF_Click")
+        For Each button As String In {"cmdMoveUpCF", "cmdMoveUpCF", "cmdMoveDownCF"}
+            Ui.Click(main, button)
+        Next
         Ui.Pump(200)
         Dim shown As DataGridView = CType(Ui.Ctl(main, "gdCustomFields"), Control).Controls.OfType(Of DataGridView)().First()
         Dim names As String() = shown.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("colCFNAME").FormattedValue)).ToArray()
-        Assert.Equal({"Bay", "Aisle"}, names.Skip(names.Length - 2).ToArray())
+        Assert.Equal({"Aisle", "Shelf", "Bay"}, names.Skip(names.Length - 3).ToArray())
+        Assert.Equal({"Aisle", "Shelf", "Bay"}, db.Table("SELECT CFNAME FROM RTNCUSTOMFIELDS WHERE CUSTFIELDID LIKE 'CF095%' ORDER BY CFORDER").AsEnumerable().Select(Function(r) r(0).ToString()).ToArray())
     End Sub
 
     ''' <summary>R07: a check-out user is added, refused twice, deleted; the due time is saved at once.</summary>
