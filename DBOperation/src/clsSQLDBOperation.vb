@@ -225,6 +225,9 @@ Public Class clsSQLDBOperation
 #Region "Helpers"
     ''' <summary>A new command on the connection, in the open transaction, kept in sqlcmd.</summary>
     Private Function NewCommand(ByVal cmdText As String, ByVal cmdType As CommandType) As SqlCommand
+        ' A connection no longer open (a command found its session ended) is opened again outside a
+        ' transaction; the pool is emptied first, as it would hand back sessions the server ended too.
+        If sqlTran Is Nothing AndAlso sqlcon.State <> ConnectionState.Open Then SqlConnection.ClearPool(sqlcon) : OpenConnection()
         sqlcmd = New SqlCommand(cmdText, sqlcon)
         sqlcmd.CommandType = cmdType
         sqlcmd.CommandTimeout = 0

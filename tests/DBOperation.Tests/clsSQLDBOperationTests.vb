@@ -44,6 +44,19 @@ Public Class clsSQLDBOperationTests
     End Sub
 
     <Fact>
+    Public Sub CommandAfterTheServerEndedTheSessionOpensItAgain()
+        ' A session left idle in the pool is ended with this one.
+        Call New clsSQLDBOperation(fx.ConnectionString(SqlServerFixture.DBName, SqlServerFixture.SaPassword)).Dispose()
+        Using admin As New SqlConnection(fx.ConnectionString("master", SqlServerFixture.SaPassword)), cmd As New SqlCommand("ALTER DATABASE " & SqlServerFixture.DBName & " SET SINGLE_USER WITH ROLLBACK IMMEDIATE ALTER DATABASE " & SqlServerFixture.DBName & " SET MULTI_USER", admin)
+            admin.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+        ' SqlClient still reports the connection open: the command that meets the ended session fails.
+        Assert.ThrowsAny(Of SqlException)(Function() Count())
+        Assert.Equal(0, Count())
+    End Sub
+
+    <Fact>
     Public Sub AdHocCommands()
         Dim doc As Byte() = {1, 2, 3, 0, 255}
         Dim modDate As New DateTime(2020, 5, 6, 7, 8, 9)

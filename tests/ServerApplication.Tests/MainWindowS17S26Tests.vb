@@ -231,6 +231,7 @@ Public Class MainWindowS17S26Tests
         objDB = New DBOperation.clsSQLDBOperation(connectionString)
         SuiteDatabase.SetValue("DocsLocation", docs)
         w.Db.Exec("INSERT INTO FOLDERSTRUCTURE (FOLDERID,FOLDERNAME) VALUES ('FD9300001','Moved')")
+        Dim users As Integer = CInt(w.Db.Scalar("SELECT COUNT(*) FROM USERMASTER WHERE DELFLAG='1'"))
         Dim target As String = w.TempFolder()
         ' The folder is chosen in the folder browser, then the move is confirmed.
         Using f As frmServer = w.Open("REPOSITORY"), d As New MainWindowS17S26Dialogs(Sub(dlg) ChooseFolder(dlg, target))
@@ -239,6 +240,12 @@ Public Class MainWindowS17S26Tests
             Assert.Equal({Message("ER7"), Message("ER10")}, d.Messages)
             ' The program joins the folder and "DVSB Data" with a backslash, which Mono maps.
             Assert.Equal(target & "\DVSB Data", f.txtRepository.Text)
+            ' The move ended the window's session; the same window moves it on and lists the users.
+            target = w.TempFolder()
+            f.cmdRepLocation.PerformClick()
+            Assert.Equal({Message("ER7"), Message("ER10"), Message("ER7"), Message("ER10")}, d.Messages)
+            f.tpUsers.PageVisible = True : f.tcServer.SelectedTabPage = f.tpUsers
+            Assert.Equal(users, f.gvUsers.RowCount)
         End Using
         Data.SqlClient.SqlConnection.ClearAllPools()
         Assert.Equal(target & "\DVSB Data", Reg("DocsLocation"))
