@@ -60,6 +60,9 @@ Namespace Global.System.ServiceProcess
             File.Delete(Path.Combine(svc("Folder"), "start.pending"))
             File.WriteAllText(Path.Combine(svc("Folder"), "stop.pending"), pid.ToString())
             ServiceRegistry.kill(pid, 15)
+            ' The sessions a stopped SQL Server served are gone. Windows' SqlClient finds such a pooled session dead
+            ' before it hands it out again; Mono's does not, so this process's pools are emptied here.
+            If svc("Port") <> "" Then Data.SqlClient.SqlConnection.ClearAllPools()
         End Sub
 
         Public Sub WaitForStatus(ByVal desiredStatus As ServiceControllerStatus)
