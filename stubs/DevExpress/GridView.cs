@@ -437,8 +437,8 @@ namespace DevExpress.XtraGrid.Views.Base
             {
                 int v = value;
                 if (v != GridControl.InvalidRowHandle && !IsValidRowHandle(v)) { if (RowCount == 0) return; v = v < 0 ? 0 : RowCount - 1; }
-                if (v != focused) PostRowEdit();   // the row may move to its place now
                 if (v == focused) { SyncGridFocus(); return; }
+                PostRowEdit();   // the row may move to its place now
                 int prev = focused;
                 focused = v;
                 if (!OptionsSelection.MultiSelect) selected.Clear();
