@@ -311,7 +311,10 @@ namespace DevExpress.XtraGrid.Views.Base
                     case ListChangedType.ItemDeleted: if (e.NewIndex < focused) focused--; break;
                 }
             // The inner grid moves its own current row on these changes: until the queued sync, the view's focus leads.
-            if (!listChanging && GridControl != null && GridControl.Grid.IsHandleCreated)
+            // Not when the inner grid posted the held edit itself, leaving the row for another (a click): the focus follows it.
+            bool posted = editRow != null && !editRow.HasVersion(DataRowVersion.Proposed);
+            if (posted) { editRow = null; listChanging = false; }
+            else if (!listChanging && GridControl != null && GridControl.Grid.IsHandleCreated)
             {
                 listChanging = true;
                 GridControl.Grid.BeginInvoke((Action)(() => { listChanging = false; SyncGridFocus(); }));

@@ -52,8 +52,13 @@ Public Class MainWindowS10S16Tests
             frm.gvServices.FocusedRowHandle = 2
             F.Answering(Sub() F.Handler(frm, "btnRestart_Click"), Function(d) DialogResult.Yes)
             Assert.Equal(4, CInt(F.Service("MelranexJobs").Status))
-            frm.gvServices.FocusedRowHandle = 2
-            Dim seen = F.Answering(Sub() F.Handler(frm, "btnStop_Click"), Function(d) DialogResult.Yes)
+            ' Stop as a pointer does: after a refresh with another row focused, the Jobs row's Stop cell is clicked.
+            frm.gvServices.FocusedRowHandle = 0
+            frm.service_status()
+            Dim shown As DataGridView = frm.gcServices.Controls.OfType(Of DataGridView)().First()
+            Dim stopCell As DataGridViewCell = shown.Rows(2).Cells.Cast(Of DataGridViewCell)().First(Function(c) c.OwningColumn.DataPropertyName = "Stopped")
+            shown.CurrentCell = stopCell
+            Dim seen = F.Answering(Sub() GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(shown, {New DataGridViewCellEventArgs(stopCell.ColumnIndex, 2)}), Function(d) DialogResult.Yes)
             Assert.Single(seen)
             Assert.Equal(1, CInt(F.Service("MelranexJobs").Status))
         End Using
