@@ -152,7 +152,13 @@ namespace DevExpress.XtraGrid
     internal class GridDataGridView : DataGridView
     {
         internal GridControl Owner;
-        public GridDataGridView() { DoubleBuffered = true; }
+        public GridDataGridView()
+        {
+            DoubleBuffered = true;
+            foreach (var s in Controls.OfType<VScrollBar>()) s.VisibleChanged += (o, e) => FitColumns();   // the columns' room changes
+        }
+        protected override void OnLayout(LayoutEventArgs e) { base.OnLayout(e); FitColumns(); }
+        void FitColumns() => (Owner?.MainView as DevExpress.XtraGrid.Views.Base.ColumnView)?.FitColumns();
         protected override bool ProcessDataGridViewKey(KeyEventArgs e) => Owner.RaiseProcessGridKey(e) || base.ProcessDataGridViewKey(e);
         protected override bool ProcessDialogKey(Keys keyData)
         {

@@ -710,8 +710,8 @@ namespace DevExpress.XtraGrid.Views.Base
                     gc.SortMode = c.OptionsColumn.AllowSort && AllowSort && !GroupColumns.Any() ? DataGridViewColumnSortMode.Automatic : DataGridViewColumnSortMode.NotSortable;   // a header sort would break the groups
                     gc.Frozen = c.Fixed == FixedStyle.Left;
                     gc.Resizable = c.OptionsColumn.AllowSize ? DataGridViewTriState.True : DataGridViewTriState.False;
-                    if (AutoWidth && !c.OptionsColumn.FixedWidth) { gc.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill; gc.FillWeight = Math.Max(1, c.Width); }
-                    else { gc.AutoSizeMode = DataGridViewAutoSizeColumnMode.None; gc.Width = Math.Max(gc.MinimumWidth, c.Width); }
+                    gc.MinimumWidth = Math.Max(2, c.MinWidth);
+                    gc.AutoSizeMode = DataGridViewAutoSizeColumnMode.None; gc.Width = Math.Max(gc.MinimumWidth, c.Width);   // with AutoWidth, FitColumns then shares the grid's width
                     if (c.AppearanceCell.Options.UseFont) gc.DefaultCellStyle.Font = c.AppearanceCell.Font;
                     if (c.AppearanceCell.Options.UseForeColor) gc.DefaultCellStyle.ForeColor = c.AppearanceCell.ForeColor;
                     if (c.AppearanceCell.Options.UseBackColor) gc.DefaultCellStyle.BackColor = c.AppearanceCell.BackColor;
@@ -725,7 +725,42 @@ namespace DevExpress.XtraGrid.Views.Base
                 UpdateFooter();
             }
             finally { syncing = false; }
+            FitColumns();
             SyncGridFocus();
+        }
+
+        /// <summary>With AutoWidth the columns share the grid's width by their Width, none narrower than its
+        /// MinWidth, and FixedWidth ones keep theirs. The DataGridView's own Fill mode rounds each column on its
+        /// own, so the row can come out a pixel or two wider than the grid and show a horizontal scroll bar.</summary>
+        internal void FitColumns()
+        {
+            var g = GridControl?.Grid;
+            if (g == null || GridControl.MainView != this || !AutoWidth) return;
+            var shown = g.Columns.Cast<DataGridViewColumn>().Where(x => x.Visible).ToList();
+            var fill = shown.Where(x => byGridCol.TryGetValue(x, out var c) && !c.OptionsColumn.FixedWidth).ToList();
+            var vs = g.Controls.OfType<VScrollBar>().FirstOrDefault();
+            int room = g.ClientSize.Width - (g.RowHeadersVisible ? g.RowHeadersWidth : 0) - (vs != null && vs.Visible ? vs.Width : 0) - shown.Except(fill).Sum(x => x.Width);
+            Func<DataGridViewColumn, double> weight = x => Math.Max(1, byGridCol[x].Width);
+            var atMin = new List<DataGridViewColumn>();
+            int left; double total;
+            while (true)   // a column whose share is under its MinWidth takes its MinWidth; the rest share again
+            {
+                var rest = fill.Except(atMin).ToList();
+                left = room - atMin.Sum(x => x.MinimumWidth);
+                total = rest.Sum(weight);
+                var under = rest.Where(x => left * weight(x) / total < x.MinimumWidth).ToList();
+                if (under.Count == 0) break;
+                atMin.AddRange(under);
+            }
+            double done = 0; int given = 0;
+            foreach (var x in fill)
+            {
+                if (atMin.Contains(x)) { x.Width = x.MinimumWidth; continue; }
+                done += weight(x);
+                int upTo = (int)Math.Round(left * done / total);   // rounded as a running sum, so the shares add up to the room
+                x.Width = Math.Max(x.MinimumWidth, upTo - given);
+                given = upTo;
+            }
         }
 
         internal virtual bool ShowFooter => false;

@@ -56,6 +56,11 @@ Public Class MainWindowS10S16Tests
             frm.gvServices.FocusedRowHandle = 0
             frm.service_status()
             Dim shown As DataGridView = frm.gcServices.Controls.OfType(Of DataGridView)().First()
+            ' The icon columns show at their MinWidth or wider, and the row fits the grid: no horizontal scrolling.
+            For Each icon In {"Change", "Start", "Stopped", "Restart"}
+                Assert.InRange(shown.Columns.Cast(Of DataGridViewColumn)().First(Function(c) c.DataPropertyName = icon).Width, frm.gvServices.Columns(icon).MinWidth, 100)
+            Next
+            Assert.InRange(shown.Columns.Cast(Of DataGridViewColumn)().Sum(Function(c) c.Width), 1, shown.ClientSize.Width - If(shown.RowHeadersVisible, shown.RowHeadersWidth, 0))
             Dim stopCell As DataGridViewCell = shown.Rows(2).Cells.Cast(Of DataGridViewCell)().First(Function(c) c.OwningColumn.DataPropertyName = "Stopped")
             shown.CurrentCell = stopCell
             Dim seen = F.Answering(Sub() GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(shown, {New DataGridViewCellEventArgs(stopCell.ColumnIndex, 2)}), Function(d) DialogResult.Yes)
