@@ -1274,7 +1274,6 @@ namespace DevExpress.XtraGrid.Views.Grid
             g.AllowUserToResizeColumns = OptionsCustomization.AllowColumnResizing;
             g.CellBorderStyle = OptionsView.ShowHorzLines && OptionsView.ShowVertLines ? DataGridViewCellBorderStyle.Single
                 : OptionsView.ShowHorzLines ? DataGridViewCellBorderStyle.SingleHorizontal : OptionsView.ShowVertLines ? DataGridViewCellBorderStyle.SingleVertical : DataGridViewCellBorderStyle.None;
-            g.AutoSizeColumnsMode = OptionsView.ColumnAutoWidth ? DataGridViewAutoSizeColumnsMode.Fill : DataGridViewAutoSizeColumnsMode.None;
             g.AutoSizeRowsMode = OptionsView.RowAutoHeight ? DataGridViewAutoSizeRowsMode.AllCells : DataGridViewAutoSizeRowsMode.None;
             if (rowHeight > 0) g.RowTemplate.Height = rowHeight;
             foreach (DataGridViewRow r in g.Rows) if (rowHeight > 0 && !OptionsView.RowAutoHeight) r.Height = rowHeight;
