@@ -72,9 +72,9 @@ Partial Public Class WF_Email
     End Enum
 
     ''' <summary>
-    ''' This is the ANSI entry point, so path strings are marshalled as ANSI.
+    ''' This is the Unicode entry point, so path strings are marshalled as UTF-16.
     ''' </summary>
-    Private Declare Function SHFileOperation Lib "shell32.dll" Alias "SHFileOperationA" (ByRef lpFileOp As SHFILEOPSTRUCT) As IntPtr
+    Private Declare Unicode Function SHFileOperation Lib "shell32.dll" Alias "SHFileOperationW" (ByRef lpFileOp As SHFILEOPSTRUCT) As IntPtr
     Dim Cl As CultureInfo = New CultureInfo("en-US", True)
     Dim _saPwd As Object
     Private Property saPwd() As Object
@@ -91,6 +91,7 @@ Partial Public Class WF_Email
     ''' The field order must match the native SHFILEOPSTRUCT layout, because the structure is passed
     ''' by reference to the shell.
     ''' </summary>
+    <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Unicode)>
     Private Structure SHFILEOPSTRUCT
         Dim hwnd As IntPtr
         Dim wFunc As IntPtr
@@ -122,9 +123,11 @@ Partial Public Class WF_Email
             ShFile.pTo = vbNullChar
             ShFile.fFlags = FO_Func.FOF_NOERRORUI Or FO_Func.FOF_NOCONFIRMATION Or FO_Func.FO_SILENT Or FO_Func.FOF_ALLOWUNDO
 
-            ' The shell's return value is not checked, so True means only that the call did not
-            ' throw.
-            SHFileOperation(ShFile)
+            ' A nonzero result from the shell is logged and returned as False.
+            If (SHFileOperation(ShFile).ToInt64() And &HFFFFFFFFL) <> 0 Then
+                WriteLogServer("Recycle failed for " & src)
+                Return False
+            End If
             Return True
         Catch ex As Exception
             WriteLogServer(ex.ToString())
@@ -161,13 +164,15 @@ Partial Public Class WF_Email
 
             ' All settings come from one HKLM key. If the key or a value is missing, an exception
             ' is thrown, logged below, and the timer thread is never started.
-            sqlInstanceName = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SQLInstanceName")
-            DBName = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DBName")
-            DVsa = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DVSBSa")
-            ' The stored password is Base64 ciphertext. If decryption fails, Decrypt returns
-            ' Nothing.
-            DVsa = Decrypt(DVsa, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
-            dbUserName = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DBUser")
+            Using srvKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server")
+                sqlInstanceName = srvKey.GetValue("SQLInstanceName")
+                DBName = srvKey.GetValue("DBName")
+                DVsa = srvKey.GetValue("DVSBSa")
+                ' The stored password is Base64 ciphertext. If decryption fails, Decrypt returns
+                ' Nothing.
+                DVsa = Decrypt(DVsa, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
+                dbUserName = srvKey.GetValue("DBUser")
+            End Using
             ' A connect timeout of 0 waits indefinitely. MARS lets readers and commands share one
             ' connection.
             connectionString = "Data Source=" & sqlInstanceName & ";Initial Catalog=" & DBName & ";connect timeout=0;MultipleActiveResultSets=True;User ID=DVSBSA;password=" & DVsa
@@ -441,6 +446,10 @@ Partial Public Class WF_Email
                                     File.Move(tempFileName, fle)
                                 Catch ex As Exception
                                     blnLengtherr = True
+                                    WriteLogServer(ex.ToString())
+                                    ' Kept originals: the scan of this folder ends here, so LASTMODIFYDATETIME stays
+                                    ' before this file and the next scan takes it and the files after it.
+                                    If dsFF.Tables("WF").Rows(j).Item("KEEPORIGINALOBJ") = True Then Exit For
                                 End Try
 
                                 If (blnLengtherr = False) Then
@@ -474,9 +483,9 @@ Partial Public Class WF_Email
                                                     ' "C:\\WF\Inbox\sub\a.pdf". The doubled separator is
                                                     ' collapsed when PHYPATH and FOLDERPATH are built.
                                                     strDestPath = strDocsPath & "\WF\" & strWFName + pth.Replace(strPath.Substring(0, strPath.Length), "")
-                                                    ' Replace swaps every occurrence of the original
-                                                    ' file name in the path, not only the last segment.
-                                                    strDestPath = strDestPath.Replace(Path.GetFileName(fle), strNewFileNameWF)
+                                                    ' Only the last segment, the original file name, is
+                                                    ' swapped for the new name.
+                                                    strDestPath = strDestPath.Substring(0, strDestPath.Length - Path.GetFileName(fle).Length) & strNewFileNameWF
                                                     intPgCntWF = 0
                                                     thbWF1 = CreateThumbnailNew(fle, WT, HT, intPgCntWF, 1)
 
@@ -499,14 +508,14 @@ Partial Public Class WF_Email
 
                                                     Dim pth As String = fle
                                                     strDestPath = strDocsPath & "\WF\" & strWFName + pth.Replace(strPath, "")
-                                                    strDestPath = strDestPath.Replace(Path.GetFileName(fle), strNewFileNameWF)
+                                                    strDestPath = strDestPath.Substring(0, strDestPath.Length - Path.GetFileName(fle).Length) & strNewFileNameWF
 
 
                                                     ' The moved copy takes the name returned by
                                                     ' FILEMAXNAME_WF, and chkFileExists keeps it from
                                                     ' overwriting an earlier import with the same name.
                                                     strDestPathWithoutFile = strPath & "\DV_Imported\" & fle.Replace(strPath, "")
-                                                    strDestPathWithoutFile = strDestPathWithoutFile.Replace(Path.GetFileName(fle), strNewFileNameWF)
+                                                    strDestPathWithoutFile = strDestPathWithoutFile.Substring(0, strDestPathWithoutFile.Length - Path.GetFileName(fle).Length) & strNewFileNameWF
                                                     strDestPathWithoutFile = chkFileExists(strDestPathWithoutFile)
                                                     intPgCntWF = 0
                                                     thbWF1 = CreateThumbnailNew(fle, WT, HT, intPgCntWF, 1)
@@ -519,7 +528,7 @@ Partial Public Class WF_Email
                                                 strNewFileNameWF = objDB.cmdExecuteScalar("SELECT DBO.FILEMAXNAME_WF('" & Replace(Path.GetFileName(fle), "'", "''") & "','" & Replace(Path.GetDirectoryName(fle.Replace(strPath, strWFName)), "'", "''") & "'," & CType(1, Int32) & ")", False)
                                                 Dim pth As String = fle
                                                 strDestPath = strDocsPath & "\WF\" & strWFName + pth.Replace(strPath.Substring(0, strPath.Length), "")
-                                                strDestPath = strDestPath.Replace(Path.GetFileName(fle), strNewFileNameWF)
+                                                strDestPath = strDestPath.Substring(0, strDestPath.Length - Path.GetFileName(fle).Length) & strNewFileNameWF
                                                 intPgCntWF = 0
                                                 thbWF1 = CreateThumbnailNew(fle, WT, HT, intPgCntWF, 1)
 
@@ -758,6 +767,7 @@ Partial Public Class WF_Email
                                             Dim iDataType2 As ArrayList
                                             Dim iDataType3 As ArrayList
                                             Dim ovals1 As ArrayList
+                                            Dim blnNewFolderKey As Boolean = False
                                             ' The folder-path creation and the NEWFILE insert
                                             ' share one transaction. A failure in either rolls
                                             ' back both, and the source file stays where it is.
@@ -816,6 +826,7 @@ Partial Public Class WF_Email
                                                     iDataType1.Clear()
                                                     oVal.Clear()
                                                     hsWFID.Add(Path.GetDirectoryName(fle.Replace(strPath & "\", "")), destLocation)
+                                                    blnNewFolderKey = True
                                                 Else
                                                     destLocation = hsWFID(Path.GetDirectoryName(fle.Replace(strPath & "\", "")))
 
@@ -1127,6 +1138,8 @@ Partial Public Class WF_Email
                                             Catch ex As Exception
                                                 objDB.RollbackTran()
                                                 objDB.blnTran = False
+                                                If blnNewFolderKey Then hsWFID.Remove(Path.GetDirectoryName(fle.Replace(strPath & "\", "")))
+                                                WriteLogServer(ex.ToString())
                                                 ' The file stays in place, and LASTMODIFYDATETIME is
                                                 ' not updated for it.
                                                 Continue For
@@ -1181,8 +1194,8 @@ Partial Public Class WF_Email
                                     End If
                                     objDB.blnTran = False
                                 End If
-                                ' This runs after every file, including files skipped by the
-                                ' rename probe. It stores dtcheck, which is the creation time of
+                                ' This runs after every file except one that ends a keep-original scan
+                                ' at the rename probe. It stores dtcheck, which is the creation time of
                                 ' the last file handled, or the scan start time if no file has set
                                 ' it yet. If the folder has no files, the loop body never runs and
                                 ' LASTMODIFYDATETIME keeps its old value.
@@ -1344,9 +1357,9 @@ Partial Public Class WF_Email
                     Dim bmp As New System.Drawing.Bitmap(oImaging.GetBitmapFromGdPictureImage(imageId))
 
                     bmp.Save(MS, System.Drawing.Imaging.ImageFormat.Png)
-                    ' The array has MS.Length + 1 elements, because a VB array bound is the upper
-                    ' index. A 1000-byte PNG gives a 1001-byte array whose last byte is zero.
-                    Img = New Byte(MS.Length) {}
+                    ' The array has MS.Length elements, because a VB array bound is the upper
+                    ' index.
+                    Img = New Byte(CInt(MS.Length) - 1) {}
                     MS.Position = 0
                     MS.Read(Img, 0, Convert.ToInt32(MS.Length))
                     MS.Close()
@@ -1355,6 +1368,7 @@ Partial Public Class WF_Email
                     intPageCount = oPdf.GetPageCount
                 End If
                 oImaging.ReleaseGdPictureImage(imageId)
+                imageId = 0
                 oPdf.CloseDocument()
 
             Else
@@ -1367,7 +1381,7 @@ Partial Public Class WF_Email
                     Dim bmp As New System.Drawing.Bitmap(oImaging.GetBitmapFromGdPictureImage(imageId))
 
                     bmp.Save(MS, System.Drawing.Imaging.ImageFormat.Png)
-                    Img = New Byte(MS.Length) {}
+                    Img = New Byte(CInt(MS.Length) - 1) {}
                     MS.Position = 0
                     MS.Read(Img, 0, Convert.ToInt32(MS.Length))
                     MS.Close()
@@ -1383,7 +1397,9 @@ Partial Public Class WF_Email
                     End If
                 End If
                 oImaging.ReleaseGdPictureImage(imageId)
+                imageId = 0
                 oImaging.ReleaseGdPictureImage(intimage)
+                intimage = 0
                 oPdf.CloseDocument()
             End If
             Return Img
@@ -1392,6 +1408,12 @@ Partial Public Class WF_Email
             If show_error Then
                 MsgBox(ex.ToString)
             End If
+        Finally
+            If imageId <> 0 Then oImaging.ReleaseGdPictureImage(imageId)
+            If intimage <> 0 Then oImaging.ReleaseGdPictureImage(intimage)
+            MS.Dispose()
+            oPdf.Dispose()
+            oImaging.Dispose()
         End Try
 
 

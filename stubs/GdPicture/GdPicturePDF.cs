@@ -13,7 +13,7 @@ using System.Text.RegularExpressions;
 
 namespace GdPicture
 {
-    public class GdPicturePDF
+    public class GdPicturePDF : IDisposable
     {
         private string file;        // the loaded PDF as poppler reads it
         private string copy;        // a private copy when loaded into memory
@@ -194,6 +194,11 @@ namespace GdPicture
             rotations = new int[0];
             page = 0;
             return GdPictureStatus.OK;
+        }
+
+        public void Dispose()
+        {
+            CloseDocument();
         }
 
         private string P()

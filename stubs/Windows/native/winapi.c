@@ -1,6 +1,6 @@
 /*
  * Stands in for the Windows DLL functions the parts call through Declare / DllImport, which do not
- * exist on Linux: shell32 SHFileOperationA, mpr WNetGetConnectionA, kernel32 SetProcessWorkingSetSize,
+ * exist on Linux: shell32 SHFileOperationA / SHFileOperationW, mpr WNetGetConnectionA, kernel32 SetProcessWorkingSetSize,
  * advapi32 LogonUser and user32 IsWindow / ShowWindow / SetForegroundWindow / SetLayeredWindowAttributes.
  * Built as libwinapi.so into out/ and reached through Mono's dllmap in each program's .exe.config
  * (see README.md in this folder). Structures follow the parts' own declarations.
@@ -169,6 +169,32 @@ int SHFileOperationA(SHFILEOPSTRUCTA *op)
         if (e) return errno = win32_error(e);
     }
     return NO_ERROR;
+}
+/* The Unicode entry point: the names in pFrom (UTF-16, NUL-separated, ended by an empty name) are
+   turned into UTF-8 and handed to SHFileOperationA. */
+int SHFileOperationW(SHFILEOPSTRUCTA *op)
+{
+    if (!op || !op->pFrom) return ERROR_INVALID_PARAMETER;
+    const uint16_t *w = (const uint16_t *)op->pFrom;
+    size_t n = 0;
+    while (w[n] || w[n + 1]) n++;
+    char *from = calloc(n * 3 + 3, 1), *o = from;
+    if (!from) return ERROR_INVALID_PARAMETER;
+    for (size_t i = 0; i < n + 1; i++) {
+        uint32_t c = w[i];
+        if (c >= 0xD800 && c < 0xDC00 && w[i + 1] >= 0xDC00 && w[i + 1] < 0xE000)
+            c = 0x10000 + ((c - 0xD800) << 10) + (w[++i] - 0xDC00);
+        if (c < 0x80) *o++ = (char)c;
+        else if (c < 0x800) { *o++ = (char)(0xC0 | c >> 6); *o++ = (char)(0x80 | (c & 0x3F)); }
+        else if (c < 0x10000) { *o++ = (char)(0xE0 | c >> 12); *o++ = (char)(0x80 | (c >> 6 & 0x3F)); *o++ = (char)(0x80 | (c & 0x3F)); }
+        else { *o++ = (char)(0xF0 | c >> 18); *o++ = (char)(0x80 | (c >> 12 & 0x3F)); *o++ = (char)(0x80 | (c >> 6 & 0x3F)); *o++ = (char)(0x80 | (c & 0x3F)); }
+    }
+    SHFILEOPSTRUCTA a = *op;
+    a.pFrom = from;
+    int e = SHFileOperationA(&a);
+    op->fAnyOperationsAborted = a.fAnyOperationsAborted;
+    free(from);
+    return e;
 }
 /* ---------------------------------------------------------------- mpr */
 
