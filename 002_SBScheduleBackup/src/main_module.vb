@@ -108,8 +108,10 @@ Module main_module
                 strBackupType = "Full"
                 FullBackup() 'If flag pass is full full backup will happen 
                 ' An unverified full backup leaves the registry pointing at the previous set and
-                ' skips the alert, so later "\I" runs still diff against that set.
+                ' queues the failure alert, so later "\I" runs still diff against that set.
                 If Not blnBkVerify Then
+                    WriteLogServer(Message("BR40"))
+                    SendEmailAlert4Backup(False)
                     Exit Try
                 End If
                 ' These four values must be written together. Later "\I" runs read the set path,
@@ -131,6 +133,8 @@ Module main_module
                     If databasebackupflag = "manual" Then 'If last full backup taken manually then take full backup first and then incremental backup
                         FullBackup()
                         If Not blnBkVerify Then
+                            WriteLogServer(Message("BR40"))
+                            SendEmailAlert4Backup(False)
                             Exit Try
                         End If
                         Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("backupflag", "sch")
@@ -146,6 +150,8 @@ Module main_module
                         check_creationtime = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", False).GetValue("incrementalCreatedate") 'The last full backup at which creation date is compared to the files copied to take the differential backup
                         backupdb1(incremental_folderpath, "Diff")
                         If Not blnBkVerify Then
+                            WriteLogServer(Message("BR40"))
+                            SendEmailAlert4Backup(False)
                             Exit Try
                         End If
                         Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("lastIncrementalfolderpath", incremental_folderpath) 'the path in which the incremental backup is saved is stored in this, to be used by the next incremental backup
@@ -167,7 +173,6 @@ Module main_module
                     ' if the full backup failed before the flag was changed to "sch".
                     Dim val As String = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", False).GetValue("backupflag")
                     If val = "manual" Then
-                        full_path = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("scheduleBackupLocation")
                         System.IO.Directory.Delete(full_path, True)
                     Else
                         System.IO.Directory.Delete(incremental_folderpath, True)
@@ -291,7 +296,7 @@ Module main_module
                 End If
             Next
         Catch ex As Exception
-            Dim strFileName As String = dic1.Substring(dic1.LastIndexOf("\") + 1)
+            Dim strFileName As String = Path.GetFileName(dic1)
             Dim DbOpr As DBOperation.clsSQLDBOperation
 
             Try
@@ -303,7 +308,7 @@ Module main_module
 
             End Try
 
-            WriteLogServer("File is - " & fileName.ToString() & ex.ToString())
+            WriteLogServer("File is - " & fileName & ex.ToString())
             If DVCommon.ModMain.show_error = True Then
                 MessageBox.Show(ex.ToString())
             End If
@@ -374,9 +379,9 @@ Module main_module
             If blnShowError = True Then
                 MessageBox.Show(ex.ToString())
             End If
-            Throw ex
+            WriteLogServer(ex.ToString())
         Finally
-            DbOpr.closeConnection()
+            If DbOpr IsNot Nothing Then DbOpr.closeConnection()
         End Try
     End Sub
     'copy document folder from the melranex path function
@@ -495,6 +500,7 @@ Module main_module
                     End If
                 Catch ex As Exception
                     WriteLogServer("Error while verifying Full Backup. Error is " & ex.ToString())
+                    blnBkVerify = False
                 End Try
             ElseIf flag = "Diff" Then
                 System.IO.Directory.CreateDirectory(dirname)
@@ -525,6 +531,7 @@ Module main_module
                     End If
                 Catch ex As Exception
                     WriteLogServer("Error while verifying Incremental Backup. Error is " & ex.ToString())
+                    blnBkVerify = False
                 End Try
 
             End If
