@@ -114,19 +114,21 @@ Partial Module MainModule
     Public Function GetActiveDirectoryUser(ByRef mySearcher As DirectorySearcher) As Boolean
         Try
             Dim myEntry As New DirectoryEntry
+            Using regKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server")
             ' For example, ADDomain "a.b.c" becomes "/dc=a,dc=b,dc=c," and the trailing comma is
             ' removed below. A missing key or value throws and the function returns False.
-            Dim strDomain() As String = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("ADDomain").ToString.Split(".")
+            Dim strDomain() As String = regKey.GetValue("ADDomain").ToString.Split(".")
             Dim strdomain1 As String = "/"
             For i As Integer = 0 To strDomain.Length - 1
                 strdomain1 = strdomain1 & "dc=" & strDomain(i) & ","
             Next
             strdomain1 = strdomain1.Substring(0, strdomain1.Length - 1)
-            myEntry.Path = "LDAP://" & Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("ADServer") & strdomain1
-            myEntry.Username = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("ADUser")
+            myEntry.Path = "LDAP://" & regKey.GetValue("ADServer") & strdomain1
+            myEntry.Username = regKey.GetValue("ADUser")
             ' These fixed parameters must match the ones used when ADPwd was written. If
             ' decryption fails, Password receives Nothing and blnDecrypt is True.
-            myEntry.Password = Decrypt(Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("ADPwd"), "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
+            myEntry.Password = Decrypt(regKey.GetValue("ADPwd"), "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
+            End Using
             myEntry.AuthenticationType = AuthenticationTypes.Secure
             ' The caller's searcher is assigned before the bind is tested, so it is set even when
             ' the function returns False.
@@ -152,14 +154,16 @@ Partial Module MainModule
     Public Function ADUserAuthentication(ByVal UNAME As String, ByVal UPWD As String) As Boolean
         Dim dsADuser As New DataSet
         Try
-            Dim myEntry As New DirectoryEntry
-            Dim strDomain() As String = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("ADDomain").ToString.Split(".")
+            Using myEntry As New DirectoryEntry
+            Using regKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server")
+            Dim strDomain() As String = regKey.GetValue("ADDomain").ToString.Split(".")
             Dim strdomain1 As String = "/"
             For i As Integer = 0 To strDomain.Length - 1
                 strdomain1 = strdomain1 & "dc=" & strDomain(i) & ","
             Next
             strdomain1 = strdomain1.Substring(0, strdomain1.Length - 1)
-            myEntry.Path = "LDAP://" & Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("ADServer") & strdomain1
+            myEntry.Path = "LDAP://" & regKey.GetValue("ADServer") & strdomain1
+            End Using
             myEntry.Username = UNAME
             myEntry.Password = UPWD
             myEntry.AuthenticationType = AuthenticationTypes.Secure
@@ -172,6 +176,7 @@ Partial Module MainModule
                 WriteLogServer("Authentication Fail")
                 Return False
             End Try
+            End Using
             Return True
         Catch ex As Exception
             WriteLogServer(ex.ToString)
@@ -572,7 +577,7 @@ Partial Module MainModule
                 End If
             Next
         Catch ex As Exception
-
+            WriteLogServer(ex.ToString)
         End Try
 
     End Sub
