@@ -20,13 +20,13 @@ Partial Module MainModule
             Dim intHours, intMinutes, intSeconds As Long
             Dim dt1 As Date
 
-            ' Minutes and seconds are computed only when the larger unit is positive. Anything
-            ' under one hour returns "0:0:0". For example, a start 90 seconds ago gives "0:0:0".
+            ' Minutes and seconds are computed only when the larger unit is not negative. For
+            ' example, a start 90 seconds ago gives "0:1:30".
             intHours = DateDiff(DateInterval.Hour, dtStart, Now())
-            If intHours > 0 Then
+            If intHours >= 0 Then
                 dt1 = DateAdd(DateInterval.Hour, intHours, dtStart)
                 intMinutes = DateDiff(DateInterval.Minute, dt1, Now())
-                If intMinutes > 0 Then
+                If intMinutes >= 0 Then
                     dt1 = DateAdd(DateInterval.Minute, intMinutes, dt1)
                     intSeconds = DateDiff(DateInterval.Second, dt1, Date.Now())
                 End If
@@ -309,6 +309,7 @@ Partial Module MainModule
     Public dtServerSettings As DataTable
 
     Public Sub RefreshEmailAlertFlags()
+        Dim regKey As Microsoft.Win32.RegistryKey = Nothing
         Try
 
             ' dtServerSettings must already hold a table before the first call, otherwise Clear
@@ -323,13 +324,14 @@ Partial Module MainModule
                 ' exist.
                 dr = dtServerSettings.Select("TAGNAME ='SMTPHOST'")
                 SMTPSettings.SMTPHost = dr(0)("TAGVAL").ToString
-                My.Computer.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("SMTPHOST", dr(0)("TAGVAL").ToString)
+                regKey = My.Computer.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True)
+                regKey.SetValue("SMTPHOST", dr(0)("TAGVAL").ToString)
                 dr = dtServerSettings.Select("TAGNAME ='SMTPPORTNO'")
                 SMTPSettings.PortNo = dr(0)("TAGVAL").ToString
-                My.Computer.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("SMTPPORTNO", dr(0)("TAGVAL").ToString)
+                regKey.SetValue("SMTPPORTNO", dr(0)("TAGVAL").ToString)
                 dr = dtServerSettings.Select("TAGNAME ='SMTPUSERNAME'")
                 SMTPSettings.UserName = dr(0)("TAGVAL").ToString
-                My.Computer.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("SMTPUSERNAME", dr(0)("TAGVAL").ToString)
+                regKey.SetValue("SMTPUSERNAME", dr(0)("TAGVAL").ToString)
                 dr = dtServerSettings.Select("TAGNAME ='SMTPPWD'")
                 If (dr(0)("TAGVAL").ToString <> "") Then
                     SMTPSettings.Pwd = Decrypt(dr(0)("TAGVAL").ToString, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
@@ -339,22 +341,22 @@ Partial Module MainModule
 
                 ' The registry keeps the password in the form read from the database, not the
                 ' decrypted value held in SMTPSettings.
-                My.Computer.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("SMTPPWD", dr(0)("TAGVAL").ToString)
+                regKey.SetValue("SMTPPWD", dr(0)("TAGVAL").ToString)
                 dr = dtServerSettings.Select("TAGNAME ='ENABLEDSSL'")
                 SMTPSettings.EnabledSSL = Convert.ToBoolean(dr(0)("TAGVAL"))
-                My.Computer.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("SMTPENABLEDSSL", dr(0)("TAGVAL").ToString)
+                regKey.SetValue("SMTPENABLEDSSL", dr(0)("TAGVAL").ToString)
                 dr = dtServerSettings.Select("TAGNAME ='SENDEREMAIL'")
                 SMTPSettings.SenderEmail = dr(0)("TAGVAL").ToString
-                My.Computer.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("SMTPSENDEREMAIL", dr(0)("TAGVAL").ToString)
+                regKey.SetValue("SMTPSENDEREMAIL", dr(0)("TAGVAL").ToString)
                 dr = dtServerSettings.Select("TAGNAME ='SENDERNAME'")
                 SMTPSettings.SenderName = dr(0)("TAGVAL").ToString
-                My.Computer.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("SMTPSENDERNAME", dr(0)("TAGVAL").ToString)
+                regKey.SetValue("SMTPSENDERNAME", dr(0)("TAGVAL").ToString)
                 dr = dtServerSettings.Select("TAGNAME ='EMAILTO'")
                 SMTPSettings.RecepientEmail = dr(0)("TAGVAL").ToString
-                My.Computer.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("SMTPEMAILTO", dr(0)("TAGVAL").ToString)
+                regKey.SetValue("SMTPEMAILTO", dr(0)("TAGVAL").ToString)
                 dr = dtServerSettings.Select("TAGNAME ='ENABLEEMAILALERT'")
                 SMTPSettings.EnableEmailAlerts = Convert.ToBoolean(dr(0)("TAGVAL"))
-                My.Computer.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("ENABLEEMAILALERT", dr(0)("TAGVAL").ToString)
+                regKey.SetValue("ENABLEEMAILALERT", dr(0)("TAGVAL").ToString)
 
                 ' CLIENTSIDEALERT is kept only in memory and is not written to the registry.
                 dr = dtServerSettings.Select("TAGNAME ='CLIENTSIDEALERT'")
@@ -365,6 +367,8 @@ Partial Module MainModule
             If DVCommon.ModMain.show_error Then
                 MessageBox.Show(ex.ToString())
             End If
+        Finally
+            If regKey IsNot Nothing Then regKey.Close()
         End Try
     End Sub
 
@@ -396,7 +400,7 @@ Partial Module MainModule
             If strDomainUserName.Contains("\") Then
                 strDomainUserName = strDomainUserName.Substring(0, strDomainUserName.IndexOf("\"))
 
-                ' Only the machine-name check ignores case. "LOCALHOST" falls through to True.
+                ' The machine-name and localhost checks ignore case.
                 If (String.Compare(strDomainUserName, System.Environment.MachineName, True) = 0) Then
 
                     Return False
@@ -413,7 +417,7 @@ Partial Module MainModule
 
                     Return False
 
-                ElseIf (strDomainUserName = "localhost") Then
+                ElseIf (String.Compare(strDomainUserName, "localhost", True) = 0) Then
 
                     Return False
 
