@@ -334,16 +334,18 @@ Partial Module MainModule
     Public Function CheckMelranexRegitryEntries() As Boolean
         Try
             Dim blnInstallDBbyUs As Boolean
-            blnInstallDBbyUs = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("InstallDBbyUs")
-            SApwd = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SAPwd")
-            sqlInstanceName = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SQLInstanceName")
+            Using serverKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server")
+            blnInstallDBbyUs = serverKey.GetValue("InstallDBbyUs")
+            SApwd = serverKey.GetValue("SAPwd")
+            sqlInstanceName = serverKey.GetValue("SQLInstanceName")
             Dim AdminPWD As String
-            AdminPWD = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("Adminpwd")
-            DBName = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DBName")
-            strDocsLocation = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DocsLocation")
+            AdminPWD = serverKey.GetValue("Adminpwd")
+            DBName = serverKey.GetValue("DBName")
+            strDocsLocation = serverKey.GetValue("DocsLocation")
             If SApwd = "" Or sqlInstanceName = "" Or AdminPWD = "" Or DBName = "" Or strDocsLocation = "" Then
                 Return False
             End If
+            End Using
             Return True
         Catch ex As Exception
             Return False
@@ -358,8 +360,8 @@ Partial Module MainModule
     Public Function CreateThumbnailNew(ByVal fpath As String, ByVal WT As Single, ByVal HT As Single, Optional ByRef intPageCount As Integer = 0, Optional ByVal intCurrPage As Integer = 1) As Byte()
         Dim arrImage As Byte()
         Dim ms As New System.IO.MemoryStream()
+        Dim bm As Bitmap = Nothing
         Try
-            Dim bm As Bitmap
             Dim currWidth As Integer
             Dim currHeight As Integer
             Dim m_license_manager As GdPicture.LicenseManager
@@ -411,7 +413,7 @@ Partial Module MainModule
                 If ThumbnailID <> 0 Then
                     bm = New Bitmap(oGdPictureImaging.GetBitmapFromGdPictureImage(ThumbnailID))
                     bm.Save(ms, System.Drawing.Imaging.ImageFormat.Png)
-                    arrImage = New [Byte](ms.Length) {}
+                    arrImage = New [Byte](ms.Length - 1) {}
                     ms.Position = 0
                     ms.Read(arrImage, 0, Convert.ToInt32(ms.Length))
                     ms.Close()
@@ -427,6 +429,10 @@ Partial Module MainModule
         Catch ex As Exception
             WriteLogServer(ex.ToString)
             If show_error = True Then MessageBox.Show(ex.ToString)
+            If bm IsNot Nothing Then bm.Dispose()
+            If InputPDF IsNot Nothing Then InputPDF.CloseDocument()
+            If oGDPViewver IsNot Nothing Then oGDPViewver.CloseDocument()
+            ReleaseGDPImage()
         End Try
     End Function
     ''' <summary>
