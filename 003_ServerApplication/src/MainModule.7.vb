@@ -68,6 +68,7 @@ Partial Module MainModule
         ss = Chr(34) & Application.StartupPath & "\InstallUtil.exe" & Chr(34) & " " & Chr(34) & Application.StartupPath & "\dvAlerts.exe" & Chr(34) & " " & "/name=MelranexAlerts  /desc=" & Chr(34) & "Sends out various system and user specified alerts." & Chr(34) & " " & "/account=localsystem /LogFile=" & Chr(34) & Chr(34) & " "
         Shell(ss, vbHide, True)
       End If
+      Return True
     Catch ex As Exception
       DVCommon.WriteLogServer(ex.ToString)
       If show_error = True Then
@@ -181,7 +182,7 @@ Partial Module MainModule
 
   Public Sub deleteRegistry()
     ' for version 4.2.425.
-    Dim regKey As RegistryKey
+    Dim regKey As RegistryKey = Nothing
     ' delete network credentials from registry...Now user has to enter credentials manually
     ' software\melranex\dvsb\server\backup_network
     ' software\melranex\dvsb\server\bkUserName
@@ -197,42 +198,51 @@ Partial Module MainModule
       ' The key is opened read-only to test the value and reopened writable only when it exists,
       ' so DeleteValue is never called for a missing value.
       If Not regKey.GetValue("backup_network") Is Nothing Then
-
+        regKey.Close()
         regKey = Registry.LocalMachine
         regKey = regKey.OpenSubKey("Software\Melranex\DVSB\Server", True)
         regKey.DeleteValue("backup_network")
       End If
+      regKey.Close()
       regKey = Registry.LocalMachine
       regKey = regKey.OpenSubKey("Software\Melranex\DVSB\Server")
       If Not regKey.GetValue("bkUserName") Is Nothing Then
+        regKey.Close()
         regKey = Registry.LocalMachine
         regKey = regKey.OpenSubKey("Software\Melranex\DVSB\Server", True)
         regKey.DeleteValue("bkUserName")
       End If
+      regKey.Close()
 
       regKey = Registry.LocalMachine
       regKey = regKey.OpenSubKey("Software\Melranex\DVSB\Server")
       If Not regKey.GetValue("bkPwd") Is Nothing Then
+        regKey.Close()
         regKey = Registry.LocalMachine
         regKey = regKey.OpenSubKey("Software\Melranex\DVSB\Server", True)
         regKey.DeleteValue("bkPwd")
       End If
+      regKey.Close()
 
       regKey = Registry.LocalMachine
       regKey = regKey.OpenSubKey("Software\Melranex\DVSB\Server")
       If Not regKey.GetValue("win2003User") Is Nothing Then
+        regKey.Close()
         regKey = Registry.LocalMachine
         regKey = regKey.OpenSubKey("Software\Melranex\DVSB\Server", True)
         regKey.DeleteValue("win2003User")
       End If
+      regKey.Close()
 
       regKey = Registry.LocalMachine
       regKey = regKey.OpenSubKey("Software\Melranex\DVSB\Server")
       If Not regKey.GetValue("win2003pwd") Is Nothing Then
+        regKey.Close()
         regKey = Registry.LocalMachine
         regKey = regKey.OpenSubKey("Software\Melranex\DVSB\Server", True)
         regKey.DeleteValue("win2003pwd")
       End If
+      regKey.Close()
       ' if not found then nothing to do
     Catch ex As Exception
       DVCommon.WriteLogServer("Error while deleting temp registry")
@@ -242,6 +252,10 @@ Partial Module MainModule
       End If
 
 
+    Finally
+      If regKey IsNot Nothing AndAlso regKey IsNot Registry.LocalMachine Then
+        regKey.Close()
+      End If
     End Try
   End Sub
 End Module
