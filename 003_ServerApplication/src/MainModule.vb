@@ -102,9 +102,9 @@ Partial Module MainModule
             If objDB.blnConOpen = True Then
                 '' 1)Checking socket connection- whether port are open or not to connect FILE server programatically 
                 Dim socketError As Exception = Nothing
+                Dim socket As New System.Net.Sockets.Socket(System.Net.Sockets.AddressFamily.InterNetwork, System.Net.Sockets.SocketType.Stream, System.Net.Sockets.ProtocolType.Tcp)
                 Try
 
-                    Dim socket As New System.Net.Sockets.Socket(System.Net.Sockets.AddressFamily.InterNetwork, System.Net.Sockets.SocketType.Stream, System.Net.Sockets.ProtocolType.Tcp)
                     Dim ip As System.Net.IPAddress = System.Net.Dns.Resolve("localhost").AddressList(0)
                     Dim port As Int32 = 3831
                     Dim pEnd As System.Net.IPEndPoint = New System.Net.IPEndPoint(ip, port)
@@ -113,6 +113,8 @@ Partial Module MainModule
                 Catch ex As Exception
                     socketError = ex
 
+                Finally
+                    socket.Close()
                 End Try
                 If socketError IsNot Nothing Then
                     Dim strEx As String = socketError.Message
@@ -131,8 +133,8 @@ Partial Module MainModule
                 End If
             Else
                 Dim socketError As Exception = Nothing
+                Dim socket As New System.Net.Sockets.Socket(System.Net.Sockets.AddressFamily.InterNetwork, System.Net.Sockets.SocketType.Stream, System.Net.Sockets.ProtocolType.Tcp)
                 Try 'check whether file service machine is on with sql or not
-                    Dim socket As New System.Net.Sockets.Socket(System.Net.Sockets.AddressFamily.InterNetwork, System.Net.Sockets.SocketType.Stream, System.Net.Sockets.ProtocolType.Tcp)
                     Dim ip As System.Net.IPAddress = System.Net.Dns.Resolve("localhost").AddressList(0)
                     Dim port As Int32 = 3831
                     Dim pEnd As System.Net.IPEndPoint = New System.Net.IPEndPoint(ip, port)
@@ -142,6 +144,8 @@ Partial Module MainModule
                 Catch ex As Exception
                     socketError = ex
 
+                Finally
+                    socket.Close()
                 End Try
 
                 ' The file service answered, so the SQL error is reported: SR6 for a network
@@ -188,7 +192,7 @@ Partial Module MainModule
             Dim sConn As ServerConnection = New ServerConnection(sqlInstanceName, dbUserName, SApwd)
             srv = New Server(sConn)
             Dim Cdb As Database = srv.Databases(DBName)
-            If Cdb IsNot DBNull.Value Then
+            If Cdb IsNot Nothing Then
                 srv.KillAllProcesses(DBName)
             End If
 
@@ -199,7 +203,7 @@ Partial Module MainModule
             Dim sConn As ServerConnection = New ServerConnection(sqlInstanceName, "DVSBSA", DVsa)
             srv = New Server(sConn)
             Dim Cdb As Database = srv.Databases(DBName)
-            If Cdb IsNot DBNull.Value Then
+            If Cdb IsNot Nothing Then
                 srv.KillAllProcesses(DBName)
             End If
 
@@ -266,6 +270,9 @@ Partial Module MainModule
         Catch ex As Exception
             WriteLogServer(ex.ToString)
             If show_error = True Then MsgBox(ex.ToString)
+        Finally
+            If command IsNot Nothing Then command.Dispose()
+            connection.Dispose()
         End Try
 
     End Sub
@@ -396,6 +403,10 @@ Partial Module MainModule
             WriteLogServer(ex.ToString)
             If show_error = True Then MessageBox.Show(ex.ToString)
             Return False
+        Finally
+            If srvConn IsNot Nothing Then srvConn.Disconnect()
+            connForAtach.Close()
+            connForAtach.Dispose()
         End Try
     End Function
 

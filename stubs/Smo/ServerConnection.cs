@@ -85,6 +85,12 @@ namespace Microsoft.SqlServer.Management.Common
         public void CommitTransaction() { ExecuteNonQuery("COMMIT TRANSACTION"); }
         public void RollBackTransaction() { ExecuteNonQuery("ROLLBACK TRANSACTION"); }
 
+        /// <summary>Closes the connection; the next use opens it again.</summary>
+        public void Disconnect()
+        {
+            if (connection != null) connection.Close();
+        }
+
         private static IEnumerable<string> Batches(string script)
         {
             var batch = new StringBuilder();
