@@ -693,6 +693,9 @@ Public Class frmAddProfile
                         Exit Sub
                     End If
                     MainModule.WaitCursor()
+                    arrNew.Clear()
+                    arrAdd.Clear()
+                    arrRmv.Clear()
                     For intCount = 0 To gvAssgProp.RowCount - 1
                         arrNew.Add(gvAssgProp.GetRowCellValue(intCount, gvAssgProp.Columns("PROPERTYID")))
                     Next
@@ -717,6 +720,7 @@ Public Class frmAddProfile
                         If XtraMessageBox.Show(Message("A266"), strDVTitleServer, MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.No Then
                             arrRmv.Clear()
                             arrAdd.Clear()
+                            MainModule.DefaultCursorSB()
                             Exit Sub
                         End If
                     End If
@@ -889,14 +893,18 @@ Public Class frmAddProfile
             End If
             objDB.MemoryRefresh()
             MainModule.DefaultCursorSB()
+            If show_error = False Then
+                XtraMessageBox.Show(ex.Message, strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
+            Exit Sub
         Finally
             arrValue = Nothing
             arrField = Nothing
         End Try
 
-        ' Reached only when the Try block finishes or an exception is caught. Every Exit Sub above
-        ' skips it, so a blank name, a duplicate name, an empty property list or a declined
-        ' removal leave the dialog open for correction.
+        ' Reached only when the Try block finishes. Every Exit Sub above
+        ' skips it, so a blank name, a duplicate name, an empty property list, a declined
+        ' removal or a failed save leave the dialog open for correction.
         Me.Close()
 
     End Sub
@@ -954,7 +962,7 @@ Public Class frmAddProfile
                     strDesc = ""
                 End If
                 strType = (gvAssgProp.GetRowCellValue(intFocusedRowHandle - 1, gvAssgProp.Columns("DATA TYPE")))
-                strField = (gvAssgProp.GetRowCellValue(intFocusedRowHandle - 1, gvAssgProp.Columns("REQUIRED FIELD")))
+                strField = Convert.ToString(gvAssgProp.GetRowCellValue(intFocusedRowHandle - 1, gvAssgProp.Columns("REQUIRED FIELD")))
                 If Not gvAssgProp.GetRowCellValue(intFocusedRowHandle - 1, gvAssgProp.Columns("DEFAULT VALUE")) Is System.DBNull.Value Then
                     strValue = (gvAssgProp.GetRowCellValue(intFocusedRowHandle - 1, gvAssgProp.Columns("DEFAULT VALUE")))
                 Else
@@ -965,7 +973,7 @@ Public Class frmAddProfile
                 drowProp(1) = strPropName
                 drowProp(2) = strDesc
                 drowProp(3) = strType
-                drowProp(4) = strField
+                drowProp(4) = If(strField = "", CObj(DBNull.Value), strField)
                 drowProp(5) = strValue
                 ' Row handles are used as dtProp indexes. This holds while the assigned grid shows
                 ' rows in table order, and its visible columns do not allow sorting.
@@ -1004,7 +1012,7 @@ Public Class frmAddProfile
                     strDesc = ""
                 End If
                 strType = (gvAssgProp.GetRowCellValue(intFocusedRowHandle, gvAssgProp.Columns("DATA TYPE")))
-                strField = (gvAssgProp.GetRowCellValue(intFocusedRowHandle, gvAssgProp.Columns("REQUIRED FIELD")))
+                strField = Convert.ToString(gvAssgProp.GetRowCellValue(intFocusedRowHandle, gvAssgProp.Columns("REQUIRED FIELD")))
                 If Not gvAssgProp.GetRowCellValue(intFocusedRowHandle, gvAssgProp.Columns("DEFAULT VALUE")) Is System.DBNull.Value Then
                     strValue = (gvAssgProp.GetRowCellValue(intFocusedRowHandle, gvAssgProp.Columns("DEFAULT VALUE"))).ToString
                 Else
@@ -1015,7 +1023,7 @@ Public Class frmAddProfile
                 drowProp(1) = strPropName
                 drowProp(2) = strDesc
                 drowProp(3) = strType
-                drowProp(4) = strField
+                drowProp(4) = If(strField = "", CObj(DBNull.Value), strField)
                 drowProp(5) = strValue
                 dtProp.Rows.RemoveAt(intFocusedRowHandle)
                 dtProp.AcceptChanges()
