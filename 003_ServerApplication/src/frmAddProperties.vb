@@ -238,8 +238,8 @@ Public Class frmAddProperties
                     XtraMessageBox.Show(Message("A6"), strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Me.txtValue.Focus()
                 Else
-                    For Me.intLoop = 0 To Me.lbxValue.Items.Count() - 1
-                        If Trim(Me.txtValue.Text.ToUpper(Cl_En)) = Me.lbxValue.Items.Item(intLoop).ToString.ToUpper(Cl_En) Then
+                    For Me.intLoop = 0 To Me.dsprop.Tables(0).Rows.Count - 1
+                        If Trim(Me.txtValue.Text.ToUpper(Cl_En)) = Me.dsprop.Tables(0).Rows(intLoop).Item(2).ToString.ToUpper(Cl_En) Then
                             XtraMessageBox.Show(My.Resources.frmAddProp_value & " " & Message("A7"), strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Me.txtValue.Text = ""
                             Me.txtValue.Focus()
@@ -326,6 +326,7 @@ Public Class frmAddProperties
                     Me.cmdAdd.Text = My.Resources.ButtonCaptionAdd
                     Me.txtValue.Text = ""
                     Me.cmdDelete.Enabled = True
+                    Me.cmdSave.Enabled = True
                     Me.lbxValue.Enabled = True
                 End If
             End If
@@ -587,16 +588,22 @@ Public Class frmAddProperties
                         Me.txtValue.Focus()
                         Exit Sub
                     Else
-                        For i = 0 To Me.lbxValue.Items.Count() - 1
-                            If Trim(Me.txtValue.Text.ToUpper(Cl_En)) = Me.lbxValue.Items.Item(i).ToString.ToUpper(Cl_En) Then
+                        For i = 0 To Me.dsprop.Tables(0).Rows.Count - 1
+                            If Trim(Me.txtValue.Text.ToUpper(Cl_En)) = Me.dsprop.Tables(0).Rows(i).Item(2).ToString.ToUpper(Cl_En) Then
                                 XtraMessageBox.Show(My.Resources.frmAddProp_value & " " & Message("A7"), strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 Me.txtValue.Text = ""
                                 Me.txtValue.Focus()
                                 Exit Sub
                             End If
                         Next
-                        Me.lbxValue.Items.Add(Trim(Me.txtValue.Text))
+                        Dim dr As DataRow = Me.dsprop.Tables(0).NewRow
+                        dr(0) = -99999
+                        dr(1) = strPropID
+                        dr(2) = Trim(Me.txtValue.Text)
+                        Me.dsprop.Tables(0).Rows.Add(dr)
+                        Me.dsprop.Tables(0).AcceptChanges()
                         Me.txtValue.Text = ""
+                        Me.lbxValue.Refresh()
                     End If
                 Else
                     Me.lbxValue.Enabled = True
@@ -605,9 +612,11 @@ Public Class frmAddProperties
                         Me.txtValue.Focus()
                         Exit Sub
                     Else
-                        Me.lbxValue.SetItemValue(Trim(Me.txtValue.Text), Me.lbxValue.SelectedIndex)
+                        Me.dsprop.Tables(0).Rows(Me.lbxValue.SelectedIndex).Item(2) = Trim(Me.txtValue.Text)
                         Me.txtValue.Text = ""
                         Me.cmdAdd.Text = My.Resources.ButtonCaptionAdd
+                        Me.cmdEdit.Text = My.Resources.ButtonCaptionEdit
+                        Me.cmdSave.Enabled = True
                         If Me.lbxValue.Focus() = False Then
                             Me.cmdEdit.Enabled = False
                         Else
