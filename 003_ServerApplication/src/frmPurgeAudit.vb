@@ -29,7 +29,7 @@ Public Class frmPurgeAudit
 			If XtraMessageBox.Show(Message("GN2"), strDVTitleServer, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = DialogResult.No Then Exit Sub
 			' The comparison is strictly less than, so records on the chosen date are kept. If
 			' this delete fails, the second one never runs.
-			objDB.cmdExecuteNonQuery("DELETE FROM AUDITEVENT WHERE AUDITEVENT.EVENTTIME < '" & dtpPurgeDate.DateTime & "'", Nothing, Nothing, Nothing, Nothing)
+			objDB.cmdExecuteNonQuery("DELETE FROM AUDITEVENT WHERE AUDITEVENT.EVENTTIME < '" & Strings.Format(dtpPurgeDate.DateTime, My.Resources.DateFormat) & "'", Nothing, Nothing, Nothing, Nothing)
 			objDB.cmdExecuteNonQuery("DELETE FROM PERMANENTDELTRAIL WHERE EVENTTIME < '" & Strings.Format(dtpPurgeDate.DateTime, My.Resources.DateFormat) & "'", Nothing, Nothing, Nothing, Nothing)
       XtraMessageBox.Show(Message("PU1") & " " & dtpPurgeDate.DateTime & " " & Message("PU2"), strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
 			Me.Close()
