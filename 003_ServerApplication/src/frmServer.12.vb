@@ -129,14 +129,13 @@ Partial Public Class frmServer
         Try
             Dim filePath As String
             ' When an Old_ file already exists, the call recurses on that file so it gains another
-            ' Old_ prefix. Only the branch without a clash moves strPath itself.
+            ' Old_ prefix. strPath itself is then moved to the freed Old_ name.
             filePath = Path.GetDirectoryName(strPath) & "\" & "Old_" & Path.GetFileName(strPath)
             If File.Exists(filePath) Then
                 RenameExistingFile(filePath)
-            Else
-                File.Move(strPath, Path.GetDirectoryName(strPath) & "\" & "Old_" & Path.GetFileName(strPath))
-                Application.DoEvents()
             End If
+            File.Move(strPath, Path.GetDirectoryName(strPath) & "\" & "Old_" & Path.GetFileName(strPath))
+            Application.DoEvents()
 
         Catch ex As Exception
             WriteLogServer(ex.ToString)
@@ -321,7 +320,8 @@ Partial Public Class frmServer
                 blnRes = ReadFromFileStream(filestream, strFileID, "0")
             ElseIf strFileID.StartsWith("WF") Then
                 blnRes = ReadFromFileStream(filestream, strFileID, "2")
-
+            Else
+                filestream.Close()
             End If
             Return blnRes
         Catch ex As Exception
@@ -394,11 +394,10 @@ Partial Public Class frmServer
                 ' Chunks start at offset 1 and step by lng10MB (1,048,576 bytes). Example: for
                 ' 104,857,700 bytes, 100 full chunks cover offsets 1 to 104,857,600, and the last
                 ' call starts at 104,857,601 with length 104,857,700 - 104,857,601 + 1 = 100.
-                For fileOffset = 1 To lngTotalSize - 1 Step lng10MB
+                For fileOffset = 1 To lngTotalSize Step lng10MB
                     ' A chunk is full only when it ends at or before lngTotalSize. Otherwise the
-                    ' else branch reads the remainder and closes the stream. When the size is
-                    ' exactly one byte past a chunk boundary, the last pass takes this branch and
-                    ' never closes the stream, so Finally's Dispose closes it.
+                    ' else branch reads the remainder and closes the stream. The last pass always
+                    ' takes the else branch, and Finally's Dispose also closes the stream.
                     If fileOffset + lng10MB <= lngTotalSize Then
                         Dtitems.Add("INIT")
                         Dtvalues.Add(INIT.ToString)
