@@ -296,6 +296,7 @@ Partial Public Class frmServer
         Catch ex As Exception
             DVCommon.ModMain.WriteLogServer(ex.ToString)
             If Show_Error Then
+                MessageBox.Show(ex.ToString)
             End If
         End Try
     End Sub
@@ -392,10 +393,11 @@ Partial Public Class frmServer
             If docsOCR.Status = ServiceControllerStatus.Stopped Then
                 'If service is stop then start it
                 docsOCR.Start()
+                docsOCR.Refresh()
                 ' ServiceController caches Status, so Refresh is needed for the loop to see the
-                ' change. The loop polls every 100 ms and returns only once the service reports
-                ' Running, which blocks the form until then.
-                While docsOCR.Status <> ServiceControllerStatus.Running
+                ' change. The loop polls every 100 ms and returns once the service reports
+                ' Running or falls back to Stopped, which blocks the form until then.
+                While docsOCR.Status <> ServiceControllerStatus.Running AndAlso docsOCR.Status <> ServiceControllerStatus.Stopped
                     Thread.Sleep(100)
                     docsOCR.Refresh()
                 End While
@@ -524,7 +526,7 @@ Partial Public Class frmServer
 
                 End Try
 
-                aliasFileStream = New FileStream(firebirdPath, FileMode.OpenOrCreate)
+                aliasFileStream = New FileStream(firebirdPath, FileMode.Create)
                 sw = New StreamWriter(aliasFileStream)
                 ' WriteLine adds a line break after the text, so every call leaves one more
                 ' trailing newline in the file.
@@ -538,6 +540,10 @@ Partial Public Class frmServer
             If Show_Error Then
                 MessageBox.Show(ex.ToString)
             End If
+        Finally
+            If sr IsNot Nothing Then sr.Close()
+            If sw IsNot Nothing Then sw.Close()
+            If aliasFileStream IsNot Nothing Then aliasFileStream.Close()
         End Try
     End Sub
 
