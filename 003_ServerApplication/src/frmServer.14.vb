@@ -205,6 +205,7 @@ Partial Public Class frmServer
             If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
                 GetServerWFdata()
             End If
+            frm.Dispose()
         Catch ex As Exception
             WriteLogServer(ex.ToString())
             If Show_Error = True Then
@@ -225,7 +226,7 @@ Partial Public Class frmServer
             Dim serviceControlManager = OpenSCManager(Nothing, Nothing, SC_MANAGER_CREATE_SERVICE)
             If serviceControlManager.ToInt32 <> 0 Then
                 Dim service = CreateService(
-                  serviceControlManager, displayName, serviceName, SERVICE_ALL_ACCESS, SERVICE_WIN32_OWN_PROCESS,
+                  serviceControlManager, serviceName, displayName, SERVICE_ALL_ACCESS, SERVICE_WIN32_OWN_PROCESS,
                   SERVICE_AUTO_START, SERVICE_ERROR_NORMAL, path, Nothing, 0, Nothing, "DOMAIN\serviceuser", "<password>"
                 )
                 ' A zero handle means creation failed; the manager handle is closed before
@@ -237,6 +238,7 @@ Partial Public Class frmServer
                 Dim res = StartService(service, 0, Nothing)
                 If res = 0 Then
                 End If
+                CloseServiceHandle(service)
                 CloseServiceHandle(serviceControlManager)
             End If
         Catch ex As Exception
@@ -258,6 +260,7 @@ Partial Public Class frmServer
 
             If svc_hndl.ToInt32() <> 0 Then
                 Dim i As Integer = frmServer.DeleteService(svc_hndl)
+                CloseServiceHandle(svc_hndl)
                 ' DeleteService returns nonzero on success.
                 If i <> 0 Then
                     CloseServiceHandle(sc_hndl)
@@ -477,11 +480,13 @@ Partial Public Class frmServer
                 domain = up(0)
                 UserName = up(1)
             End If
+            Dim ctxType As DirectoryServices.AccountManagement.ContextType = DirectoryServices.AccountManagement.ContextType.Domain
             ' With no domain given, the machine name is used as the context name.
             If domain.Length = 0 Then
                 domain = System.Environment.MachineName
+                ctxType = DirectoryServices.AccountManagement.ContextType.Machine
             End If
-            Using context As New System.DirectoryServices.AccountManagement.PrincipalContext(DirectoryServices.AccountManagement.ContextType.Domain, domain)
+            Using context As New System.DirectoryServices.AccountManagement.PrincipalContext(ctxType, domain)
                 isValid = context.ValidateCredentials(UserName, Password)
             End Using
             Return isValid
