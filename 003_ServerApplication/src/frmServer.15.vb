@@ -171,7 +171,7 @@ Partial Public Class frmServer
         Try
             gcServices.DataSource = TableService()
             ' These settings apply to whatever items the fields hold at this moment. Items created
-            ' later in gvServices_CustomRowCellEdit are new objects.
+            ' later in gvServices_CustomRowCellEdit set ShowMenu themselves.
             btnChangeLogon.ShowMenu = False
             btnStart.ShowMenu = False
             btnStop.ShowMenu = False
@@ -468,18 +468,22 @@ Partial Public Class frmServer
 
             If e.Column.FieldName = "Start" Then
                 btnStart = New RepositoryItemPictureEdit
+                btnStart.ShowMenu = False
                 e.RepositoryItem = btnStart
                 AddHandler btnStart.Click, AddressOf btnStart_Click
             ElseIf e.Column.FieldName = "Stopped" Then
                 btnStop = New RepositoryItemPictureEdit
+                btnStop.ShowMenu = False
                 e.RepositoryItem = btnStop
                 AddHandler btnStop.Click, AddressOf btnStop_Click
             ElseIf e.Column.FieldName = "Restart" Then
                 btnRestart = New RepositoryItemPictureEdit
+                btnRestart.ShowMenu = False
                 e.RepositoryItem = btnRestart
                 AddHandler btnRestart.Click, AddressOf btnRestart_Click
             ElseIf e.Column.FieldName = "Change" Then
                 btnChangeLogon = New RepositoryItemPictureEdit
+                btnChangeLogon.ShowMenu = False
                 e.RepositoryItem = btnChangeLogon
                 AddHandler btnChangeLogon.Click, AddressOf btnChangeLogon_Click
 
