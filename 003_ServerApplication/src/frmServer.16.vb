@@ -307,11 +307,13 @@ Partial Public Class frmServer
                         kkey = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True)
                         'Set the value
                         kkey.SetValue("backupflag", "manual")
+                        kkey.Close()
                     End If
-                    Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("schBackupLocation", Me.txtBackupSchLoc.Text.Trim())
+                    Using schKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True)
+                        schKey.SetValue("schBackupLocation", Me.txtBackupSchLoc.Text.Trim())
+                    End Using
                 End If
             End If
-            objDir.Dispose()
 
 
         Catch ex As Exception
@@ -319,6 +321,8 @@ Partial Public Class frmServer
             If Show_Error Then
                 MessageBox.Show(ex.ToString)
             End If
+        Finally
+            objDir.Dispose()
         End Try
 
     End Sub
@@ -420,6 +424,7 @@ Partial Public Class frmServer
         Dim rst As Microsoft.SqlServer.Management.Smo.Restore
         Dim ServerPath As String
         Dim strPath As String
+        Dim strLocText As String
         Dim bln As Boolean
         Dim coninfo As Microsoft.SqlServer.Management.Common.ServerConnection
 
@@ -430,23 +435,24 @@ Partial Public Class frmServer
             ' Disables the form while the backup runs. Every exit path below re-enables it with a
             ' False call.
             Me.Invoke(showpicture, "backup", True, False)
-            strPath = txtBackupLoc.Text.Trim()
+            strLocText = CStr(Me.Invoke(New GetTextDelegate(AddressOf GetBackupLocText)))
+            strPath = strLocText.Trim()
             If strPath.StartsWith("\\") Then
                 If strPath.EndsWith("\") Then
                     ' The target is the chosen folder plus mainFolderName plus a timestamp. The
                     ' timestamp uses dots because colons are not allowed in Windows file names.
                     ' Its resolution is one minute, so two backups in the same minute share one
                     ' folder and one file name.
-                    path = txtBackupLoc.Text + mainFolderName + Format(Now, "dd-MMM-yyyy HH.mm")
+                    path = strLocText + mainFolderName + Format(Now, "dd-MMM-yyyy HH.mm")
                 Else
-                    path = txtBackupLoc.Text + "\" + mainFolderName + Format(Now, "dd-MMM-yyyy HH.mm")
+                    path = strLocText + "\" + mainFolderName + Format(Now, "dd-MMM-yyyy HH.mm")
                 End If
             Else
 
                 ' A mapped drive letter is rewritten to its UNC path, because the service cannot
                 ' use drive mappings from the user's session.
                 strTemp = GetDriveType(strPath.Substring(0, 2))
-                path = Me.txtBackupLoc.Text
+                path = strLocText
                 If strTemp = "4" Then
 
                     If getServiceLogon("MSSQL$MELRANEX") = "LocalSystem" Then
@@ -461,7 +467,7 @@ Partial Public Class frmServer
                         Me.Invoke(showpicture, "backup", False, False)
                         Exit Sub
                     End If
-                    path = path + Me.txtBackupLoc.Text.Substring(2)
+                    path = path + strLocText.Substring(2)
                 End If
                 If path.EndsWith("\") Then
                     path = path + mainFolderName + Format(Now, "dd-MMM-yyyy HH.mm")
@@ -490,26 +496,28 @@ Partial Public Class frmServer
             bk.Database = DBName
             deviceitem = New Microsoft.SqlServer.Management.Smo.BackupDeviceItem(ServerPath, Microsoft.SqlServer.Management.Smo.DeviceType.File)
             bk.Devices.Add(deviceitem)
-            bk.Incremental = False
-            bk.SqlBackup(srv)
-            ' bk is a form-level field, so the device is removed to keep the next backup from also
-            ' writing to this file.
-            bk.Devices.Remove(deviceitem)
+            Try
+                bk.Incremental = False
+                bk.SqlBackup(srv)
+            Finally
+                ' bk is a form-level field, so the device is removed to keep the next backup from also
+                ' writing to this file.
+                bk.Devices.Remove(deviceitem)
+            End Try
 
 
             ' Written after the backup succeeds but before verification, so a file that then fails
             ' to verify is still recorded as the last full backup location.
-            Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("Full_backuplocation", path)
-            Dim kkey As RegistryKey
-            kkey = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True)
-            'Set the value
-            kkey.SetValue("backupflag", "manual")
+            Using kkey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True)
+                kkey.SetValue("Full_backuplocation", path)
+                'Set the value
+                kkey.SetValue("backupflag", "manual")
+            End Using
             ' The processing image is closed before verification, which shows its own wait dialog.
             Me.Invoke(showpicture, "backup", False, False)
 
             WriteLogServer("Manual Full Backup Complete successfully before verify")
-            connWait = New DevExpress.Utils.WaitDialogForm("", My.Resources.Backup_Verify, New Size(425, 50), Me)
-            connWait.Show()
+            Me.Invoke(New MethodInvoker(AddressOf ShowVerifyWait))
             Try
                 rst = New Microsoft.SqlServer.Management.Smo.Restore
                 deviceitem = New Microsoft.SqlServer.Management.Smo.BackupDeviceItem(ServerPath, Microsoft.SqlServer.Management.Smo.DeviceType.File)
@@ -521,23 +529,23 @@ Partial Public Class frmServer
                 If Not bln Then
                     WriteLogServer("Manual full backup could not verify at path " & ServerPath)
                     WriteLogServer("Manual Full Backup could not verify with error message " & strMessage)
-                    connWait.Dispose()
+                    Me.Invoke(New MethodInvoker(AddressOf CloseVerifyWait))
                     XtraMessageBox.Show(strMessage, strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End If
-                connWait.Dispose()
+                Me.Invoke(New MethodInvoker(AddressOf CloseVerifyWait))
                 XtraMessageBox.Show(Message("BR46"), strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 WriteLogServer("Manual full backup completed successfully and it is verified")
             Catch ex As Exception
                 WriteLogServer("Error while verifying manual full backup. Error is " & ex.ToString)
                 If Not connWait Is Nothing Then
-                    connWait.Dispose()
+                    Me.Invoke(New MethodInvoker(AddressOf CloseVerifyWait))
                 End If
                 XtraMessageBox.Show(ex.Message.ToString, strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         Catch Ex As Exception
             If Not connWait Is Nothing Then
-                connWait.Dispose()
+                Me.Invoke(New MethodInvoker(AddressOf CloseVerifyWait))
             End If
 
 
@@ -557,6 +565,23 @@ Partial Public Class frmServer
             ' the registry writes.
             Me.Invoke(showpicture, "backup", False, False)
         End Try
+    End Sub
+
+    Private Delegate Function GetTextDelegate() As String
+
+    Private Function GetBackupLocText() As String
+        Return txtBackupLoc.Text
+    End Function
+
+    Private Sub ShowVerifyWait()
+        connWait = New DevExpress.Utils.WaitDialogForm("", My.Resources.Backup_Verify, New Size(425, 50), Me)
+        connWait.Show()
+    End Sub
+
+    Private Sub CloseVerifyWait()
+        If Not connWait Is Nothing Then
+            connWait.Dispose()
+        End If
     End Sub
 
 #End Region
