@@ -323,7 +323,7 @@ Partial Public Class frmServer
             If Not (fldr1.SelectedPath.Length = 0) Then
                 txtRestoreLocation.Text = fldr1.SelectedPath
             Else
-                txtDocsLocation.Text = ""
+                txtRestoreLocation.Text = ""
                 Exit Sub
             End If
             fldr1.Dispose()
@@ -344,6 +344,7 @@ Partial Public Class frmServer
     Private Sub devfullddl(ByVal pathloc As String)
         cmbFullRestoreFile.Enabled = True
         finalfullrestorepath = Nothing
+        dinames = Nothing
         getDinames = New ArrayList
         Try
             cmbFullRestoreFile.Properties.Items.Clear()
