@@ -80,11 +80,11 @@ Partial Public Class frmServer
                     Dim di As DirectoryInfo = New DirectoryInfo(strRestorePath)
                     Dim diar1() As DirectoryInfo = di.GetDirectories
                     Dim i As Int16
-                    ' Each subfolder's first file is verified, and the first one that fails
-                    ' decides the result through the popup answer. Folders that pass just move the
-                    ' loop on, and if all pass the result is True.
+                    ' Each subfolder holding a .bak has its first file verified, and the first one
+                    ' that fails decides the result through the popup answer. Folders that pass
+                    ' just move the loop on, and if all pass the result is True.
                     For i = 0 To diar1.Length - 1
-                        verfiyRestoreFile(diar1(i).FullName, connWait, False)
+                        If chkBKfileExist(diar1(i).FullName) AndAlso Not verfiyRestoreFile(diar1(i).FullName, connWait, False) Then Return False
                         If verifyFormPopup = "YES" Then
                             Return True
                         ElseIf verifyFormPopup = "NO" Then
@@ -133,7 +133,7 @@ Partial Public Class frmServer
             Dim Val = rsVerify.SqlVerify(srvVerify, diar)
             rsVerify.Devices.Remove(device)
             If Not Val Then
-                Dim popup = New frmRestoreLog(diar)
+                Using popup As New frmRestoreLog(diar)
 
                 ' OK in the log popup means go on despite the failed check; any other answer stops
                 ' the restore.
@@ -144,6 +144,7 @@ Partial Public Class frmServer
                     verifyFormPopup = "NO"
                     Return False
                 End If
+                End Using
             End If
 
             Return True
@@ -319,7 +320,7 @@ Line1:
                         csbRecollation.UserID = "sa"
                         csbRecollation.Password = pwsd
                         Dim connStringrecollation As String = csbRecollation.ConnectionString
-                        Dim conn As New SqlClient.SqlConnection(connStringrecollation)
+                        Using conn As New SqlClient.SqlConnection(connStringrecollation)
                         conn.Open()
                         Dim createinstance As New SqlClient.SqlCommand
                         ' Rebuilding the system databases resets instance settings, so filestream
@@ -328,6 +329,7 @@ Line1:
                         createinstance.Connection = conn
                         createinstance.ExecuteNonQuery()
                         conn.Close()
+                        End Using
                         WriteLogServer("FILESTREAM CONFIGURE SUCCESSFULLY AT INSTANCE LEVEL.")
 
                         restoreDBatach("recollation")
