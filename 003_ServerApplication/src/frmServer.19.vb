@@ -285,6 +285,9 @@ Partial Public Class frmServer
 
                     Start_Service(Service.SQL_Server)
                     restoreDBatach()
+                    If restoreDBatach_failed Then
+                        Return False
+                    End If
 
                 Catch ex As Exception
                     ' SQL Server is started again so a failed rollback does not leave it stopped.
@@ -316,6 +319,7 @@ Partial Public Class frmServer
     Public Sub restoreDBatach(Optional ByVal status As String = "")
         Dim comm As SqlCommand
         Dim sqlcon As SqlConnection
+        restoreDBatach_failed = False
         Try
             strDocsLocation = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DocsLocation")
             sqlInstanceName = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SQLInstanceName")
@@ -360,7 +364,9 @@ Partial Public Class frmServer
             If status.ToUpper(Cl_En) = "RECOLLATION" Then
                 WriteLogServer("MELRANEX DATABASE ATTACHED SUCCESSFULLY AFTER CHANGE THE COLLATION")
             End If
+            sqlcon.Dispose()
         Catch ex As Exception
+            restoreDBatach_failed = True
             sqlcon.Dispose()
             WriteLogServer(ex.ToString())
             If Show_Error Then
@@ -378,6 +384,7 @@ Partial Public Class frmServer
 #End Region
 
     Dim strdocslocation_drive As String
+    Dim restoreDBatach_failed As Boolean
     ''' <summary>
     ''' Deletes the database and FSname folders inside the safe point. If either fails, the whole
     ''' safe point is renamed to RenameSafeFolder, replacing an earlier one, so the next
