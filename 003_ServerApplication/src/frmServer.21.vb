@@ -63,10 +63,11 @@ Partial Public Class frmServer
                         dbDetach(True)
                         blnCopyRepException = False
                         ' copyDirectory returning True is treated as a failed copy. Or evaluates
-                        ' both copies even when the first one fails. The target folder is removed
+                        ' both copies even when the first one fails. The copied folders are removed
                         ' so a partial copy is not kept.
                         If copyDirectory(strdocs & "\DB", path & "\DB", False) Or copyDirectory(strdocs & "\" & FSname, path & "\" & FSname, False) Then
-                            DeleteFolder(path)
+                            If Directory.Exists(path & "\DB") Then DeleteFolder(path & "\DB")
+                            If Directory.Exists(path & "\" & FSname) Then DeleteFolder(path & "\" & FSname)
                             chkCopyEroor = False
                             XtraMessageBox.Show(Message("SE27"), strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
@@ -97,7 +98,8 @@ Partial Public Class frmServer
                             srvconnection()
                             dbDetach(True)
                             If copyDirectory(strdocs & "\DB", path & "\DB", False) Or copyDirectory(strdocs & "\" & FSname, path & "\" & FSname, False) Then
-                                DeleteFolder(path)
+                                If Directory.Exists(path & "\DB") Then DeleteFolder(path & "\DB")
+                                If Directory.Exists(path & "\" & FSname) Then DeleteFolder(path & "\" & FSname)
                                 chkCopyEroor = False
                                 XtraMessageBox.Show(Message("SE27"), strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 Exit Sub
@@ -203,6 +205,8 @@ Partial Public Class frmServer
                 MessageBox.Show(ex.ToString)
             End If
             blnDBExists = False
+        Finally
+            sqlconn1.Dispose()
         End Try
         Return blnDBExists
     End Function
@@ -259,6 +263,8 @@ Partial Public Class frmServer
                 MessageBox.Show(ex.ToString)
             End If
             Throw ex
+        Finally
+            sqlconn1.Dispose()
         End Try
 
     End Sub
@@ -374,7 +380,11 @@ Partial Public Class frmServer
                         ' runs as sa.
                         strQuery = strQuery.Replace("DVSBSA_8uSr@CLd8", DVsa)
 
-                        sqlsrvsql.ConnectionContext.ExecuteNonQuery(strQuery)
+                        Try
+                            sqlsrvsql.ConnectionContext.ExecuteNonQuery(strQuery)
+                        Finally
+                            sqlconn.Dispose()
+                        End Try
                         WriteLogServer("MELRANEX LOGIN CREATED SUCCESSFULLY")
                         Start_Service(Service.All)
                         connWait.Dispose()
@@ -417,6 +427,9 @@ Partial Public Class frmServer
             RefreshIcon()
             connWait.Dispose()
         Catch ex As Exception
+            If Not connWait Is Nothing Then
+                connWait.Dispose()
+            End If
             WriteLogServer(ex.ToString)
             If Show_Error Then
                 MessageBox.Show(ex.ToString)
