@@ -58,6 +58,7 @@ Partial Public Class frmServer
                 XtraMessageBox.Show(Message("WF9"), strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
         Catch ex As Exception
+            DefaultCursorSB()
             WriteLogServer(ex.ToString)
             If Show_Error Then
                 MessageBox.Show(ex.ToString)
@@ -73,6 +74,7 @@ Partial Public Class frmServer
                 frmWL = New frmWatchFolderWizard(strWFID)
                 ' The grid is reloaded only when the wizard closes with OK.
                 If frmWL.ShowDialog = Windows.Forms.DialogResult.OK Then GetServerWFdata()
+                frmWL.Dispose()
             End If
         Catch ex As Exception
             WriteLogServer(ex.ToString)
@@ -85,6 +87,7 @@ Partial Public Class frmServer
         Try
             Dim frmAD As New frmActivedirectoySetting(False)
             frmAD.ShowDialog()
+            frmAD.Dispose()
         Catch ex As Exception
             WriteLogServer(ex.ToString)
             If Show_Error Then
@@ -121,6 +124,7 @@ Partial Public Class frmServer
                 Dim oldFont As Font = e.Appearance.Font
                 Dim newFont As Font = New Font(oldFont.FontFamily, oldFont.Size, FontStyle.Bold, oldFont.Unit)
                 e.Graphics.DrawString(e.DisplayText, newFont, Brushes.Black, New Rectangle(e.Bounds.X, e.Bounds.Y + 3, e.Bounds.Width, e.Bounds.Height))
+                newFont.Dispose()
                 ' Handled stops the grid's own drawing, so the text is not painted twice; the
                 ' 3-pixel offset lines the bold text up with the other rows.
                 e.Handled = True
@@ -320,12 +324,14 @@ Partial Public Class frmServer
             End If
         End Try
     End Sub
+    Private fntUserBold As Font
     Private Sub gvUsers_CustomDrawCell(ByVal sender As Object, ByVal e As DevExpress.XtraGrid.Views.Base.RowCellCustomDrawEventArgs) Handles gvUsers.CustomDrawCell
         Try
             ' Rows whose first column is UR0001 are drawn in bold.
             If gvUsers.GetRowCellValue(e.RowHandle, gvUsers.Columns(0)) = "UR0001" Then
                 Dim fntBase As Font = gvUsers.PaintAppearance.Row.Font
-                e.Appearance.Font = New Font(fntBase, FontStyle.Bold)
+                If fntUserBold Is Nothing OrElse Not fntUserBold.FontFamily.Equals(fntBase.FontFamily) OrElse fntUserBold.Size <> fntBase.Size Then fntUserBold = New Font(fntBase, FontStyle.Bold)
+                e.Appearance.Font = fntUserBold
             End If
         Catch ex As Exception
             WriteLogServer(ex.ToString)
