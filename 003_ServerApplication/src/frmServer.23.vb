@@ -245,6 +245,7 @@ Partial Public Class frmServer
     End Sub
 
     Private Sub ExportFileStream(ByVal app As String)
+        Dim waitdlg As DevExpress.Utils.WaitDialogForm = Nothing
         Try
             Dim FolderPath As String
             Dim dr As DataRow
@@ -270,7 +271,7 @@ Partial Public Class frmServer
                     End If
                 End If
                 WaitCursor()
-                Dim waitdlg = New DevExpress.Utils.WaitDialogForm("", String.Format(My.Resources.frmServer_waitdlg_msg, vbCrLf), New Size(250, 75), Me)
+                waitdlg = New DevExpress.Utils.WaitDialogForm("", String.Format(My.Resources.frmServer_waitdlg_msg, vbCrLf), New Size(250, 75), Me)
                 ' DoEvents lets the wait dialog paint before the long synchronous loop starts, and
                 ' the calls inside the loop keep the form repainting.
                 Application.DoEvents()
@@ -337,10 +338,10 @@ Partial Public Class frmServer
                                 ' names.
                                 sfilepath = sfilepath & dsfileID.Tables(0).Rows(j)("FILEID").ToString.Substring(10)
                                 sfilepath = sfilepath & IO.Path.GetExtension(dtContainer.Rows(i)("FILEPATH"))
-                                If (FolderPath.Trim & "\Melranex\" & dtContainer.Rows(i)("FILEPATH")).ToString.Length > 250 Then
+                                If sfilepath.Length > 250 Then
                                     dr = dtPathLong.NewRow
                                     dr("FILEFOLDER") = "FL"
-                                    dr("FILEFOLDERPATH") = "Melranex\" & dtContainer.Rows(i)("FILEPATH")
+                                    dr("FILEFOLDERPATH") = sfilepath.Substring(FolderPath.Trim.Length + 1)
                                     dtPathLong.Rows.Add(dr)
                                     Application.DoEvents()
                                 Else
@@ -410,6 +411,10 @@ Partial Public Class frmServer
                 End If
             End If
         Catch ex As Exception
+            If Not waitdlg Is Nothing Then
+                waitdlg.Dispose()
+            End If
+            DefaultCursorSB()
             WriteLogServer(ex.ToString)
             If Show_Error = True Then
                 MessageBox.Show(ex.ToString)
