@@ -40,7 +40,9 @@ Partial Public Class frmServer
                 ' If the Server registry key is missing, OpenSubKey returns Nothing and GetValue
                 ' throws. The Catch logs it after the label and delete button have already been
                 ' shown.
-                txtScheExport.Text = CStr(Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("schadvExportPath"))
+                Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server")
+                    txtScheExport.Text = CStr(key.GetValue("schadvExportPath"))
+                End Using
             Else
                 lblExportSchedule.Text = ""
                 cmdSetExpSchedule.Visible = True
@@ -59,6 +61,7 @@ Partial Public Class frmServer
     ''' </summary>
     Private Sub cmdSetExpSchedule_Click(sender As System.Object, e As System.EventArgs) Handles cmdSetExpSchedule.Click
         Dim ts As New TaskScheduler.ScheduledTasks()
+        Dim Tasks As TaskScheduler.Task = Nothing
         Try
             If txtScheExport.Text.Trim = "" Then
                 XtraMessageBox.Show(Message("EX1"), strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -66,7 +69,6 @@ Partial Public Class frmServer
             End If
 
             ts = New TaskScheduler.ScheduledTasks()
-            Dim Tasks As TaskScheduler.Task
             Tasks = ts.OpenTask("Melranex Advanced Export")
             If Tasks Is Nothing Then
                 XtraMessageBox.Show(Message("BR17"), strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -113,6 +115,8 @@ Partial Public Class frmServer
             XtraMessageBox.Show(Message("BR47"), strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
             WriteLogServer(ex.ToString)
             If Show_Error = True Then MessageBox.Show(ex.ToString)
+        Finally
+            If Not Tasks Is Nothing Then Tasks.Close()
         End Try
     End Sub
 
