@@ -455,9 +455,8 @@ Partial Public Class frmServer
             If Show_Error Then
                 MessageBox.Show(ex.ToString)
             End If
-            Return Nothing
-        Finally
             DTExportProfileProperty.Dispose()
+            Return Nothing
         End Try
     End Function
 End Class
