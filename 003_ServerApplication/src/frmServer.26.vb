@@ -105,12 +105,14 @@ Partial Public Class frmServer
     ''' </summary>
     Private Sub GridExport(ByVal gdPrint As GridControl, ByVal ExportType As ExportType)
 
+        Dim ps As PrintingSystem = Nothing
+        Dim link As PrintableComponentLink = Nothing
         Try
             dv = gdPrint.MainView
             dv.OptionsPrint.AutoWidth = True
             dv.AppearancePrint.Row.Options.UseTextOptions = True
-            Dim ps As New PrintingSystem()
-            Dim link As New PrintableComponentLink()
+            ps = New PrintingSystem()
+            link = New PrintableComponentLink()
 
             ps.ExportOptions.PrintPreview.ActionAfterExport = ActionAfterExport.AskUser
 
@@ -190,6 +192,10 @@ Partial Public Class frmServer
             ' Errors are always logged but shown only when Show_Error is set.
             WriteLogServer(ex.ToString())
             If Show_Error Then MessageBox.Show(ex.ToString())
+        Finally
+            If ps IsNot Nothing Then ps.PreviewFormEx.Dispose()
+            If link IsNot Nothing Then link.Dispose()
+            If ps IsNot Nothing Then ps.Dispose()
         End Try
 
     End Sub
@@ -272,6 +278,7 @@ Partial Public Class frmServer
             ' control, its 1st child). If that layout differs, TryCast gives Nothing and
             ' AddHandler throws, which is only logged.
             checkedListBoxCont = (TryCast((TryCast(sender, DevExpress.Utils.Win.IPopupControl)).PopupWindow.Controls(3).Controls(0), CheckedListBoxControl))
+            RemoveHandler checkedListBoxCont.DrawItem, New DevExpress.XtraEditors.ListBoxDrawItemEventHandler(AddressOf listBox_DrawItem)
             AddHandler checkedListBoxCont.DrawItem, New DevExpress.XtraEditors.ListBoxDrawItemEventHandler(AddressOf listBox_DrawItem)
         Catch ex As System.Exception
             WriteLogServer(ex.ToString())
