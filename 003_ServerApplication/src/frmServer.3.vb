@@ -431,6 +431,8 @@ Partial Public Class frmServer
         Catch ex As Exception
             WriteLogServer(ex.ToString)
             If Show_Error Then MessageBox.Show(ex.ToString)
+        Finally
+            If frm IsNot Nothing Then frm.Dispose()
         End Try
     End Sub
 
