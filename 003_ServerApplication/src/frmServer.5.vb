@@ -269,7 +269,9 @@ Partial Public Class frmServer
                 chkEnabledSSL.Properties.ReadOnly = True
 
                 ' Written only after all seven settings were saved without error.
-                Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("SMTPChanged", "TRUE")
+                Using rkServer As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True)
+                    rkServer.SetValue("SMTPChanged", "TRUE")
+                End Using
                 RefreshEmailAlertFlags()
             End If
         Catch ex As Exception
@@ -314,14 +316,18 @@ Partial Public Class frmServer
                     ' Val keeps only the leading number. "12x" gives 12, "abc" gives 0. Val
                     ' returns a Double, which SetValue stores as a string value, for example
                     ' "5".
-                    Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("EMAILCHECKFREQ", Val(txtEmailCheckFreq.Text))
-                    Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("SMTPChanged", "TRUE")
+                    Using rkServer As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True)
+                        rkServer.SetValue("EMAILCHECKFREQ", Val(txtEmailCheckFreq.Text))
+                        rkServer.SetValue("SMTPChanged", "TRUE")
+                    End Using
 
                     If UpdateAlertFlag("ENABLEEMAILALERT", chkEnableEmailAlerts.Checked, DBNull.Value) = False Then
                         chkEnableEmailAlerts.Focus()
                         XtraMessageBox.Show(Message("EA8"), strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Else
-                        Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("SMTPChanged", "TRUE")
+                        Using rkServer As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True)
+                            rkServer.SetValue("SMTPChanged", "TRUE")
+                        End Using
 
                         RefreshEmailAlertFlags()
                     End If
@@ -342,7 +348,9 @@ Partial Public Class frmServer
                             chkEnableEmailAlerts.Focus()
                             XtraMessageBox.Show(Message("EA8"), strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Else
-                            Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("SMTPChanged", "TRUE")
+                            Using rkServer As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True)
+                                rkServer.SetValue("SMTPChanged", "TRUE")
+                            End Using
 
                             RefreshEmailAlertFlags()
                         End If
