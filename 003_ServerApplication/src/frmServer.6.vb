@@ -192,7 +192,7 @@ Partial Public Class frmServer
     ''' </summary>
     Public Sub Enable_OCRService()
         Try
-            Dim MO_ocrsvc As New ManagementObject("Win32_Service.Name='MelranexOCRSB'")
+            Using MO_ocrsvc As New ManagementObject("Win32_Service.Name='MelranexOCRSB'")
             MO_ocrsvc.Get()
             Dim obj As ManagementBaseObject
             If MO_ocrsvc("StartMode").ToString() = "Disabled" Then
@@ -203,7 +203,7 @@ Partial Public Class frmServer
                 ' fails.
                 outPara = MO_ocrsvc.InvokeMethod("ChangeStartMode", obj, Nothing) 'set Property
             End If
-            MO_ocrsvc.Dispose()
+            End Using
             Start_OCRService()
         Catch ex As Exception
             WriteLogServer(ex.ToString)
@@ -214,7 +214,7 @@ Partial Public Class frmServer
         Try
             ' The service is stopped first, then its start mode is changed.
             Stop_OCRService()
-            Dim MO_ocrsvc As New ManagementObject("Win32_Service.Name='MelranexOCRSB'")
+            Using MO_ocrsvc As New ManagementObject("Win32_Service.Name='MelranexOCRSB'")
             MO_ocrsvc.Get()
             Dim obj As ManagementBaseObject
             ' WMI reports automatic services as "Auto", while ChangeStartMode expects "Automatic".
@@ -224,7 +224,7 @@ Partial Public Class frmServer
                 Dim outPara As ManagementBaseObject
                 outPara = MO_ocrsvc.InvokeMethod("ChangeStartMode", obj, Nothing) 'set Property
             End If
-            MO_ocrsvc.Dispose()
+            End Using
         Catch ex As Exception
             WriteLogServer(ex.ToString)
         End Try
