@@ -82,11 +82,13 @@ Partial Public Class frmServer
             End If
 
             ' Index 1 of rgOCRService means the service is off and index 0 means it is on.
-            If Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).GetValue("OCRService") = False Then
-                rgOCRService.SelectedIndex = 1
-            ElseIf Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).GetValue("OCRService") = True Then
-                rgOCRService.SelectedIndex = 0
-            End If
+            Using keyServer As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True)
+                If keyServer.GetValue("OCRService") = False Then
+                    rgOCRService.SelectedIndex = 1
+                ElseIf keyServer.GetValue("OCRService") = True Then
+                    rgOCRService.SelectedIndex = 0
+                End If
+            End Using
 
             ' Events are locked so that loading the stored value does not raise the editor's
             ' change events. A missing or unconvertible value leaves the box as it was.
