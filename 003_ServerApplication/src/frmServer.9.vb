@@ -201,8 +201,8 @@ Partial Public Class frmServer
     ''' <summary>
     ''' End terminates the process at once without closing forms, so the tray icon is cleared and
     ''' disposed here first. That happens before the registry write. If OpenSubKey returns Nothing
-    ''' or the write is refused, the exception is logged and End is skipped, so the app keeps
-    ''' running with no tray icon.
+    ''' or the write is refused, the exception is logged and the app still ends after the Try
+    ''' block.
     ''' </summary>
     Private Sub popExit_ItemClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles popExit.ItemClick
         Try
@@ -218,15 +218,23 @@ Partial Public Class frmServer
                 MessageBox.Show(ex.ToString)
             End If
         End Try
+        End
     End Sub
 
     ''' <summary>
-    ''' Closing completes only when blnExit is True and Windows is shutting down. Every other close
+    ''' Closing completes when Windows ends the session, or when blnExit is True and the runtime is
+    ''' shutting down. Every other close
     ''' hides the form, keeps the tray icon and cancels. Quitting otherwise goes through popExit,
     ''' whose End statement stops the process without raising this event.
     ''' </summary>
     Private Sub frmServiceGuard_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         Try
+            Dim fce As FormClosingEventArgs = TryCast(e, FormClosingEventArgs)
+            If fce IsNot Nothing AndAlso fce.CloseReason = CloseReason.WindowsShutDown Then
+                dvpNotifyIcon.Visible = False
+                dvpNotifyIcon.Icon = Nothing
+                Exit Sub
+            End If
             If blnExit = True Then
                 If (Environment.HasShutdownStarted) Then
                     dvpNotifyIcon.Visible = False
@@ -312,8 +320,9 @@ Partial Public Class frmServer
                     ' If the key or the LNCULTURE value is missing, the exception is logged and
                     ' the panel keeps its previous visibility. Only the exact value "tr-TR" shows
                     ' the distributor panel.
-                    Dim objParamReg As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server")
-                    culture = objParamReg.GetValue("LNCULTURE").ToString
+                    Using objParamReg As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server")
+                        culture = objParamReg.GetValue("LNCULTURE").ToString
+                    End Using
                     If culture = "tr-TR" Then
                         pnlDistributor.Visible = True
                     Else
