@@ -434,8 +434,10 @@ Partial Public Class frmSetup
 
         Catch ex As Exception
 
-            ' Any exception here fails validation without logging, so the page change is cancelled
-            ' silently.
+            ' Any exception here is logged and shown, then fails validation, so the page change is
+            ' cancelled.
+            WriteLogServer(ex.ToString)
+            XtraMessageBox.Show(ex.Message, strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
             Return False
         End Try
 
