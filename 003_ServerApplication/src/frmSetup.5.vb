@@ -66,7 +66,7 @@ Partial Public Class frmSetup
             Try
                 wait = New DevExpress.Utils.WaitDialogForm("", My.Resources.App_PleaseWait, New Size(150, 50), Me)
                 wait.Show()
-                connectionString = "Data Source=" + txtInstanceName.Text.Trim + ";" + "Initial Catalog=" + "master" + ";" + "User ID=" + Me.txtDBUser.Text.Trim + ";" + "Password=" + txtpwd.Text.Trim
+                connectionString = (New SqlConnectionStringBuilder With {.DataSource = txtInstanceName.Text.Trim, .InitialCatalog = "master", .UserID = Me.txtDBUser.Text.Trim, .Password = txtpwd.Text.Trim}).ConnectionString
                 Sqlcon = New SqlConnection(connectionString)
                 Sqlcon.Open()
                 Dim srv As New Server(New ServerConnection((Sqlcon)))
@@ -161,7 +161,9 @@ Partial Public Class frmSetup
         myBitmap = New Bitmap(captureRectangle.Width, captureRectangle.Height)
         myGraphics = Graphics.FromImage(myBitmap)
         myGraphics.CopyFromScreen(Me.Location.X, Me.Location.Y, 0, 0, New Size(captureRectangle.Width, captureRectangle.Height))
+        myGraphics.Dispose()
         myBitmap.Save(System.IO.Path.GetTempPath & "Melranex\DVConfigSummary.jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
+        myBitmap.Dispose()
     End Function
 
 #Region "Windows search"
@@ -212,11 +214,12 @@ Partial Public Class frmSetup
                             objweb_request.Abort()
                             objweb_request = Nothing
                             If datavalue IsNot String.Empty Then
-                                DownloadWindowsSearch(datavalue, Application.StartupPath & "\WindowsDesktopSearch.exe")
+                                Dim blnDownloaded As Boolean = CBool(DownloadWindowsSearch(datavalue, Application.StartupPath & "\WindowsDesktopSearch.exe"))
                                 System.Windows.Forms.Application.DoEvents()
                                 If (System.IO.File.Exists(Application.StartupPath & "\WindowsDesktopSearch.exe")) Then
                                     System.IO.File.Delete(Application.StartupPath & "\WindowsDesktopSearch.exe")
                                 End If
+                                If Not blnDownloaded Then Return False
                             Else
                                 Return False
                             End If
@@ -246,11 +249,12 @@ Partial Public Class frmSetup
                             objweb_request.Abort()
                             objweb_request = Nothing
                             If datavalue IsNot String.Empty Then
-                                DownloadWindowsSearch(datavalue, Application.StartupPath & "\WindowsDesktopSearch.exe")
+                                Dim blnDownloaded As Boolean = CBool(DownloadWindowsSearch(datavalue, Application.StartupPath & "\WindowsDesktopSearch.exe"))
                                 System.Windows.Forms.Application.DoEvents()
                                 If (System.IO.File.Exists(Application.StartupPath & "\WindowsDesktopSearch.exe")) Then
                                     System.IO.File.Delete(Application.StartupPath & "\WindowsDesktopSearch.exe")
                                 End If
+                                If Not blnDownloaded Then Return False
                             Else
                                 Return False
                             End If
@@ -285,11 +289,12 @@ Partial Public Class frmSetup
                             objweb_request.Abort()
                             objweb_request = Nothing
                             If datavalue IsNot String.Empty Then
-                                DownloadWindowsSearch(datavalue, Application.StartupPath & "\Windows6.0.msu")
+                                Dim blnDownloaded As Boolean = CBool(DownloadWindowsSearch(datavalue, Application.StartupPath & "\Windows6.0.msu"))
                                 System.Windows.Forms.Application.DoEvents()
                                 If (System.IO.File.Exists(Application.StartupPath & "\Windows6.0.msu")) Then
                                     System.IO.File.Delete(Application.StartupPath & "\Windows6.0.msu")
                                 End If
+                                If Not blnDownloaded Then Return False
                             Else
                                 Return False
                             End If
@@ -323,6 +328,7 @@ Partial Public Class frmSetup
                 Return False
             End Try
             downField = objWebResponse.ContentLength
+            Try
             diskLoc = New FileStream(whereToSave, System.IO.FileMode.Create)
             Do
                 Dim bytes(4095) As Byte
@@ -333,15 +339,17 @@ Partial Public Class frmSetup
                 System.Windows.Forms.Application.DoEvents()
 
             Loop
+            Finally
+            If diskLoc IsNot Nothing Then diskLoc.Close()
             objWebResponse.GetResponseStream.Close()
-            diskLoc.Close()
+            End Try
 
             System.Windows.Forms.Application.DoEvents()
             Try
                 Dim pWindowsdesktopsearch_installation As Process = Process.Start(whereToSave, "/Quiet")
                 pWindowsdesktopsearch_installation.WaitForExit()
             Catch ex As Exception
-
+                WriteLogServer(ex.ToString)
                 Return False
             End Try
             Return True
@@ -375,7 +383,7 @@ Partial Public Class frmSetup
             Else
                 If ledatabase.EditValue.ToString().Trim() = "" Then Return False
             End If
-            connectionString = "Data Source=" + txtInstanceName.Text + ";" + "Initial Catalog=" + ledatabase.EditValue.ToString.Trim + " ;" + "User ID=" + txtDBUser.Text.Trim + ";" + "Password=" + txtpwd.Text
+            connectionString = (New SqlConnectionStringBuilder With {.DataSource = txtInstanceName.Text, .InitialCatalog = ledatabase.EditValue.ToString.Trim, .UserID = txtDBUser.Text.Trim, .Password = txtpwd.Text}).ConnectionString
             Sqlcon = New SqlConnection(connectionString)
 
             Try
@@ -424,11 +432,14 @@ Partial Public Class frmSetup
             End If
 
             Sqlcon.Dispose()
+            Return Not blnNotEmptyDb
         Catch ex As Exception
             WriteLogServer(ex.ToString)
             If show_error = True Then
                 MessageBox.Show(ex.ToString)
             End If
+        Finally
+            If Not Sqlcon Is Nothing Then Sqlcon.Dispose()
         End Try
     End Function
 
