@@ -69,26 +69,29 @@ Public Class frmSrvChangeLogon
             End If
             'Check account have already
             Dim username As String
+            Dim wdas_host As String = System.Environment.UserDomainName
             If txtLogonAs.Text.Trim.Contains("@") Then
-                username = txtLogonAs.Text.Trim.Substring(0, txtLogonAs.Text.Trim.IndexOf("@"))
+                username = txtLogonAs.Text.Trim
+                wdas_host = Nothing
             Else
                 If txtLogonAs.Text.Trim.Contains("\") Then
                     username = txtLogonAs.Text.Trim.Substring(txtLogonAs.Text.Trim.IndexOf("\") + 1)
+                    wdas_host = txtLogonAs.Text.Trim.Substring(0, txtLogonAs.Text.Trim.IndexOf("\"))
                 Else
                     username = txtLogonAs.Text.Trim
                 End If
             End If
             'Get host wdas name     
             Dim phToken As IntPtr = IntPtr.Zero
-            Dim wdas_host As String = System.Environment.UserDomainName
-            ' Logon type 2 is interactive and provider 0 is the default. The domain is always the
-            ' one of the user running this dialog, because any domain typed with the name was
-            ' dropped above.
-            Dim userAccountRet As Boolean = LogonUser(username, wdas_host, txtPwd.Text.Trim(), CInt(2), CInt(0), phToken)
+            ' Logon type 2 is interactive and provider 0 is the default. The domain is the one
+            ' typed with the name, or the one of the user running this dialog when none was
+            ' typed; a name with "@" is passed whole with no domain.
+            Dim userAccountRet As Boolean = LogonUser(username, wdas_host, txtPwd.Text, CInt(2), CInt(0), phToken)
             If userAccountRet = False Then
                 DevExpress.XtraEditors.XtraMessageBox.Show(Message("UL1"), DVCommon.ModMain.strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return False
             End If
+            CloseHandle(phToken)
             Return True
         Catch ex As Exception
             WriteLogServer(ex.ToString)
@@ -103,6 +106,7 @@ Public Class frmSrvChangeLogon
    As [String], ByVal lpszDomain As [String], ByVal lpszPassword As [String], _
    ByVal dwLogonType As Integer, ByVal dwLogonProvider As Integer, _
    ByRef phToken As IntPtr) As Boolean
+    Private Declare Function CloseHandle Lib "kernel32.dll" (ByVal hObject As IntPtr) As Boolean
     ''' <summary>
     ''' Choosing a named account overwrites any typed name with the current Windows user.
     ''' </summary>
@@ -233,7 +237,10 @@ Public Class frmSrvChangeLogon
                     input(6) = "LocalSystem"
                     ' LocalSystem takes no password, so an empty string is passed.
                     input(7) = ""
-                    services.InvokeMethod("Change", input)
+                    Dim changeRet As Object = services.InvokeMethod("Change", input)
+                    If Convert.ToUInt32(changeRet) <> 0 Then
+                        Throw New InvalidOperationException("Win32_Service.Change returned " & changeRet.ToString)
+                    End If
                     ' Windows lets a service interact with the desktop only under LocalSystem, so
                     ' DesktopInteract is turned on only after the switch to LocalSystem. The
                     ' named-account branch below turns it off first.
@@ -263,8 +270,11 @@ Public Class frmSrvChangeLogon
                         services.InvokeMethod("Change", serviceOptions, Nothing)
                     End If
                     input(6) = txtLogonAs.Text.Trim
-                    input(7) = txtPwd.Text.Trim
-                    services.InvokeMethod("Change", input)
+                    input(7) = txtPwd.Text
+                    Dim changeRet As Object = services.InvokeMethod("Change", input)
+                    If Convert.ToUInt32(changeRet) <> 0 Then
+                        Throw New InvalidOperationException("Win32_Service.Change returned " & changeRet.ToString)
+                    End If
                 Catch ex As Exception
                     WriteLogServer(ex.ToString)
                     If show_error = True Then

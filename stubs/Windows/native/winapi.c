@@ -1,7 +1,8 @@
 /*
  * Stands in for the Windows DLL functions the parts call through Declare / DllImport, which do not
- * exist on Linux: shell32 SHFileOperationA / SHFileOperationW, mpr WNetGetConnectionA, kernel32 SetProcessWorkingSetSize,
- * advapi32 LogonUser and user32 IsWindow / ShowWindow / SetForegroundWindow / SetLayeredWindowAttributes.
+ * exist on Linux: shell32 SHFileOperationA / SHFileOperationW, mpr WNetGetConnectionA, kernel32
+ * SetProcessWorkingSetSize / CloseHandle, advapi32 LogonUser and user32 IsWindow / ShowWindow /
+ * SetForegroundWindow / SetLayeredWindowAttributes.
  * Built as libwinapi.so into out/ and reached through Mono's dllmap in each program's .exe.config
  * (see README.md in this folder). Structures follow the parts' own declarations.
  * Errors are returned, and left for Marshal.GetLastWin32Error in errno, as Win32 error codes.
@@ -234,6 +235,13 @@ int SetProcessWorkingSetSize(void *process, int minimum, int maximum)
     (void)process;
     if (minimum != -1 || maximum != -1) { errno = ERROR_NOT_SUPPORTED; return 0; }
     malloc_trim(0);
+    return 1;
+}
+
+/* LogonUser's token here is a number standing for the account: there is nothing to free. */
+int CloseHandle(void *handle)
+{
+    (void)handle;
     return 1;
 }
 
