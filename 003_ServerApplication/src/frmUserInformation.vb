@@ -22,6 +22,8 @@ Public Class frmUserInformation
           ByVal dwLogonType As Integer, ByVal dwLogonProvider As Integer, _
           ByRef phToken As IntPtr) As Boolean
 
+    Private Declare Auto Function CloseHandle Lib "kernel32.dll" (ByVal handle As IntPtr) As Boolean
+
     Private Sub frmUserInformation_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Try
             If chkStatus = True Then
@@ -75,25 +77,30 @@ Public Class frmUserInformation
             End If
             Dim tokenHandle As New IntPtr(0)
             tokenHandle = IntPtr.Zero
+            Dim domainName As String = System.Environment.UserDomainName
             If txtUserName.Text.Trim.Contains("@") Then
-                userName = txtUserName.Text.Trim.Substring(0, txtUserName.Text.Trim.IndexOf("@"))
+                userName = txtUserName.Text.Trim
+                domainName = Nothing
             ElseIf txtUserName.Text.Trim.Contains("\") Then
                 userName = txtUserName.Text.Trim.Substring(txtUserName.Text.Trim.IndexOf("\") + 1)
+                domainName = txtUserName.Text.Trim.Substring(0, txtUserName.Text.Trim.IndexOf("\"))
             Else
                 userName = txtUserName.Text.Trim
             End If
 
-            Dim domainName As String = System.Environment.UserDomainName
-            Dim pwd As String = txtPassword.Text.Trim
+            Dim pwd As String = txtPassword.Text
             Dim returnValue As Boolean = LogonUser(userName, domainName, pwd, 2, 0, tokenHandle)
+            If tokenHandle <> IntPtr.Zero Then CloseHandle(tokenHandle)
             If returnValue = False Then
                 DevExpress.XtraEditors.XtraMessageBox.Show(MainModule.Message("UL1"), ModMain.strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             Else
                 chkStatus = False
                 If status = "WIN2003" Then
-                    Registry.LocalMachine.CreateSubKey("Software\Melranex\TORRIVEL\Server").SetValue("win2003User", txtUserName.Text.Trim)
-                    Registry.LocalMachine.CreateSubKey("Software\Melranex\TORRIVEL\Server").SetValue("win2003pwd", Encrypt(txtPassword.Text.Trim, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192))
+                    Using serverKey As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Melranex\TORRIVEL\Server")
+                        serverKey.SetValue("win2003User", txtUserName.Text.Trim)
+                        serverKey.SetValue("win2003pwd", Encrypt(pwd, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192))
+                    End Using
                 End If
                 Me.DialogResult = Windows.Forms.DialogResult.OK
             End If
