@@ -259,7 +259,7 @@ Module mainMod
         Try
             Select Case ver
                 Case "4.0.1319"
-                    Dim nList As System.Xml.XmlNode = xmlUserSetting.SelectSingleNode("sysidle")
+                    Dim nList As System.Xml.XmlNode = xmlUserSetting.DocumentElement.SelectSingleNode("sysidle")
                     If nList Is Nothing Then
                         Dim RootNode As XmlNode = xmlUserSetting.DocumentElement
                         Dim element As XmlElement = xmlUserSetting.CreateElement("sysidle")
@@ -267,7 +267,7 @@ Module mainMod
                         RootNode.AppendChild(element)
                     End If
 
-                    nList = xmlUserSetting.SelectSingleNode("idleinterval")
+                    nList = xmlUserSetting.DocumentElement.SelectSingleNode("idleinterval")
                     If nList Is Nothing Then
                         Dim RootNode As XmlNode = xmlUserSetting.DocumentElement
                         Dim element As XmlElement = xmlUserSetting.CreateElement("idleinterval")
@@ -277,7 +277,7 @@ Module mainMod
                     ' editXml overwrites the current value whether or not the user changed it.
                     editXml("spcleftright", "190,190", xmlUserSetting)
                 Case "4.5.0515"
-                    Dim nList As System.Xml.XmlNode = xmlUserSetting.SelectSingleNode("ocrlang")
+                    Dim nList As System.Xml.XmlNode = xmlUserSetting.DocumentElement.SelectSingleNode("ocrlang")
                     If nList Is Nothing Then
                         Dim RootNode As XmlNode = xmlUserSetting.DocumentElement
                         Dim element As XmlElement = xmlUserSetting.CreateElement("ocrlang")
@@ -285,7 +285,7 @@ Module mainMod
                         RootNode.AppendChild(element)
                     End If
 
-                    nList = xmlUserSetting.SelectSingleNode("watchfolderfillingsize")
+                    nList = xmlUserSetting.DocumentElement.SelectSingleNode("watchfolderfillingsize")
                     If nList Is Nothing Then
                         Dim RootNode As XmlNode = xmlUserSetting.DocumentElement
                         Dim element As XmlElement = xmlUserSetting.CreateElement("watchfolderfillingsize")
@@ -293,7 +293,7 @@ Module mainMod
                         RootNode.AppendChild(element)
                     End If
                 Case "5.0.0930"
-                    Dim nList As System.Xml.XmlNode = xmlUserSetting.SelectSingleNode("taskinsort")
+                    Dim nList As System.Xml.XmlNode = xmlUserSetting.DocumentElement.SelectSingleNode("taskinsort")
                     If nList Is Nothing Then
                         Dim RootNode As XmlNode = xmlUserSetting.DocumentElement
                         Dim element As XmlElement = xmlUserSetting.CreateElement("taskinsort")
@@ -301,7 +301,7 @@ Module mainMod
                         RootNode.AppendChild(element)
                     End If
 
-                    nList = xmlUserSetting.SelectSingleNode("taskoutsort")
+                    nList = xmlUserSetting.DocumentElement.SelectSingleNode("taskoutsort")
                     If nList Is Nothing Then
                         Dim RootNode As XmlNode = xmlUserSetting.DocumentElement
                         Dim element As XmlElement = xmlUserSetting.CreateElement("taskoutsort")
@@ -309,7 +309,7 @@ Module mainMod
                         RootNode.AppendChild(element)
                     End If
 
-                    nList = xmlUserSetting.SelectSingleNode("taskpersonalsort")
+                    nList = xmlUserSetting.DocumentElement.SelectSingleNode("taskpersonalsort")
                     If nList Is Nothing Then
                         Dim RootNode As XmlNode = xmlUserSetting.DocumentElement
                         Dim element As XmlElement = xmlUserSetting.CreateElement("taskpersonalsort")
@@ -317,7 +317,7 @@ Module mainMod
                         RootNode.AppendChild(element)
                     End If
 
-                    nList = xmlUserSetting.SelectSingleNode("scanner_rightpanel_wd")
+                    nList = xmlUserSetting.DocumentElement.SelectSingleNode("scanner_rightpanel_wd")
                     If nList Is Nothing Then
                         Dim RootNode As XmlNode = xmlUserSetting.DocumentElement
                         Dim element As XmlElement = xmlUserSetting.CreateElement("scanner_rightpanel_wd")
@@ -325,7 +325,7 @@ Module mainMod
                         RootNode.AppendChild(element)
                     End If
 
-                    nList = xmlUserSetting.SelectSingleNode("scanner_leftpanel_wd")
+                    nList = xmlUserSetting.DocumentElement.SelectSingleNode("scanner_leftpanel_wd")
                     If nList Is Nothing Then
                         Dim RootNode As XmlNode = xmlUserSetting.DocumentElement
                         Dim element As XmlElement = xmlUserSetting.CreateElement("scanner_leftpanel_wd")
@@ -336,7 +336,7 @@ Module mainMod
                 Case "5.1.1215"
                     editXml("previewsize", "1170,700,50,25,0", xmlUserSetting)
                 Case "5.5.0726"
-                    Dim nList As System.Xml.XmlNode = xmlUserSetting.SelectSingleNode("scanner_rightpanel_wd")
+                    Dim nList As System.Xml.XmlNode = xmlUserSetting.DocumentElement.SelectSingleNode("scanner_rightpanel_wd")
                     If nList Is Nothing Then
                         Dim RootNode As XmlNode = xmlUserSetting.DocumentElement
                         Dim element As XmlElement = xmlUserSetting.CreateElement("scanner_rightpanel_wd")
@@ -344,7 +344,7 @@ Module mainMod
                         RootNode.AppendChild(element)
                     End If
 
-                    nList = xmlUserSetting.SelectSingleNode("scanner_leftpanel_wd")
+                    nList = xmlUserSetting.DocumentElement.SelectSingleNode("scanner_leftpanel_wd")
                     If nList Is Nothing Then
                         Dim RootNode As XmlNode = xmlUserSetting.DocumentElement
                         Dim element As XmlElement = xmlUserSetting.CreateElement("scanner_leftpanel_wd")
@@ -352,7 +352,7 @@ Module mainMod
                         RootNode.AppendChild(element)
                     End If
 
-                    nList = xmlUserSetting.SelectSingleNode("scan_thumbnailsize")
+                    nList = xmlUserSetting.DocumentElement.SelectSingleNode("scan_thumbnailsize")
                     If nList Is Nothing Then
                         Dim RootNode As XmlNode = xmlUserSetting.DocumentElement
                         Dim element As XmlElement = xmlUserSetting.CreateElement("scan_thumbnailsize")
@@ -360,7 +360,7 @@ Module mainMod
                         RootNode.AppendChild(element)
                     End If
 
-                    nList = xmlUserSetting.SelectSingleNode("import_size")
+                    nList = xmlUserSetting.DocumentElement.SelectSingleNode("import_size")
                     If nList Is Nothing Then
                         Dim RootNode As XmlNode = xmlUserSetting.DocumentElement
                         Dim element As XmlElement = xmlUserSetting.CreateElement("import_size")
@@ -368,7 +368,7 @@ Module mainMod
                         RootNode.AppendChild(element)
                     End If
 
-                    nList = xmlUserSetting.SelectSingleNode("filingarea_left")
+                    nList = xmlUserSetting.DocumentElement.SelectSingleNode("filingarea_left")
                     If nList Is Nothing Then
                         Dim RootNode As XmlNode = xmlUserSetting.DocumentElement
                         Dim element As XmlElement = xmlUserSetting.CreateElement("filingarea_left")
@@ -376,14 +376,14 @@ Module mainMod
                         RootNode.AppendChild(element)
                     End If
 
-                    nList = xmlUserSetting.SelectSingleNode("filingarea_right")
+                    nList = xmlUserSetting.DocumentElement.SelectSingleNode("filingarea_right")
                     If nList Is Nothing Then
                         Dim RootNode As XmlNode = xmlUserSetting.DocumentElement
                         Dim element As XmlElement = xmlUserSetting.CreateElement("filingarea_right")
                         element.InnerText = "196"
                         RootNode.AppendChild(element)
                     End If
-                    nList = xmlUserSetting.SelectSingleNode("pdfviewzoom")
+                    nList = xmlUserSetting.DocumentElement.SelectSingleNode("pdfviewzoom")
                     If nList Is Nothing Then
                         Dim RootNode As XmlNode = xmlUserSetting.DocumentElement
                         Dim element As XmlElement = xmlUserSetting.CreateElement("pdfviewzoom")
@@ -1001,11 +1001,13 @@ Module mainMod
                 ' User XML gets new tags only for these four builds, and only after that build's
                 ' schema step.
                 If arrBuiltVersion(intVer) = "4.0.1319" OrElse arrBuiltVersion(intVer) = "4.5.0515" OrElse arrBuiltVersion(intVer) = "5.1.1215" OrElse arrBuiltVersion(intVer) = "5.5.0726" Then
+                    sql.ConnectionContext.BeginTransaction()
                     If UpdateUserXML(CStr(arrBuiltVersion(intVer))) = False Then
                         sql.ConnectionContext.RollBackTransaction()
                         WriteLogServer("User XML Update failed")
                         ShowUpdateLog()
                     End If
+                    sql.ConnectionContext.CommitTransaction()
                 End If
             Next
             ' True means every remaining build was processed. Most failures never get here,
@@ -1327,8 +1329,8 @@ Module mainMod
         ' and the text. A file over 10,000,000 bytes is deleted and restarted with a version
         ' header. Every error is swallowed, so logging never stops the caller; if the folder is
         ' missing, nothing is written.
+        Dim w As StreamWriter
         Try
-            Dim w As StreamWriter
             If Not File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Melranex\Update_Log.log") Then
                 w = File.CreateText(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Melranex\Update_Log.log")
                 w.WriteLine("[" & Now & "] " & " Software version " & _
@@ -1350,7 +1352,9 @@ Module mainMod
             w.WriteLine(action)
             w.Close()
         Catch ex As Exception
-
+            If Not w Is Nothing Then
+                w.Close()
+            End If
         End Try
     End Sub
 #End Region
@@ -1748,7 +1752,11 @@ Module mainMod
                 End If
 
                 cmd = New SqlCommand
-                sqlServer.AttachDatabase(DBName, fileCollection, AttachOptions.RebuildLog)
+                Try
+                    sqlServer.AttachDatabase(DBName, fileCollection, AttachOptions.RebuildLog)
+                Finally
+                    sqlConn.Dispose()
+                End Try
                 WriteLogServer("DB attached successfully")
                 Return True
             End If
@@ -1891,6 +1899,12 @@ Module mainMod
             WriteLogServer(ex.ToString)
             If show_error Then MessageBox.Show(ex.ToString)
             Return ""
+        Finally
+            If Not objSqlcon Is Nothing Then
+                If objSqlcon.State = ConnectionState.Open Then
+                    objSqlcon.Close()
+                End If
+            End If
         End Try
     End Function
 #End Region
