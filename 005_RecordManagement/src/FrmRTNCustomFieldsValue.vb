@@ -296,7 +296,7 @@ Public Class FrmRTNCustomFieldsValue
                         End If
                         objDB.storeProcedureNonQuery("RTNSETCUSTOMFIELDS", slQuery, slValues)
                         ' In create mode the dialog closes with OK only after this method commits
-                        ' its own transaction. On an exception the error is swallowed and the
+                        ' its own transaction. On an exception the error is logged and the
                         ' dialog stays open.
                         If blnTran = True Then
                             If objDB.blnTran = True Then
@@ -310,6 +310,8 @@ Public Class FrmRTNCustomFieldsValue
                         If objDB.blnTran = True Then
                             If blnTran Then objDB.RollbackTran()
                         End If
+                        WriteLog(Ex.ToString)
+                        If show_error Then XtraMessageBox.Show(Ex.ToString)
                     End Try
                 End If
             Else
@@ -398,9 +400,13 @@ Public Class FrmRTNCustomFieldsValue
                         If objDB.blnTran = True Then
                             If blnTran Then objDB.RollbackTran()
                         End If
+                        WriteLog(Ex.ToString)
+                        If show_error Then XtraMessageBox.Show(Ex.ToString)
+                        arrnew.Clear() : arradd.Clear() : arrrmv.Clear()
+                        Exit Sub
                     End Try
-                    ' These lines follow the inner Try block, so the dialog closes with OK after
-                    ' the update whether or not the procedure call raised an exception.
+                    ' These lines follow the inner Try block, so the dialog closes with OK only
+                    ' after the procedure call completes without an exception.
                     strPropFinal = Trim(txtcustomfield.Text)
                     DialogResult = Windows.Forms.DialogResult.OK
                     Close()
@@ -453,9 +459,9 @@ Public Class FrmRTNCustomFieldsValue
                     Exit Sub
                 End If
                 'check for Duplicate----------- 
-                For intLoop = 0 To lbxValue.Items.Count - 1
+                For intLoop = 0 To lbxValue.ItemCount - 1
                     ' The duplicate check ignores case, using Cl_En for upper-casing.
-                    If Trim(txtValue.Text.ToUpper(Cl_En)) = lbxValue.Items.Item(intLoop).ToString.ToUpper(Cl_En) Then
+                    If Trim(txtValue.Text.ToUpper(Cl_En)) = lbxValue.GetItemText(intLoop).ToUpper(Cl_En) Then
                         XtraMessageBox.Show(String.Format("{0} {1}", My.Resources.Header_Cap_Rejected_Batches, Message("RT38")), strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Information)
                         txtValue.Text = ""
                         txtValue.Focus()
@@ -488,8 +494,8 @@ Public Class FrmRTNCustomFieldsValue
                     Exit Sub
                 End If
                 lbxValue.Enabled = True
-                ' The edited text is written back into the row at the list's selected index.
-                dsCF.Tables(0).Rows(lbxValue.SelectedIndex).Item(2) = Trim(txtValue.Text)
+                ' The edited text is written back into the row of the list's selected item.
+                CType(lbxValue.SelectedItem, DataRowView).Row.Item(2) = Trim(txtValue.Text)
                 txtValue.Text = ""
                 cmdAdd.Text = My.Resources.ButtonCaptionAdd
                 cmdEdit.Text = My.Resources.ButtonCaptionEdit
@@ -642,16 +648,20 @@ Public Class FrmRTNCustomFieldsValue
                         Exit Sub
                     End If
                     'check for Duplicate-----------
-                    For i As Integer = 0 To lbxValue.Items.Count - 1
-                        If Trim(txtValue.Text.ToUpper(Cl_En)) = lbxValue.Items.Item(i).ToString.ToUpper(Cl_En) Then
+                    For i As Integer = 0 To lbxValue.ItemCount - 1
+                        If Trim(txtValue.Text.ToUpper(Cl_En)) = lbxValue.GetItemText(i).ToUpper(Cl_En) Then
                             XtraMessageBox.Show(String.Format("{0} {1}", My.Resources.Header_Cap_Rejected_Batches, Message("RT38")), strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Information)
                             txtValue.Text = ""
                             txtValue.Focus()
                             Exit Sub
                         End If
                     Next
-                    lbxValue.Items.Add(Trim(txtValue.Text))
+                    Dim dr As DataRow = dsCF.Tables(0).NewRow
+                    dr(0) = -99999 : dr(1) = strCFID : dr(2) = Trim(txtValue.Text)
+                    dsCF.Tables(0).Rows.Add(dr)
+                    dsCF.Tables(0).AcceptChanges()
                     txtValue.Text = ""
+                    lbxValue.Refresh()
                 Else
                     lbxValue.Enabled = True
                     If txtValue.Text = "" Then
@@ -659,7 +669,7 @@ Public Class FrmRTNCustomFieldsValue
                         txtValue.Focus()
                         Exit Sub
                     End If
-                    lbxValue.SetItemValue(Trim(txtValue.Text), lbxValue.SelectedIndex)
+                    CType(lbxValue.SelectedItem, DataRowView).Row.Item(2) = Trim(txtValue.Text)
                     txtValue.Text = ""
                     cmdAdd.Text = My.Resources.ButtonCaptionAdd
                     If lbxValue.Focus = False Then
