@@ -88,6 +88,7 @@ Public Class FrmRTNHoldType
                     If IntTran = True And objDB.blnTran = True Then
                         objDB.RollbackTran()
                     End If
+                    Throw
                 End Try
                 Me.DialogResult = DialogResult.OK
                 Me.Close()
