@@ -19,7 +19,7 @@ Public Class FrmRTNRecSerSelect
 
     End Sub
 
-    Private Sub FrmRTNRecSerSelect_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub FrmRTNRecSerSelect_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             FillRecordSeriesTree()
         Catch ex As Exception
@@ -101,7 +101,7 @@ Public Class FrmRTNRecSerSelect
             arrCol(2) = New DataColumn("SERIESTITLE", Type.GetType("System.String"))
             arrCol(3) = New DataColumn("SERIESDESC", Type.GetType("System.String"))
             arrCol(4) = New DataColumn("DURATIONTYPE", Type.GetType("System.String"))
-            arrCol(5) = New DataColumn("DURATION", Type.GetType("System.Int16"))
+            arrCol(5) = New DataColumn("DURATION", Type.GetType("System.Int32"))
             arrCol(6) = New DataColumn("BASEDATEREQUIRED", Type.GetType("System.Boolean"))
             arrCol(7) = New DataColumn("BASEDATELABEL", Type.GetType("System.String"))
             arrCol(8) = New DataColumn("YEARLABEL", Type.GetType("System.String"))
