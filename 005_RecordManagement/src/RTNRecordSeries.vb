@@ -126,9 +126,8 @@ Public Class RTNRecordSeries
             colAr(2) = New System.Data.DataColumn("SERIESTITLE", System.Type.GetType("System.String"))
             colAr(3) = New System.Data.DataColumn("SERIESDESC", System.Type.GetType("System.String"))
             colAr(4) = New System.Data.DataColumn("DURATIONTYPE", System.Type.GetType("System.String"))
-            ' Int16, so a duration above 32767, such as 40000, fails when the selected row is
-            ' copied in.
-            colAr(5) = New System.Data.DataColumn("DURATION", System.Type.GetType("System.Int16"))
+            ' Int32, matching the 32-bit source value and the GetRSDuration property.
+            colAr(5) = New System.Data.DataColumn("DURATION", System.Type.GetType("System.Int32"))
             colAr(6) = New System.Data.DataColumn("BASEDATEREQUIRED", System.Type.GetType("System.Boolean"))
             colAr(7) = New System.Data.DataColumn("BASEDATELABEL", System.Type.GetType("System.String"))
             colAr(8) = New System.Data.DataColumn("YEARLABEL", System.Type.GetType("System.String"))
