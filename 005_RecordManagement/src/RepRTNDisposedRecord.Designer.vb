@@ -201,7 +201,7 @@ Partial Class RepRTNDisposedRecord
     '
     'PageInfoCurrDate
     '
-    Me.PageInfoCurrDate.Format = "{0:H:mm tt MM-dd-yy }"
+    Me.PageInfoCurrDate.Format = "{0:h:mm tt MM-dd-yy }"
     Me.PageInfoCurrDate.LocationFloat = New DevExpress.Utils.PointFloat(602.2081!, 58.29169!)
     Me.PageInfoCurrDate.Name = "PageInfoCurrDate"
     Me.PageInfoCurrDate.Padding = New DevExpress.XtraPrinting.PaddingInfo(2, 2, 0, 0, 100.0!)
