@@ -31,6 +31,7 @@ Public Class frmRTNBatchCriteria
     Private dtCollSeries As DataTable
     Private strCFID As String
     Private strDataType As String
+    Private blnQueryFailed As Boolean = False
     ''' <summary>
     ''' Kept in step with the date editors by their EditValueChanged handlers, so the caller gets
     ''' the range without reading the controls.
@@ -91,7 +92,7 @@ Public Class frmRTNBatchCriteria
                 DefaultCursorSB()
                 ' Setting DialogResult closes the modal dialog. The caller then reads the get*
                 ' properties.
-                DialogResult = System.Windows.Forms.DialogResult.OK
+                If Not blnQueryFailed Then DialogResult = System.Windows.Forms.DialogResult.OK
             End If
         Catch ex As Exception
             WriteLog(ex.ToString)
@@ -158,7 +159,10 @@ Public Class frmRTNBatchCriteria
         Dim strCriteriaText As String = ""
         Dim strCF As String
         Dim strTempQuery As String
+        Dim blnGroupOpen As Boolean = False
+        Dim blnRowParen As Boolean
         Try
+            blnQueryFailed = False
             strSearchFileText = ""
             'Record Series
             If dtCollSeries IsNot Nothing Then
@@ -205,8 +209,9 @@ Public Class frmRTNBatchCriteria
                 For ln As Integer = 0 To gvCustomFieldsSearch.RowCount - 1
                     If Not (gvCustomFieldsSearch.GetRowCellValue(ln, "CFNAME").ToString = "-00" And gvCustomFieldsSearch.GetRowCellValue(ln, "CUSTFIELDVALUE").ToString = My.Resources.Search_Any) Then
                         ' The opening parenthesis for the whole custom field group is written when
-                        ' row 0 is processed. It is closed after the loop.
-                        If ln = 0 Then
+                        ' the first counted row is processed. It is closed after the loop.
+                        If Not blnGroupOpen Then
+                            blnGroupOpen = True
                             If strSearchFileText <> "" Then
                                 strSearchFileText = strSearchFileText & " AND ("
                             Else
@@ -228,12 +233,14 @@ Public Class frmRTNBatchCriteria
                         If strCFValText <> "" Then
                             strCFValText = strCFValText.Replace("'", "''")
                         End If
-                        ' From the second row on, the row's CONDITION (AND/OR) joins it to the
-                        ' earlier text and opens a parenthesis that is closed after the row. Row
-                        ' 0's CONDITION is never used.
+                        ' After the first row that adds text, the row's CONDITION (AND/OR) joins it to the
+                        ' earlier text and opens a parenthesis that is closed after the row. The
+                        ' first counted row's CONDITION is never used.
+                        blnRowParen = False
                         If ln <> 0 Then
                             If strCriteriaText <> "" Then
                                 strCriteriaText = strCriteriaText + " " + strAndOrCondition + " ("
+                                blnRowParen = True
                             End If
                         End If
 
@@ -278,13 +285,13 @@ Public Class frmRTNBatchCriteria
                                 If strCFCriteria.ToUpper(Cl_En) = "IS" Then strCFCriteria = "="
                                 If strCriteriaText = "" Then
                                     ' Appending 'E0' makes ISNUMERIC reject text such as currency
-                                    ' signs or thousands separators that CONVERT(NUMERIC) cannot
+                                    ' signs or thousands separators that CONVERT(FLOAT) cannot
                                     ' read. The CASE keeps CONVERT from running on non-numeric
                                     ' rows, because SQL Server does not promise the order in which
                                     ' AND terms are evaluated.
-                                    strCriteriaText = " (" + Chr(asciVal) + ".CUSTFIELDID='" + strCFName + "' AND ISNUMERIC(" + Chr(asciVal) + ".CUSTFIELDVALUE+'E0')=1 AND 1=CASE WHEN ISNUMERIC(" + Chr(asciVal) + ".CUSTFIELDVALUE+'E0')=1 THEN CASE WHEN CONVERT(NUMERIC," + Chr(asciVal) + ".CUSTFIELDVALUE)" + strCFCriteria + "CONVERT(NUMERIC,'" + strCFValText + "') THEN 1 ELSE 0 END ELSE 0 END)"
+                                    strCriteriaText = " (" + Chr(asciVal) + ".CUSTFIELDID='" + strCFName + "' AND ISNUMERIC(" + Chr(asciVal) + ".CUSTFIELDVALUE+'E0')=1 AND 1=CASE WHEN ISNUMERIC(" + Chr(asciVal) + ".CUSTFIELDVALUE+'E0')=1 THEN CASE WHEN CONVERT(FLOAT," + Chr(asciVal) + ".CUSTFIELDVALUE)" + strCFCriteria + "CONVERT(FLOAT,'" + strCFValText + "') THEN 1 ELSE 0 END ELSE 0 END)"
                                 Else
-                                    strCriteriaText = strCriteriaText + " (" + Chr(asciVal) + ".CUSTFIELDID='" + strCFName + "' AND ISNUMERIC(" + Chr(asciVal) + ".CUSTFIELDVALUE+'E0')=1 AND 1=CASE WHEN ISNUMERIC(" + Chr(asciVal) + ".CUSTFIELDVALUE+'E0')=1 THEN CASE WHEN CONVERT(NUMERIC," + Chr(asciVal) + ".CUSTFIELDVALUE)" + strCFCriteria + "CONVERT(NUMERIC,'" + strCFValText + "') THEN 1 ELSE 0 END ELSE 0 END)"
+                                    strCriteriaText = strCriteriaText + " (" + Chr(asciVal) + ".CUSTFIELDID='" + strCFName + "' AND ISNUMERIC(" + Chr(asciVal) + ".CUSTFIELDVALUE+'E0')=1 AND 1=CASE WHEN ISNUMERIC(" + Chr(asciVal) + ".CUSTFIELDVALUE+'E0')=1 THEN CASE WHEN CONVERT(FLOAT," + Chr(asciVal) + ".CUSTFIELDVALUE)" + strCFCriteria + "CONVERT(FLOAT,'" + strCFValText + "') THEN 1 ELSE 0 END ELSE 0 END)"
                                 End If
                             ElseIf strDtTypeCriteria.ToUpper(Cl_En) = "DATE" Then
                                 blnLinqCF = True
@@ -321,9 +328,9 @@ Public Class frmRTNBatchCriteria
                                 blnCustomFileds = True
                                 If strCFCriteria.ToUpper(Cl_En) = "IS" Then strCFCriteria = "="
                                 If strCriteriaText = "" Then
-                                    strCriteriaText = "ISNUMERIC(" + Chr(asciVal) + ".CUSTFIELDVALUE+'E0')=1 AND 1=CASE WHEN ISNUMERIC(" + Chr(asciVal) + ".CUSTFIELDVALUE+'E0')=1 THEN CASE WHEN CONVERT(NUMERIC," + Chr(asciVal) + ".CUSTFIELDVALUE)" + strCFCriteria + "CONVERT(NUMERIC,'" + strCFValText + "') THEN 1 ELSE 0 END ELSE 0 END"
+                                    strCriteriaText = "ISNUMERIC(" + Chr(asciVal) + ".CUSTFIELDVALUE+'E0')=1 AND 1=CASE WHEN ISNUMERIC(" + Chr(asciVal) + ".CUSTFIELDVALUE+'E0')=1 THEN CASE WHEN CONVERT(FLOAT," + Chr(asciVal) + ".CUSTFIELDVALUE)" + strCFCriteria + "CONVERT(FLOAT,'" + strCFValText + "') THEN 1 ELSE 0 END ELSE 0 END"
                                 Else
-                                    strCriteriaText = strCriteriaText + " ISNUMERIC(" + Chr(asciVal) + ".CUSTFIELDVALUE+'E0')=1 AND 1=CASE WHEN ISNUMERIC(" + Chr(asciVal) + ".CUSTFIELDVALUE+'E0')=1 THEN CASE WHEN CONVERT(NUMERIC," + Chr(asciVal) + ".CUSTFIELDVALUE)" + strCFCriteria + "CONVERT(NUMERIC,'" + strCFValText + "') THEN 1 ELSE 0 END ELSE 0 END"
+                                    strCriteriaText = strCriteriaText + " ISNUMERIC(" + Chr(asciVal) + ".CUSTFIELDVALUE+'E0')=1 AND 1=CASE WHEN ISNUMERIC(" + Chr(asciVal) + ".CUSTFIELDVALUE+'E0')=1 THEN CASE WHEN CONVERT(FLOAT," + Chr(asciVal) + ".CUSTFIELDVALUE)" + strCFCriteria + "CONVERT(FLOAT,'" + strCFValText + "') THEN 1 ELSE 0 END ELSE 0 END"
                                 End If
                             ElseIf strDtTypeCriteria.ToUpper(Cl_En) = "DATE" Then
                                 blnCustomFileds = True
@@ -339,12 +346,12 @@ Public Class frmRTNBatchCriteria
                             intTotalCriteria = intTotalCriteria + 1
                         End If
                         ' Closes the parenthesis opened with this row's AND/OR.
-                        If ln <> 0 Then
+                        If blnRowParen Then
                             strCriteriaText = strCriteriaText + ")"
                         End If
                     End If
                 Next
-                ' Closes the group parenthesis opened on row 0.
+                ' Closes the group parenthesis opened on the first counted row.
                 If strCriteriaText <> "" Then
                     strCriteriaText = strCriteriaText + ")"
                 End If
@@ -424,6 +431,7 @@ Public Class frmRTNBatchCriteria
             getUqerString = strsqlFilequery
             getUqerStringTemp = strTempQuery
         Catch ex As Exception
+            blnQueryFailed = True
             WriteLog(ex.ToString)
             If show_error Then MsgBox(ex.ToString)
         End Try
@@ -770,8 +778,8 @@ Public Class frmRTNBatchCriteria
     Private Sub validate_CFval(ByVal displayvalue As String)
         Try
             Dim dtCFDataType As String
-            If gvCustomFieldsSearch.GetRowCellValue(gvCustomFieldsSearch.FocusedRowHandle, "CFNAME").ToString.ToUpper(Cl_En) <> "ANY" Then
-                dtCFDataType = gvCustomFieldsSearch.GetRowCellValue(gvCustomFieldsSearch.FocusedRowHandle, "CFNAME").ToString.ToUpper(Cl_En)
+            If gvCustomFieldsSearch.GetRowCellValue(gvCustomFieldsSearch.FocusedRowHandle, "CFNAME").ToString.ToUpper(Cl_En) <> "-00" Then
+                dtCFDataType = gvCustomFieldsSearch.GetRowCellValue(gvCustomFieldsSearch.FocusedRowHandle, "CFDATATYPE").ToString.ToUpper(Cl_En)
             Else
                 dtCFDataType = FindDataType(displayvalue).ToUpper(Cl_En)
             End If
@@ -958,7 +966,7 @@ Public Class frmRTNBatchCriteria
                         replkupCFVal.CaseSensitiveSearch = False
                         replkupCFVal.HotTrackItems = True
                         replkupCFVal.NullText = ""
-                        replkupCF.SearchMode = SearchMode.AutoFilter
+                        replkupCFVal.SearchMode = SearchMode.AutoFilter
                         replkupCFVal.ReadOnly = False
                         replkupCFVal.ShowFooter = False
                         replkupCFVal.ShowHeader = False
@@ -1150,7 +1158,7 @@ Public Class frmRTNBatchCriteria
         Dim strSN As String
         Dim strId As String
         Try
-            Dim objSelRecSer As frmRTNRecordSeriesSelect = New frmRTNRecordSeriesSelect
+            Using objSelRecSer As frmRTNRecordSeriesSelect = New frmRTNRecordSeriesSelect
             If objSelRecSer.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 dtCollSeries = objSelRecSer.getCollRecordSeries
                 For l As Integer = 0 To dtCollSeries.Rows.Count - 1
@@ -1165,6 +1173,7 @@ Public Class frmRTNBatchCriteria
                     txtRecSeries.ToolTip = strSN.Substring(0, strSN.Length - 1)
                 End If
             End If
+            End Using
         Catch ex As Exception
             WriteLog(ex.ToString)
             If show_error Then MsgBox(ex.ToString)
