@@ -55,7 +55,7 @@ Partial Class frmRTNBatchWarinng
         Me.AcceptButton = Me.cmdNO
         resources.ApplyResources(Me, "$this")
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi
-        Me.CancelButton = Me.CmdYes
+        Me.CancelButton = Me.cmdNO
         Me.Controls.Add(Me.cmdNO)
         Me.Controls.Add(Me.pnlYearDefinition)
         Me.Controls.Add(Me.CmdYes)
