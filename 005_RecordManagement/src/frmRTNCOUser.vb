@@ -139,9 +139,11 @@ Public Class frmRTNCOUser
                     If bReturn = True AndAlso objDB.blnTran Then
                         objDB.RollbackTran()
                     End If
+                    Throw
                 End Try
             Else
                 XtraMessageBox.Show(Me, Message("RT26"), strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return
             End If
             Me.DialogResult = DialogResult.OK
             Me.Close()
