@@ -105,15 +105,17 @@ Public Class frmRTNCheckInRecord
                             If blnTran = True Then
                                 If objDB.blnTran = True Then objDB.RollbackTran()
                             End If
+                            Throw
                         End Try
                     Else
                         XtraMessageBox.Show(Me, Message("RT25"), strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                        Exit Sub
                     End If
                 Else
                     XtraMessageBox.Show(Me, Message("RT26"), strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Exit Sub
                 End If
-                ' This line is also reached after the RT25 and RT26 messages, so OK does not by
-                ' itself mean the return was saved.
+                ' This line is reached only after the return has been saved.
                 Me.DialogResult = DialogResult.OK
                 Me.Close()
             End If
