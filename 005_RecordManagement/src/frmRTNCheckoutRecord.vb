@@ -97,14 +97,25 @@ Public Class frmRTNCheckoutRecord
         End Try
     End Function
 
+    Private Function RecIdParamList(ByVal arrNames As ArrayList, ByVal arrValues As ArrayList) As String
+        Dim strList As String = ""
+        For i As Integer = 0 To arrRecID.Count - 1
+            arrNames.Add("RECID" & i) : arrValues.Add(CStr(arrRecID(i)))
+            If i > 0 Then strList &= ","
+            strList &= "@RECID" & i
+        Next
+        Return strList
+    End Function
+
     Private Sub cmdSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdOk.Click
         Dim startTrans As Boolean
         Try
             If Checkrequired() = False Then Exit Sub
             If RTNAppRight(RTNRIGHT.CHECKOUTRECORDS) Then
-                ' A record counts as checked out while its CHECKINDATE is null or empty. Only
-                ' arrRecID(0) is tested here, and an empty list throws into the outer Catch.
-                If objDB.cmdExecuteScalar("SELECT COUNT(CR.FILEID) FROM RTNCHECKINOUTRECORD CR WHERE CR.FILEID='" & Replace(CStr(arrRecID(0)), "'", "''") & "' AND (CR.CHECKINDATE IS NULL OR CR.CHECKINDATE ='')") = 0 Then
+                ' A record counts as checked out while its CHECKINDATE is null or empty. Every
+                ' selected ID is tested here, and an empty list throws into the outer Catch.
+                Dim arrIdNames As New ArrayList, arrIdValues As New ArrayList
+                If objDB.cmdExecuteScalar("SELECT COUNT(CR.FILEID) FROM RTNCHECKINOUTRECORD CR WHERE CR.FILEID IN (" & RecIdParamList(arrIdNames, arrIdValues) & ") AND (CR.CHECKINDATE IS NULL OR CR.CHECKINDATE ='')", False, arrIdNames, arrIdValues) = 0 Then
                     Dim strRecColl As String = ""
                     ' IDs are joined with no separator, so "A1" and "B2" are sent as "A1B2".
                     For i As Integer = 0 To arrRecID.Count - 1
@@ -141,12 +152,15 @@ Public Class frmRTNCheckoutRecord
                         If startTrans AndAlso objDB.blnTran = True Then
                             objDB.RollbackTran()
                         End If
+                        Throw
                     End Try
                 Else
                     XtraMessageBox.Show(Me, Message("RT27"), strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    Exit Sub
                 End If
             Else
                 XtraMessageBox.Show(Me, Message("RT26"), strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End If
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Me.Close()
