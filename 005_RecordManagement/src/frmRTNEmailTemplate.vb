@@ -109,6 +109,7 @@ Public Class frmRTNEmailTemplate
                     If blnTran = True AndAlso objDB.blnTran Then
                         objDB.RollbackTran()
                     End If
+                    Throw
                 End Try
 
                 Me.DialogResult = System.Windows.Forms.DialogResult.OK
