@@ -85,6 +85,7 @@ Public Class frmRTNHoldRecord
                                 objDB.RollbackTran()
                             End If
                         End If
+                        Throw
                     End Try
                     arrParam.Clear()
                     arrValue.Clear()
