@@ -384,22 +384,22 @@ Partial Public Class frmRTNNewRecord
 
                 objDB.storeProcedureDataset("GETALL", dsrecords, arrParam, arrValue, "RECORDS", Nothing)
                 txtName.Text = dsrecords.Tables("RECORDS").Rows(0)!FILENAME
-                txtRecDesc.Text = dsrecords.Tables("RECORDS").Rows(0)!FILEDESC
+                txtRecDesc.Text = IIf((dsrecords.Tables("RECORDS").Rows(0)!FILEDESC Is DBNull.Value), "", dsrecords.Tables("RECORDS").Rows(0)!FILEDESC)
                 cmdSaveToRecord.Properties.TextEditStyle = DevExpress.XtraEditors.Controls.TextEditStyles.HideTextEditor
                 ' Shows only the part after the first '>' of NAMEPATH, so NAMEPATH must contain a
                 ' '>'.
                 cmdSaveToRecord.Text = dsrecords.Tables("RECORDS").Rows(0)!NAMEPATH.ToString.Split(">")(1)
-                lkpRecordSeries.Tag = dsrecords.Tables("RECORDS").Rows(0)!SERIESID
-                lkpRecordSeries.EditValue = dsrecords.Tables("RECORDS").Rows(0)!SERIESID
-                txtSeriesDesc.Text = dsrecords.Tables("RECORDS").Rows(0)!SERIESDESC
-                lblBasedate.Text = dsrecords.Tables("RECORDS").Rows(0)!BASEDATELABEL
+                lkpRecordSeries.Tag = IIf((dsrecords.Tables("RECORDS").Rows(0)!SERIESID Is DBNull.Value), "", dsrecords.Tables("RECORDS").Rows(0)!SERIESID)
+                lkpRecordSeries.EditValue = IIf((dsrecords.Tables("RECORDS").Rows(0)!SERIESID Is DBNull.Value), "", dsrecords.Tables("RECORDS").Rows(0)!SERIESID)
+                txtSeriesDesc.Text = IIf((dsrecords.Tables("RECORDS").Rows(0)!SERIESDESC Is DBNull.Value), "", dsrecords.Tables("RECORDS").Rows(0)!SERIESDESC)
+                lblBasedate.Text = IIf((dsrecords.Tables("RECORDS").Rows(0)!BASEDATELABEL Is DBNull.Value), lblBasedate.Text, dsrecords.Tables("RECORDS").Rows(0)!BASEDATELABEL)
 
-                dtEditBasedate.EditValue = dsrecords.Tables("RECORDS").Rows(0)!BASEDATE
+                dtEditBasedate.EditValue = IIf((dsrecords.Tables("RECORDS").Rows(0)!BASEDATE Is DBNull.Value), "", dsrecords.Tables("RECORDS").Rows(0)!BASEDATE)
 
-                txtDispdate.Text = dsrecords.Tables("RECORDS").Rows(0)!DISPOSITIONDATE
+                txtDispdate.Text = IIf((dsrecords.Tables("RECORDS").Rows(0)!DISPOSITIONDATE Is DBNull.Value), "", dsrecords.Tables("RECORDS").Rows(0)!DISPOSITIONDATE)
                 lblRTNDurationValue.Text = dsrecords.Tables("RECORDS").Rows(0)!YEARLABEL.ToString.Trim
-                ' Only HOLDID, HOLDREASON and VOLUME are null-checked here. The earlier columns
-                ' are expected to hold values.
+                ' FILENAME and NAMEPATH are not null-checked here. They are expected to hold
+                ' values.
                 LkpHoldtype.EditValue = IIf((dsrecords.Tables("RECORDS").Rows(0)!HOLDID Is DBNull.Value), "", dsrecords.Tables("RECORDS").Rows(0)!HOLDID)
                 txtHoldReason.Text = IIf((dsrecords.Tables("RECORDS").Rows(0)!HOLDREASON Is DBNull.Value), "", dsrecords.Tables("RECORDS").Rows(0)!HOLDREASON)
                 txtVolume.Text = IIf((dsrecords.Tables("RECORDS").Rows(0)!VOLUME Is DBNull.Value), "", dsrecords.Tables("RECORDS").Rows(0)!VOLUME)
