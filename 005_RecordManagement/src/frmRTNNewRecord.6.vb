@@ -196,6 +196,7 @@ Partial Public Class frmRTNNewRecord
                 ' number, and the outer Catch logs that and skips the update.
                 If txtVolume.Text.Trim = Nothing OrElse txtVolume.Text.Trim = "" OrElse CType(txtVolume.Text.Trim, Double) = 0 Then
                     arrValue.Add(DBNull.Value)
+                    dtrecords.Rows(intRow).Item("VOLUME") = DBNull.Value
                 Else
                     arrValue.Add(txtVolume.Text.Trim)
                     dtrecords.Rows(intRow).Item("VOLUME") = txtVolume.Text.Trim
@@ -403,6 +404,7 @@ Partial Public Class frmRTNNewRecord
                         objDB.RollbackTran()
                     End If
                 End If
+                Throw
             End Try
 
             ' Resets the audit string for the next edit, after it was sent in RECORDLOG.
@@ -451,6 +453,7 @@ Partial Public Class frmRTNNewRecord
                                 objDB.RollbackTran()
                             End If
                         End If
+                        Throw
                     End Try
                     arrColName.Clear()
                     arrValue.Clear()
