@@ -54,6 +54,8 @@ Partial Public Class frmRTNNewRecord
             strParam.Add("FID")
             If blnfromRecMgr = True Then
                 strValue.Add(cmdSaveToRecord.Tag)
+            Else
+                strValue.Add(DBNull.Value)
             End If
             arrParameters.Add(1)
             ArrDatatype.Add(SqlDbType.Char)
@@ -389,16 +391,17 @@ Partial Public Class frmRTNNewRecord
                 End If
 
             Catch objError As Exception
-                ' Only a transaction opened here is rolled back. The exception is not rethrown, so
-                ' the form is still cleared below.
+                ' Only a transaction opened here is rolled back. The exception is rethrown, so
+                ' the outer handler reports it and the form is not cleared.
                 If blnTransaction = True Then
                     If objDB.blnTran Then
                         objDB.RollbackTran()
                     End If
                 End If
+                Throw
             End Try
 
-            ' The fields are reset after every attempt so the form is ready for the next record.
+            ' The fields are reset after a successful save so the form is ready for the next record.
             ClearFiledsValues()
             connWait.Close()
         Catch objError As Exception
