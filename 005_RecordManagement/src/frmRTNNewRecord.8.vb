@@ -155,6 +155,8 @@ Partial Public Class frmRTNNewRecord
             If show_error = True Then
                 XtraMessageBox.Show(ex.ToString)
             End If
+        Finally
+            If frmOpVault IsNot Nothing Then frmOpVault.Dispose()
         End Try
     End Sub
     Private Sub cmdNext_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdNext.Click
@@ -440,6 +442,9 @@ Partial Public Class frmRTNNewRecord
                         If blnOwnLocalTran = True AndAlso objDB.blnTran Then
                             objDB.RollbackTran()
                         End If
+                        WriteLog(ex.ToString)
+                        XtraMessageBox.Show(Me, ex.Message, strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        Exit Sub
                     End Try
 
                 End If
