@@ -149,13 +149,14 @@ Partial Public Class frmRTNRecordManagement
                     e.Handled = True
                 End If
             End If
-            drawBrush.Dispose()
-            drawformat.Dispose()
         Catch ex As Exception
             WriteLog(ex.ToString)
             If show_error Then
                 MessageBox.Show(ex.ToString)
             End If
+        Finally
+            drawBrush.Dispose()
+            drawformat.Dispose()
         End Try
     End Sub
 
