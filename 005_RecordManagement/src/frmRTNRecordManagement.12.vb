@@ -52,7 +52,7 @@ Partial Public Class frmRTNRecordManagement
                 hdrftr.Header.Content.Clear()
                 hdrftr.Header.LineAlignment = BrickAlignment.Center
                 hdrftr.Header.Content.AddRange(New String() {strGridCaption, String.Empty, String.Empty})
-                hdrftr.Footer.Content.AddRange(New String() {My.Resources.Report_Footer, String.Empty, String.Empty})
+                hdrftr.Footer.Content.AddRange(New String() {My.Resources.Report_Footer})
                 hdrftr.Footer.Content.Add(String.Empty)
                 ' The bracketed text is a page-info placeholder that the printing system fills in
                 ' on each page.
@@ -277,15 +277,17 @@ Partial Public Class frmRTNRecordManagement
             arc.Y = r.Top
             path.AddArc(arc, 180, 90)
 
-            If Not e.State = DevExpress.Utils.Drawing.ObjectState.Hot Or Not e.State = DevExpress.Utils.Drawing.ObjectState.Selected Then
+            If Not e.State = DevExpress.Utils.Drawing.ObjectState.Hot AndAlso Not e.State = DevExpress.Utils.Drawing.ObjectState.Selected Then
                 Dim br1 As LinearGradientBrush = New LinearGradientBrush(e.Bounds, Color.White, bordercolor, 90.0F, True)
                 e.Graphics.FillPath(br, path)
+                br1.Dispose()
             End If
 
             ' The outline is drawn after the fill so the fill does not cover it.
             e.Graphics.DrawPath(pnbr, path)
             pnbr.Dispose()
             br.Dispose()
+            path.Dispose()
 
         End Sub
 
