@@ -59,16 +59,23 @@ Partial Public Class frmRTNRecordManagement
             ' Only a result of "-1" counts as not belonging to group GR0001; any other returned
             ' value sets blnIsAdmin. Single quotes in the ID are doubled so a name such as O'Neil
             ' stays inside one SQL string literal.
-            If CStr(objDB.cmdExecuteScalar(String.Format("SELECT USERID FROM USERGROUP WHERE USERID='{0}' AND GROUPID='GR0001'", Replace(strUserId, "'", "''")), False)) <> "-1" Then
-                blnIsAdmin = True
-            Else
+            Try
+                If CStr(objDB.cmdExecuteScalar(String.Format("SELECT USERID FROM USERGROUP WHERE USERID='{0}' AND GROUPID='GR0001'", Replace(strUserId, "'", "''")), False)) <> "-1" Then
+                    blnIsAdmin = True
+                Else
+                    blnIsAdmin = False
+                End If
+            Catch exAdmin As Exception
+                WriteLog(exAdmin.ToString)
                 blnIsAdmin = False
-            End If
+            End Try
             InitializeComponent()
             Me.Text = strDVTitleRetnetion
-            ' This collection is shared across the process, so every form built through this
-            ' constructor adds one more registrator to it.
-            DevExpress.XtraTab.Registrator.PaintStyleCollection.DefaultPaintStyles.Add(New CustomSkinViewInfoRegistrator)
+            ' This collection is shared across the process, so the registrator is added to it
+            ' only once.
+            If Not IsCustomSkinRegistered() Then
+                DevExpress.XtraTab.Registrator.PaintStyleCollection.DefaultPaintStyles.Add(New CustomSkinViewInfoRegistrator)
+            End If
             ' Runs after InitializeComponent so the controls already exist and repaint with the
             ' registered tab style.
             LookAndFeelHelper.ForceDefaultLookAndFeelChanged()
@@ -79,6 +86,13 @@ Partial Public Class frmRTNRecordManagement
             End If
         End Try
     End Sub
+
+    Private Shared Function IsCustomSkinRegistered() As Boolean
+        For Each reg As Object In DevExpress.XtraTab.Registrator.PaintStyleCollection.DefaultPaintStyles
+            If TypeOf reg Is CustomSkinViewInfoRegistrator Then Return True
+        Next
+        Return False
+    End Function
 
     'Load the Form
     Private Sub frmRTNRecordManagement_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
