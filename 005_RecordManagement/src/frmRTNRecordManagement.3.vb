@@ -89,6 +89,7 @@ Partial Public Class frmRTNRecordManagement
                         XtraMessageBox.Show(Message("RT68"), strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     End If
                 End If
+                frmOpVault.Dispose()
                 ' The header is cleared whether the dialog was confirmed or cancelled.
                 lblHeaderValue.Text = ""
             Else
