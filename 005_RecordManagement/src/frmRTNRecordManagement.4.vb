@@ -216,8 +216,8 @@ Partial Public Class frmRTNRecordManagement
                 frmcheckin.ShowDialog()
                 If frmcheckin.DialogResult = DialogResult.OK Then
                     For i As Integer = 0 To introws.Count - 1
-                        ' After check-in, the rows get 1 while the button Tag becomes 2.
-                        gvRecordsSearch.SetRowCellValue(introws(i), "CHECKOUTUSER", 1)
+                        ' After check-in, the rows get 2, the same value as the button Tag.
+                        gvRecordsSearch.SetRowCellValue(introws(i), "CHECKOUTUSER", 2)
                         gvRecordsSearch.SetRowCellValue(introws(i), "ICON", 1)
                     Next
                     cmdCOCIRecord.Text = My.Resources.Cmd_Cap_CheckOut
@@ -307,9 +307,11 @@ Partial Public Class frmRTNRecordManagement
             If tpSearchRecords.Tag = "SR" Then
                 Dim editrecordform As New frmRTNNewRecord("S", 0, True, gvRecordsSearch.GetFocusedRowCellValue("FILEID"), 2, dttResultrecord, gvRecordsSearch.FocusedRowHandle, strfileid, False)
                 editrecordform.ShowDialog()
+                editrecordform.Dispose()
             ElseIf tpSearchRecords.Tag = 50 Then
                 Dim editrecordform As New frmRTNNewRecord("S", 3, True, gvRecordsSearch.GetFocusedRowCellValue("FILEID"), 2, dttResultrecord, gvRecordsSearch.FocusedRowHandle, strfileid, False)
                 editrecordform.ShowDialog()
+                editrecordform.Dispose()
             End If
 
             strfileid.Clear()
