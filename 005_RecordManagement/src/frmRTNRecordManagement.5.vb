@@ -331,10 +331,12 @@ Partial Public Class frmRTNRecordManagement
 							End If
 						Catch ex As Exception
 							' Only a transaction opened here is rolled back, and the error is
-							' neither logged nor shown.
+							' logged and reported.
 							If blnTran AndAlso objDB.blnTran Then
 								objDB.RollbackTran()
 							End If
+							WriteLog(ex.ToString)
+							If show_error Then XtraMessageBox.Show(ex.ToString)
 						End Try
 					End If
 				End If
