@@ -34,7 +34,7 @@ Partial Public Class frmRTNRecordManagement
                     ' minus one is below the upper value plus one. With 5 and 4 this holds at
                     ' once, giving 4 and 5. With 8 and 4 it holds on the third pass (6 and 6),
                     ' giving 5 and 7.
-                    For intcount As Integer = 1 To gvCustomFields.RowCount
+                    For intcount As Integer = 1 To gvCustomFields.RowCount + Math.Abs(orderNo - oldorderNo)
                         If orderNo - 1 < oldorderNo + 1 Then
                             Dim blnBegin As Boolean
                             Try
@@ -60,6 +60,7 @@ Partial Public Class frmRTNRecordManagement
                                 If blnBegin AndAlso objDB.blnTran Then
                                     objDB.RollbackTran()
                                 End If
+                                Throw
                             End Try
                             Exit For
                         End If
@@ -112,7 +113,7 @@ Partial Public Class frmRTNRecordManagement
                     Dim intnewFocused As Integer = gvCustomFields.FocusedRowHandle + 1
                     Dim orderNo As Integer = gvCustomFields.GetFocusedRowCellValue("CFORDER")
                     Dim oldorderNo As Integer = gvCustomFields.GetRowCellValue(gvCustomFields.FocusedRowHandle + 1, "CFORDER")
-                    For intcount As Integer = 1 To gvCustomFields.RowCount
+                    For intcount As Integer = 1 To gvCustomFields.RowCount + Math.Abs(oldorderNo - orderNo)
 
                         ' The gap is narrowed from both ends here too. With 4 and 5 the focused
                         ' row gets 5 and the next row gets 4. With 4 and 8 the rows end as 7 and
@@ -138,6 +139,7 @@ Partial Public Class frmRTNRecordManagement
                                 If blnBegin AndAlso objDB.blnTran Then
                                     objDB.RollbackTran()
                                 End If
+                                Throw
                             End Try
                             Exit For
                         End If
@@ -444,6 +446,7 @@ Partial Public Class frmRTNRecordManagement
                         If blnBegin AndAlso objDB.blnTran Then
                             objDB.RollbackTran()
                         End If
+                        Throw
                     End Try
                 End If
             Else
