@@ -203,6 +203,7 @@ Partial Public Class frmRTNRecordManagement
                         If blnTran AndAlso objDB.blnTran Then
                             objDB.RollbackTran()
                         End If
+                        Throw
                     End Try
                 End If
             Else
