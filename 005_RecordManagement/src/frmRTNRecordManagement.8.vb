@@ -18,14 +18,15 @@ Partial Public Class frmRTNRecordManagement
             If ModRecordMgmt.RTNAppRight(ModRecordMgmt.RTNRIGHT.CHECKOUTRECORDS) = True Then
                 frmAddCOUser.ShowDialog()
                 Disply_RTNCOUsers()
-                ' The dialog is disposed only after the list has been reloaded.
-                frmAddCOUser.Dispose()
             Else
                 XtraMessageBox.Show(Me, Message("RT26"), strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End If
         Catch ex As Exception
             WriteLog(ex.ToString)
             If show_error = True Then MessageBox.Show(ex.ToString)
+        Finally
+            ' The dialog is disposed on every path, including after the list has been reloaded.
+            frmAddCOUser.Dispose()
         End Try
     End Sub
 
@@ -98,6 +99,7 @@ Partial Public Class frmRTNRecordManagement
                             End If
 
                         End If
+                        Throw
                     End Try
                 End If
             Else
@@ -112,8 +114,8 @@ Partial Public Class frmRTNRecordManagement
 
     Private Sub chkCOEmailReminder_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkCOEmailReminder.CheckedChanged
         Try
+            If blnCosettings = True Then Exit Sub
             If ModRecordMgmt.RTNAppRight(ModRecordMgmt.RTNRIGHT.CHECKOUTRECORDS) = True Then
-                If blnCosettings = True Then Exit Sub
 
                 If chkCOEmailReminder.Checked = True Then
                     If SMTPSettings.EnableEmailAlerts = False Then
