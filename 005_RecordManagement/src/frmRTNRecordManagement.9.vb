@@ -71,6 +71,8 @@ Partial Public Class frmRTNRecordManagement
                                         objDB.RollbackTran()
                                     End If
                                 End If
+                                DVCommon.ModMain.WriteLog(ex.ToString)
+                                XtraMessageBox.Show(Me, ex.Message, DVCommon.ModMain.strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Error)
                             End Try
                         End If
 
@@ -219,6 +221,8 @@ Partial Public Class frmRTNRecordManagement
                                 objDB.RollbackTran()
                             End If
                         End If
+                        DVCommon.ModMain.WriteLog(ex.ToString)
+                        XtraMessageBox.Show(Me, ex.Message, DVCommon.ModMain.strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
 
@@ -372,7 +376,7 @@ Partial Public Class frmRTNRecordManagement
 
                 ' Nothing is written unless this dialog returns OK. It is disposed whether or not
                 ' it returns OK.
-                Dim cb As New frmRTNCreateBatch()
+                Using cb As New frmRTNCreateBatch()
                 cb.ShowDialog()
                 If cb.DialogResult = Windows.Forms.DialogResult.OK Then
                     ' arrParam and arrValue are shared by the whole form and are paired by
@@ -468,8 +472,8 @@ Partial Public Class frmRTNRecordManagement
                             blnNewTran = False
                         End If
 
-                        ' A failure here is rolled back and not rethrown, so the outer handler
-                        ' neither logs nor shows it.
+                        ' A failure here is rolled back, then logged and shown by the Catch
+                        ' below; it is not rethrown.
                         objDB.storeProcedureNonQuery("RTNCREATEBATCH", arrParam, arrValue)
                         If blnNewTran = True Then
                             If objDB.blnTran = True Then
@@ -485,9 +489,11 @@ Partial Public Class frmRTNRecordManagement
                                 objDB.RollbackTran()
                             End If
                         End If
+                        DVCommon.ModMain.WriteLog(ex.ToString)
+                        XtraMessageBox.Show(Me, ex.Message, DVCommon.ModMain.strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
-                cb.Dispose()
+                End Using
             Else
                 XtraMessageBox.Show(Message("RTN26"), DVCommon.ModMain.strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
