@@ -239,14 +239,15 @@ Public Class frmRTNRecordSeries
                         End If
 
                     Catch ex As Exception
-                        ' Rollback and logging happen only when this call began the transaction.
+                        ' Rollback happens only when this call began the transaction.
                         If blnBegin = True AndAlso objDB.blnTran = True Then
                             objDB.RollbackTran()
-                            WriteLog(ex.ToString)
-                            If show_error = True Then
-                                XtraMessageBox.Show(ex.ToString)
-                            End If
                         End If
+                        WriteLog(ex.ToString)
+                        If show_error = True Then
+                            XtraMessageBox.Show(ex.ToString)
+                        End If
+                        Exit Sub
                     End Try
 
                     ' Tag 2 closes the dialog after saving. In either case the fields are then
@@ -360,7 +361,7 @@ Public Class frmRTNRecordSeries
 
             ChkAllowDateEdit.CheckState = CheckState.Unchecked
             chkRequired.CheckState = CheckState.Unchecked
-            LkpDurationType.EditValue = ""
+            LkpDurationType.ItemIndex = 0
             Me.tknProfPropList.Properties.Tokens.Clear()
             Me.tknProfPropList.EditValue = ""
 
