@@ -48,6 +48,7 @@ Public Class frmRTNRecordSeriesSelect
 
     Private _SetCheckMark As Boolean = True
     Private _getSeriesID As String
+    Private checkWalkFailed As Boolean
 
     ''' <summary>
     ''' Stays All unless the constructor that takes a mode is used.
@@ -194,7 +195,9 @@ Public Class frmRTNRecordSeriesSelect
                 dtRecSeries.Clear()
                 ' Only descendants of the first top-level node are walked, and that node itself is
                 ' never added.
+                checkWalkFailed = False
                 CheckNode(trvRecordSeries.Nodes.FirstNode)
+                If checkWalkFailed Then Exit Sub
                 getCollRecordSeries = dtRecSeries
             End If
             Me.DialogResult = Windows.Forms.DialogResult.OK
@@ -222,6 +225,7 @@ Public Class frmRTNRecordSeriesSelect
             Next
 
         Catch ex As Exception
+            checkWalkFailed = True
             WriteLog(ex.ToString)
             If show_error Then
                 DevExpress.XtraEditors.XtraMessageBox.Show(ex.ToString)
