@@ -252,7 +252,7 @@ Public Class frmRTNViewBatch
                             ' the first value wins. Columns added above start as DBNull for every
                             ' row.
                             If rw1.Item(CFrow.Item("CFNAME")) Is DBNull.Value Then
-                                rw1.Item(CFrow.Item("CFNAME")) = IIf(CFrow.Item("CFNAME").ToString.Trim = "", DBNull.Value, CFrow.Item("CUSTFIELDVALUE"))
+                                rw1.Item(CFrow.Item("CFNAME")) = IIf(CFrow.Item("CUSTFIELDVALUE").ToString.Trim = "", DBNull.Value, CFrow.Item("CUSTFIELDVALUE"))
                             End If
                         Next
                     End If
@@ -459,11 +459,12 @@ Public Class frmRTNViewBatch
             dt = objDB.storeProcedureDataTable("RTNGETRECORD", arrParam, arrValue, Nothing)
             ' When the procedure returns no rows for this record and user, no form opens.
             If dt.Rows.Count = 0 Then Exit Sub
-            For i As Integer = 0 To dt.Rows.Count - 1
+            For i As Integer = 0 To gvBatch.DataRowCount - 1
                 dr.Add(gvBatch.GetRowCellValue(i, "FILEID"))
             Next
             Dim RT_NewRecord As New frmRTNNewRecord("S", 3, True, gvBatch.GetFocusedRowCellValue("FILEID"), 2, dt, gvBatch.FocusedRowHandle, dr, False)
             RT_NewRecord.ShowDialog()
+            RT_NewRecord.Dispose()
             ' The batch is reloaded after the record form closes, which rebinds the grid and
             ' reapplies the column settings.
             Fill_ViewBatch()
@@ -504,13 +505,14 @@ Public Class frmRTNViewBatch
                         XtraMessageBox.Show(Message("RT26"), strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Stop)
                         Exit Sub
                     Else
-                        Dim dsp As New FrmMessageDisposeBatch
+                        Using dsp As New FrmMessageDisposeBatch
                         ' Only a Yes from the dispose dialog continues. Its notes are read
                         ' afterwards and are sent only for a dispose.
                         If dsp.ShowDialog() <> Windows.Forms.DialogResult.Yes Then
                             Exit Sub
                         End If
                         disposeNote = dsp.getDisposeNotes()
+                        End Using
                     End If
 
             End Select
@@ -563,6 +565,8 @@ Public Class frmRTNViewBatch
                             objDB.RollbackTran()
                         End If
                     End If
+                    WriteLog(ex.ToString)
+                    XtraMessageBox.Show(ex.Message, strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
                 ' arrParam and arrValue are shared lists, so they are cleared after every call.
                 arrParam.Clear()
@@ -657,9 +661,12 @@ Public Class frmRTNViewBatch
             link1.Margins.Bottom = 75
             link1.PrintingSystem = printingSystem1
             link1.CreateDocument()
-            link1.ShowPreview()
+            link1.ShowPreviewDialog()
             view.RestoreLayoutFromStream(str)
             str.Seek(0, System.IO.SeekOrigin.Begin)
+            phf.Header.Font.Dispose()
+            link1.Dispose()
+            printingSystem1.Dispose()
         Catch ex As Exception
             WriteLog(ex.ToString)
             If show_error = True Then
@@ -875,6 +882,8 @@ Public Class frmRTNViewBatch
                                 objDB.RollbackTran()
                             End If
                         End If
+                        WriteLog(ex.ToString)
+                        XtraMessageBox.Show(ex.Message, strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                     arrParam.Clear()
                     arrValue.Clear()
