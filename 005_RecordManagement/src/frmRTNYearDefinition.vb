@@ -41,7 +41,7 @@ Public Class frmRTNYearDefinition
             txtYearLable.Text = strYearlable
             If intSaveMode = "1" Then
                 dtStartdate.EditValue = New Date(Today.Year, 1, 1)
-                dtEnddate.EditValue = New Date(Today.Year + 1, 12, 31)
+                dtEnddate.EditValue = New Date(Today.Year, 12, 31)
             Else
                 ' Assigning the start date raises EditValueChanged, which derives an end date. The
                 ' stored end date is assigned next, so it is the value shown.
@@ -156,6 +156,10 @@ Public Class frmRTNYearDefinition
                             If objDB.blnTran = True Then
                                 objDB.RollbackTran()
                             End If
+                        End If
+                        WriteLog(exT.ToString)
+                        If show_error = True Then
+                            XtraMessageBox.Show(exT.ToString)
                         End If
                     End Try
                 End If
