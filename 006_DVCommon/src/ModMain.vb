@@ -240,7 +240,9 @@ Public Module ModMain
             log.WriteLine(action)
             log.Close()
         Catch ex As Exception
-
+            If Not log Is Nothing Then
+                log.Close()
+            End If
         End Try
     End Sub
 
@@ -268,7 +270,9 @@ Public Module ModMain
             log.Close()
 
         Catch ex As Exception
-
+            If Not log Is Nothing Then
+                log.Close()
+            End If
         End Try
     End Sub
 
