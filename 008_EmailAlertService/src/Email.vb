@@ -218,6 +218,7 @@ Public Class Email
                         clsparasvalues.Add(dt.Rows(i).Item("FREQUENCYTIME").ToString())
                         objDB.storeProcedureNonQuery("UPDATEEMAILALERTSETTING", clsparas, clsparasvalues)
                     Catch ex As Exception
+                        WriteLogServer(ex.ToString())
                     End Try
                     clsparas.Clear()
                     clsparasvalues.Clear()
@@ -589,9 +590,11 @@ Public Class Email
         If blnReadEmailInQueue = True Then
             Try
                 blnReadEmailInQueue = False
-                If Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", False).GetValue("SMTPChanged") = "TRUE" Then
+                If GetServerRegValue("SMTPChanged") = "TRUE" Then
                     RefreshEmailAlertFlags()
-                    Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True).SetValue("SMTPChanged", "FALSE")
+                    Using regKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", True)
+                        regKey.SetValue("SMTPChanged", "FALSE")
+                    End Using
                 End If
                 If SMTPSettings.EnableEmailAlerts = True Then
                     objDB.OpenConnection()
@@ -616,6 +619,7 @@ Public Class Email
         If blnCheckdownService Then
             Try
                 blnCheckdownService = False
+                If docsOCR IsNot Nothing Then docsOCR.Dispose()
                 docsOCR = New ServiceController("MelranexOCRSB")
                 docsOCR.Refresh()
                 ' OCR service
@@ -624,7 +628,7 @@ Public Class Email
                 End If
                 If blnOCRservice = False AndAlso (docsOCR.Status = ServiceControllerStatus.Stopped) Then
                     Try
-                        If Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SendServiceAlert").ToString().ToUpper(Cl) = "TRUE" AndAlso Convert.ToBoolean(objDB.cmdExecuteScalar("SELECT TAGVAL FROM SERVERSETTINGS WHERE TAGNAME='SERVICEDOWN'", False)) = True Then
+                        If GetServerRegValue("SendServiceAlert").ToString().ToUpper(Cl) = "TRUE" AndAlso Convert.ToBoolean(objDB.cmdExecuteScalar("SELECT TAGVAL FROM SERVERSETTINGS WHERE TAGNAME='SERVICEDOWN'", False)) = True Then
                             'service is down
                             'alert
                             SendServiceDownEmail(My.Resources.DVOCR_Service)
@@ -635,6 +639,7 @@ Public Class Email
                         WriteLogServer(ex.ToString())
                     End Try
                 End If
+                If docsFileServer IsNot Nothing Then docsFileServer.Dispose()
                 docsFileServer = New ServiceController("MelranexFileServer")
                 docsFileServer.Refresh()
                 ' File server service
@@ -643,7 +648,7 @@ Public Class Email
                 End If
                 If blnFileServerService = False AndAlso (docsFileServer.Status = ServiceControllerStatus.Stopped) Then
                     Try
-                        If Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SendServiceAlert").ToString().ToUpper(Cl) = "TRUE" AndAlso Convert.ToBoolean(objDB.cmdExecuteScalar("SELECT TAGVAL FROM SERVERSETTINGS WHERE TAGNAME='SERVICEDOWN'", False)) = True Then
+                        If GetServerRegValue("SendServiceAlert").ToString().ToUpper(Cl) = "TRUE" AndAlso Convert.ToBoolean(objDB.cmdExecuteScalar("SELECT TAGVAL FROM SERVERSETTINGS WHERE TAGNAME='SERVICEDOWN'", False)) = True Then
                             'service is down
                             'alert
                             SendServiceDownEmail(My.Resources.DVServer_service)
@@ -665,10 +670,11 @@ Public Class Email
                     sqlcon.Close()
                     blnDBservice = False
                 Catch ex As Exception
+                    sqlcon.Close()
                     WriteLogServer(ex.ToString())
                     'DB down
                     'alert
-                    If Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SendServiceAlert").ToString().ToUpper(Cl) = "TRUE" AndAlso blnDBservice = False Then
+                    If GetServerRegValue("SendServiceAlert").ToString().ToUpper(Cl) = "TRUE" AndAlso blnDBservice = False Then
                         SendServiceDownEmail(My.Resources.DVSQL_Service)
 
                         blnDBservice = True
@@ -683,6 +689,11 @@ Public Class Email
     End Sub
     Private Function HtmlText(ByVal value As Object) As String
         Return System.Net.WebUtility.HtmlEncode(String.Empty & value)
+    End Function
+    Private Function GetServerRegValue(ByVal name As String) As Object
+        Using regKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server", False)
+            Return regKey.GetValue(name)
+        End Using
     End Function
     Private Sub SendServiceDownEmail(ByVal ServiceType As String)
         Try
