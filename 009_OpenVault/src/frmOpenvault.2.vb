@@ -442,13 +442,13 @@ Partial Public Class frmOpenvault
             ' Generate decryptor from the existing key bytes and initialization 
             ' vector. Key size will be defined based on the number of the key 
             ' bytes.
-            Dim decryptor As ICryptoTransform = symmetricKey.CreateDecryptor(keyBytes, Encoding.ASCII.GetBytes(initVector))
+            Using decryptor As ICryptoTransform = symmetricKey.CreateDecryptor(keyBytes, Encoding.ASCII.GetBytes(initVector))
 
             ' Define memory stream which will be used to hold encrypted data.
-            Dim memoryStream As New MemoryStream(cipherTextBytes)
+            Using memoryStream As New MemoryStream(cipherTextBytes)
 
             ' Define the cryptographic stream used to read the decrypted data.
-            Dim cryptoStream As New CryptoStream(memoryStream, _
+            Using cryptoStream As New CryptoStream(memoryStream, _
                                                  decryptor, _
                                                  CryptoStreamMode.Read)
 
@@ -473,6 +473,9 @@ Partial Public Class frmOpenvault
 
             ' Return decrypted string.
             Decrypt = plainText
+            End Using
+            End Using
+            End Using
         Catch ex As Exception
             DVCommon.ModMain.WriteLog(ex.ToString)
             ' The full exception text reaches the user only when show_error is set. It is logged
