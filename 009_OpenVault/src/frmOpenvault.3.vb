@@ -246,7 +246,7 @@ Partial Public Class frmOpenvault
             img = New Icon(strm)
             ' With I_pos 3, rtn.ico lands at image index 3, and "DVRTN" at array index 3 marks it.
             imgMainList.Images.Add(img)
-            iconCombo.Items.AddRange(New DevExpress.XtraEditors.Controls.ImageComboBoxItem() {New DevExpress.XtraEditors.Controls.ImageComboBoxItem("", I_pos + 1, I_pos + 1)})
+            iconCombo.Items.AddRange(New DevExpress.XtraEditors.Controls.ImageComboBoxItem() {New DevExpress.XtraEditors.Controls.ImageComboBoxItem("", I_pos, I_pos)})
             IconArrayMain.Add("DVRTN")
             arrParam = New ArrayList
             arrValue = New ArrayList
