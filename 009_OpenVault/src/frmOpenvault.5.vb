@@ -50,15 +50,17 @@ Partial Public Class frmOpenvault
                 strnamepath2 = strFullPath.Substring(strFullPath.LastIndexOf("\") + 1)
 
                 If strSecurityId = Nothing Then
+                    Dim ndSelectedNode As TreeListNode = trvDir.FocusedNode
                     blndra = False
                     FillDrawerFolders(strfolname, strnamepath2)
                     imgcmbDir.Properties.Items.RemoveAt(1)
                     imgcmbDir.Properties.Items.AddRange(New ImageComboBoxItem() {New DevExpress.XtraEditors.Controls.ImageComboBoxItem(strnamepath2, strnamepath2, intIcon)})
                     imgcmbDir.SelectedIndex = 1
-                    Dim ndSelectedNode As TreeListNode = trvDir.FocusedNode
                     trvDir.DeleteNode(trvDir.FocusedNode)
                     Me.trvDir.SetFocusedNode(ndSelectedNode)
                     ndSelected = ndSelectedNode
+                    myNode = ndSelectedNode
+                    node1 = ndSelectedNode
                 Else
                     blndra = True
                     FillDrawerFolders(strfolname, strnamepath2, strSecurityId)
@@ -291,9 +293,9 @@ Partial Public Class frmOpenvault
                     dsFiles = objDB.storeProcedureDataset("FILLFOLDERFILES", arrParam, arrValue)
                     arrValue = Nothing
                     arrParam = Nothing
-                    ' Lets pending window messages run, so other handlers can fire before the list
-                    ' is refilled.
-                    Application.DoEvents()
+                    ' The form is repainted without processing input, so no other handler runs
+                    ' before the list is refilled.
+                    Me.Update()
                     lvdrfl.BeginUpdate()
                     Dim strsize As String
                     Dim lstvwitem_files As New List(Of ListViewItem)
