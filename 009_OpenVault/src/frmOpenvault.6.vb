@@ -144,7 +144,7 @@ Partial Public Class frmOpenvault
                     lvdrfl.Items.AddRange(arrDirectory.ToArray)
                     lvdrfl.EndUpdate()
 
-                    btnUp.Enabled = True
+                    btnUp.Enabled = Not i = 10
                     objDB.sqlcmd.Dispose()
                 Else
                     If blnIsNewFile Then
@@ -198,10 +198,10 @@ Partial Public Class frmOpenvault
                                     If strSize.Substring(0, 1) = "0" Then
                                         strSize = "1 KB"
                                     End If
-                                    ' Pending window messages are processed for each file row,
-                                    ' so other UI handlers can run while this loop is still
+                                    ' The form is repainted for each file row without processing
+                                    ' input, so no other UI handler runs while this loop is still
                                     ' filling the list.
-                                    Application.DoEvents()
+                                    Me.Update()
                                     lvi.ImageIndex = GetIconIDX(imgMainList, IO.Path.GetExtension(ds.Tables(0).Rows(L)("FNAME").ToString))
 
 
@@ -262,8 +262,8 @@ Partial Public Class frmOpenvault
                 btnOk.Enabled = False
                 btnCreateLink.Enabled = False
                 If lvdrfl.SelectedItems.Count = 1 Then
-                    If lvdrfl.Items(0).Selected Then
-                        lvdrfl.Items(0).Selected = False
+                    If lvdrfl.SelectedItems(0).Selected Then
+                        lvdrfl.SelectedItems(0).Selected = False
                     End If
                 ElseIf lvdrfl.SelectedItems.Count > 1 Then
                     For i As Int16 = 0 To lvdrfl.Items.Count - 1
@@ -608,7 +608,10 @@ Partial Public Class frmOpenvault
 
             Dim StrArray() As String
             Dim intArray As Int16
-            Dim objshortcutv As Object = Registry.CurrentUser.OpenSubKey("SOFTWARE\MELRANEX\DVSB", True).GetValue("shortcut")
+            Dim objshortcutv As Object
+            Using keyShortcut As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\MELRANEX\DVSB", True)
+                objshortcutv = keyShortcut.GetValue("shortcut")
+            End Using
             ' Entries are separated by "@". "DV" stands for the root, and any other entry is
             ' used only if it is exactly 10 characters and the user has READ on it.
             StrArray = objshortcutv.Split("@")
@@ -625,7 +628,7 @@ Partial Public Class frmOpenvault
                             dt = objDB.cmdDataTable("SELECT FOLDERNAME,ICONID FROM FOLDERSTRUCTURE WHERE FOLDERID='" & StrArray(intArray).ToString.Replace("'", "''") & "' AND FOLDERDELETEFLAG='N'")
 
                             ' A folder named "-1" is not added as a shortcut.
-                            If dt.Rows(0).Item("FOLDERNAME") <> "-1" Then
+                            If dt.Rows.Count > 0 AndAlso dt.Rows(0).Item("FOLDERNAME") <> "-1" Then
                                 FillShortCut(dt.Rows(0).Item("FOLDERNAME"), StrArray(intArray), IconArrayMain.IndexOf("AUM" & dt.Rows(0).Item("ICONID")))
                             End If
                         Else
