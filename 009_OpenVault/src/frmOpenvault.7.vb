@@ -60,10 +60,12 @@ Partial Public Class frmOpenvault
             XMLFlags.editXml("shortcut", CStr(itemShortcut.Tag), True)
             'add shortcuts to the registry key shortcuts
             Dim strShortcutToAdd As String
-            strShortcutToAdd = CStr(Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\MELRANEX\DVSB", True).GetValue("shortcut"))
+            Using regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\MELRANEX\DVSB", True)
+            strShortcutToAdd = CStr(regKey.GetValue("shortcut"))
             ' The registry value is an "@"-separated list of tags, and the new tag is appended to
             ' what is there. For example, "FD1" becomes "FD1@FD7".
-            Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\MELRANEX\DVSB", True).SetValue("shortcut", strShortcutToAdd + "@" & itemShortcut.Tag)
+            regKey.SetValue("shortcut", strShortcutToAdd + "@" & itemShortcut.Tag)
+            End Using
             Me.btnCreateLink.Enabled = False
         Catch ex As Exception
             WriteLog(ex.ToString)
@@ -124,6 +126,7 @@ Partial Public Class frmOpenvault
                     trvdir_Click(sender, e)
                 Else
                     DevExpress.XtraEditors.XtraMessageBox.Show(Message("A2"), strDVTitleClient.ToString, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    itemToRemove = e.Link.Item
                     RemoveShortcut()
                 End If
             End If
@@ -296,7 +299,9 @@ Partial Public Class frmOpenvault
                 ' cutting the last character stores "A@B".
                 strShortcutToremove = strShortcutToremove.Substring(0, strShortcutToremove.Length - 1)
                 editXml("shortcut", strShortcutToremove, False)
-                Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\MELRANEX\DVSB", True).SetValue("shortcut", strShortcutToremove)
+                Using regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\MELRANEX\DVSB", True)
+                    regKey.SetValue("shortcut", strShortcutToremove)
+                End Using
             End If
         Catch ex As Exception
             WriteLog(ex.ToString)
