@@ -246,6 +246,8 @@ Partial Public Class frmOpenvault
                 strMain = strOrignalPath.Substring(1)
             ElseIf strOrignalPath.StartsWith("0\") Then
                 strMain = strOrignalPath.Substring(2)
+            Else
+                strMain = strOrignalPath
             End If
 
             strSplitPath1 = strMain.Split("\")
@@ -291,6 +293,7 @@ Partial Public Class frmOpenvault
             If show_error Then
                 MessageBox.Show(ex.ToString)
             End If
+            Return "Melranex"
         End Try
     End Function
     ''' <summary>
@@ -373,25 +376,25 @@ Partial Public Class frmOpenvault
                 string_y = item_y.SubItems(m_ColumnNumber).Text
             End If
 
-            If InStr(string_x, "KB") > 0 Then
+            If m_ColumnNumber = 2 AndAlso InStr(string_x, "KB") > 0 Then
                 string_x = item_x.SubItems(m_ColumnNumber).Text.Substring(0, item_x.SubItems(m_ColumnNumber).Text.Length - 3)
             End If
 
-            If InStr(string_y, "KB") > 0 Then
+            If m_ColumnNumber = 2 AndAlso InStr(string_y, "KB") > 0 Then
                 string_y = item_y.SubItems(m_ColumnNumber).Text.Substring(0, item_y.SubItems(m_ColumnNumber).Text.Length - 3)
             End If
 
 
             If item_x.Tag.ToString.StartsWith("FD") Then
-                string_x = fdtag & item_x.SubItems(m_ColumnNumber).Text
+                string_x = fdtag & string_x
             Else
-                string_x = fltag & item_x.SubItems(m_ColumnNumber).Text
+                string_x = fltag & string_x
             End If
 
             If item_y.Tag.ToString.StartsWith("FD") Then
-                string_y = fdtag & item_y.SubItems(m_ColumnNumber).Text
+                string_y = fdtag & string_y
             Else
-                string_y = fltag & item_y.SubItems(m_ColumnNumber).Text
+                string_y = fltag & string_y
             End If
 
 
