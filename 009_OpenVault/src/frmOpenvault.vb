@@ -98,8 +98,7 @@ Partial Public Class frmOpenvault
 
     ''' <summary>
     ''' Reads connection settings, opens the shared database object, stores the call options, then
-    ''' builds the controls. Any exception is logged and swallowed, so a failure before
-    ''' InitializeComponent returns a form whose controls were never created.
+    ''' builds the controls. Any exception is logged and then rethrown to the caller.
     ''' </summary>
     Public Sub New(ByVal struid As String, ByVal strFlag As String, Optional ByVal strFileName As String = "", Optional ByVal blnMultiple As Boolean = False, Optional ByVal strFilter As String = "*.msg", Optional ByVal DefaultLocation As String = "DV", Optional ByVal blnAddinsAttmt As Boolean = False, Optional ByVal callFrom As OpenVaultCallFrom = OpenVaultCallFrom.Client)
         Dim strConnection, strDBName, strPassword, strInstance, strServer As String
@@ -109,18 +108,22 @@ Partial Public Class frmOpenvault
             ' settings from HKLM. OpenSubKey returns Nothing for a missing key, so a missing key
             ' raises an exception that the Catch below handles.
             If callFrom = OpenVaultCallFrom.Client OrElse callFrom = OpenVaultCallFrom.Retention_Client Then
-                strServer = CStr(Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Melranex\DVSB", False).GetValue("Server"))
-                strInstance = CStr(Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Melranex\DVSB", False).GetValue("SQLInstanceName"))
-                strDBName = CStr(Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Melranex\DVSB").GetValue("DBName"))
-                strPassword = CStr(Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Melranex\DVSB").GetValue("DBpwd"))
+                Using regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Melranex\DVSB", False)
+                    strServer = CStr(regKey.GetValue("Server"))
+                    strInstance = CStr(regKey.GetValue("SQLInstanceName"))
+                    strDBName = CStr(regKey.GetValue("DBName"))
+                    strPassword = CStr(regKey.GetValue("DBpwd"))
+                End Using
                 ' The stored password is encrypted. These Decrypt arguments must match those used
                 ' when it was written, and both branches must use the same ones.
                 strPassword = Decrypt(strPassword, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
             ElseIf callFrom = OpenVaultCallFrom.Server OrElse callFrom = OpenVaultCallFrom.Retention_Server Then
                 strServer = System.Net.Dns.GetHostName()
-                strInstance = CStr(Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("SQLInstanceName"))
-                strDBName = CStr(Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DBName"))
-                strPassword = CStr(Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server").GetValue("DVSBSa"))
+                Using regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Melranex\DVSB\Server")
+                    strInstance = CStr(regKey.GetValue("SQLInstanceName"))
+                    strDBName = CStr(regKey.GetValue("DBName"))
+                    strPassword = CStr(regKey.GetValue("DVSBSa"))
+                End Using
                 strPassword = Decrypt(strPassword, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192)
             End If
             ' The connection always uses SQL authentication with the fixed DVSBSA login. Data
@@ -159,6 +162,7 @@ Partial Public Class frmOpenvault
             If DVCommon.ModMain.show_error Then
                 MsgBox(ex.ToString(), MsgBoxStyle.OkOnly)
             End If
+            Throw
         End Try
     End Sub
 
