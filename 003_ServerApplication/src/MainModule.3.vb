@@ -236,6 +236,8 @@ Partial Module MainModule
                 MessageBox.Show(ex.ToString)
             End If
 
+        Finally
+            If Not conn Is Nothing Then conn.Close()
         End Try
     End Function
 
@@ -263,8 +265,7 @@ Partial Module MainModule
         Dim conn As SqlConnection
         Dim strConn As String
         Try
-            strConn = "Data Source=" & instName + ";" +
-                      "Initial Catalog=master;User ID=" + dbUser + ";password=" + saPwd + ""
+            strConn = (New SqlConnectionStringBuilder With {.DataSource = instName, .InitialCatalog = "master", .UserID = dbUser, .Password = saPwd}).ConnectionString
 
             conn = New SqlConnection(strConn)
             conn.Open()
