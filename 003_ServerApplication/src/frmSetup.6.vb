@@ -170,15 +170,19 @@ Partial Public Class frmSetup
                 End If
 
                 Dim userName As String
+                Dim domainName As String = Environment.UserDomainName
                 If txtUserName.Text.Trim.Contains("@") Then
-                    userName = txtUserName.Text.Trim.Substring(0, txtUserName.Text.Trim.IndexOf("@"))
+                    userName = txtUserName.Text.Trim
+                    domainName = Nothing
                 ElseIf txtUserName.Text.Trim.Contains("\") Then
                     userName = txtUserName.Text.Trim.Substring(txtUserName.Text.Trim.IndexOf("\") + 1)
+                    domainName = txtUserName.Text.Trim.Substring(0, txtUserName.Text.Trim.IndexOf("\"))
                 Else
                     userName = txtUserName.Text.Trim
                 End If
                 Dim phToken As New IntPtr(0)
-                Dim logonSuccessfulNet As Boolean = LogonUser(userName, Environment.UserDomainName, txtUserPwd.Text.Trim, 2, 0, phToken)
+                Dim logonSuccessfulNet As Boolean = LogonUser(userName, domainName, txtUserPwd.Text, 2, 0, phToken)
+                If phToken <> IntPtr.Zero Then CloseHandle(phToken)
                 If (Not logonSuccessfulNet) Then
                     XtraMessageBox.Show(Message("UL1"), strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Return False
@@ -189,7 +193,7 @@ Partial Public Class frmSetup
                 End If
                 Dim regKey1 As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server")
                 regKey1.SetValue("bkUserName", txtUserName.Text.Trim)
-                regKey1.SetValue("bkPwd", Encrypt(txtUserPwd.Text.Trim, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192))
+                regKey1.SetValue("bkPwd", Encrypt(txtUserPwd.Text, "PASSPHRASE_PLACEHOLDER", "SALT_PLACEHOLDER", "MD5", 9, "IV_PLACEHOLDER16", 192))
             Else
                 Dim regKey1 As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server")
                 regKey1.SetValue("bkUserName", "")

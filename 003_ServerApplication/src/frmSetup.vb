@@ -174,5 +174,6 @@ Partial Class frmSetup
             ByVal dwLogonType As Int32, _
             ByVal dwLogonProvider As Int32, _
             ByRef phToken As IntPtr) As Boolean
+    Private Declare Auto Function CloseHandle Lib "kernel32.dll" (ByVal handle As IntPtr) As Boolean
 #End Region
 End Class
