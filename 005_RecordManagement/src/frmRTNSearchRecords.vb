@@ -11,6 +11,7 @@ Public Class frmRTNSearchRecords
    Private WithEvents replkupCF As New DevExpress.XtraEditors.Repository.RepositoryItemLookUpEdit
    Private WithEvents replkupCFVal As New DevExpress.XtraEditors.Repository.RepositoryItemLookUpEdit
    Private WithEvents reppicremove As New DevExpress.XtraEditors.Repository.RepositoryItemPictureEdit
+   Private blnQueryFailed As Boolean = False
    Private WithEvents repdateedit As New DevExpress.XtraEditors.Repository.RepositoryItemDateEdit
    Public strSearchQuery As String = ""
    Dim strSearchFileText As String = ""
@@ -94,7 +95,7 @@ Public Class frmRTNSearchRecords
          CreateQueryFromCriteria(strSearchQuery)
          objDB.MemoryRefresh()
          DefaultCursorSB()
-         Me.DialogResult = Windows.Forms.DialogResult.OK
+         If Not blnQueryFailed Then Me.DialogResult = Windows.Forms.DialogResult.OK
       Catch ex As Exception
          WriteLog(ex.ToString)
          If show_error = True Then
@@ -105,6 +106,7 @@ Public Class frmRTNSearchRecords
 #Region "custom query"
    Public Sub CreateQueryFromCriteria(ByVal STRCOND As String)
       Try
+         blnQueryFailed = False
          strSearchFileText = ""
          '--replace '
          STRCOND = STRCOND.Replace("'", "''")
@@ -169,14 +171,16 @@ Public Class frmRTNSearchRecords
          Dim ASCIINO As Integer = 65
          Dim CFDOCTYPE As String
          Dim CFCONDITION As String = ""
+         Dim blnGroupOpen As Boolean = False
+         Dim blnRowParen As Boolean
          Dim CNTRCUSTFILED As Integer = 1
          Dim strFileIdQuery As String
 
          If gvCustomFieldsSearch.RowCount <> 0 Then
             For irow As Integer = 0 To gvCustomFieldsSearch.RowCount - 1
                If Not (gvCustomFieldsSearch.GetRowCellValue(irow, "CFNAME").ToString = "-00" And gvCustomFieldsSearch.GetRowCellValue(irow, "CUSTFIELDVALUE").ToString = Search_Any) Then
-                  If irow = 0 Then
-
+                  If Not blnGroupOpen Then
+                     blnGroupOpen = True
                      If strSearchFileText <> "" Then
                         If Me.rdgCustomFields.SelectedIndex = 0 Then
                            strSearchFileText += " AND ("
@@ -195,9 +199,11 @@ Public Class frmRTNSearchRecords
                   If CFVALUE <> "" Then
                      CFVALUE = CFVALUE.Replace("'", "''")
                   End If
+                  blnRowParen = False
                   If irow <> 0 Then 'first cond must not include to or from
                      If CFCONDITION <> "" Then
                         CFCONDITION += " " & CFCONDITION2 & " ("
+                        blnRowParen = True
                      End If
                   End If
                   If CFINDEXNAME <> "-00" And CFVALUE = Search_Any Then  'search defined customfield with value is empty
@@ -233,14 +239,14 @@ Public Class frmRTNSearchRecords
                            CFCONDITION = " (" & Chr(ASCIINO) & ".CUSTFIELDID='" & CFINDEXNAME & "' AND " &
                                                 "ISNUMERIC(" & Chr(ASCIINO) & ".CUSTFIELDVALUE+'E0')=1 AND " &
                                                 "1=CASE WHEN ISNUMERIC(" & Chr(ASCIINO) & ".CUSTFIELDVALUE+'E0')=1 " &
-                                                "THEN CASE WHEN CONVERT(NUMERIC," & Chr(ASCIINO) & ".CUSTFIELDVALUE)" & CFCRITERIA & "CONVERT(NUMERIC,'" & CFVALUE & "') " &
+                                                "THEN CASE WHEN CONVERT(FLOAT," & Chr(ASCIINO) & ".CUSTFIELDVALUE)" & CFCRITERIA & "CONVERT(FLOAT,'" & CFVALUE & "') " &
                                                 "THEN 1 ELSE 0 END " &
                                                 "ELSE 0 END)"
                         Else
                            CFCONDITION += " (" & Chr(ASCIINO) & ".CUSTFIELDID='" & CFINDEXNAME & "' AND " &
                                              "ISNUMERIC(" & Chr(ASCIINO) & ".CUSTFIELDVALUE+'E0')=1 AND " &
                                                 "1=CASE WHEN ISNUMERIC(" & Chr(ASCIINO) & ".CUSTFIELDVALUE+'E0')=1 " &
-                                                "THEN CASE WHEN CONVERT(NUMERIC," & Chr(ASCIINO) & ".CUSTFIELDVALUE)" & CFCRITERIA & "CONVERT(NUMERIC,'" & CFVALUE & "') " &
+                                                "THEN CASE WHEN CONVERT(FLOAT," & Chr(ASCIINO) & ".CUSTFIELDVALUE)" & CFCRITERIA & "CONVERT(FLOAT,'" & CFVALUE & "') " &
                                                 "THEN 1 ELSE 0 END " &
                                                 "ELSE 0 END)"
                         End If
@@ -295,13 +301,13 @@ Public Class frmRTNSearchRecords
                         If CFCONDITION = "" Then
                            CFCONDITION = "ISNUMERIC(" & Chr(ASCIINO) & ".CUSTFIELDVALUE+'E0')=1 AND " &
                                                 "1=CASE WHEN ISNUMERIC(" & Chr(ASCIINO) & ".CUSTFIELDVALUE+'E0')=1 " &
-                                                "THEN CASE WHEN CONVERT(NUMERIC," & Chr(ASCIINO) & ".CUSTFIELDVALUE)" & CFCRITERIA & "CONVERT(NUMERIC,'" & CFVALUE & "') " &
+                                                "THEN CASE WHEN CONVERT(FLOAT," & Chr(ASCIINO) & ".CUSTFIELDVALUE)" & CFCRITERIA & "CONVERT(FLOAT,'" & CFVALUE & "') " &
                                                 "THEN 1 ELSE 0 END " &
                                                 "ELSE 0 END"
                         Else
                            CFCONDITION += " ISNUMERIC(" & Chr(ASCIINO) & ".CUSTFIELDVALUE+'E0')=1 AND " &
                                              "1=CASE WHEN ISNUMERIC(" & Chr(ASCIINO) & ".CUSTFIELDVALUE+'E0')=1 " &
-                                                "THEN CASE WHEN CONVERT(NUMERIC," & Chr(ASCIINO) & ".CUSTFIELDVALUE)" & CFCRITERIA & "CONVERT(NUMERIC,'" & CFVALUE & "') " &
+                                                "THEN CASE WHEN CONVERT(FLOAT," & Chr(ASCIINO) & ".CUSTFIELDVALUE)" & CFCRITERIA & "CONVERT(FLOAT,'" & CFVALUE & "') " &
                                                 "THEN 1 ELSE 0 END " &
                                                 "ELSE 0 END"
                         End If
@@ -331,7 +337,7 @@ Public Class frmRTNSearchRecords
                      CNTRCUSTFILED = CNTRCUSTFILED + 1
                   End If
 
-                  If irow <> 0 Then
+                  If blnRowParen Then
                      CFCONDITION += ")"
                   End If
                End If
@@ -418,6 +424,7 @@ Public Class frmRTNSearchRecords
          getUqerString = strsqlFilequery
          getUqerStringTemp = strFileIdQuery
       Catch ex As Exception
+         blnQueryFailed = True
          WriteLog(ex.ToString)
          If show_error = True Then MsgBox(ex.ToString)
       End Try
@@ -750,8 +757,8 @@ Public Class frmRTNSearchRecords
    Private Sub validate_CFval(ByVal displayvalue As String)
       Try
          Dim datatype As String
-         If (gvCustomFieldsSearch.GetRowCellValue(gvCustomFieldsSearch.FocusedRowHandle, "CFNAME")).ToString.ToUpper(Cl_En) <> "ANY" Then
-            datatype = (gvCustomFieldsSearch.GetRowCellValue(gvCustomFieldsSearch.FocusedRowHandle, "CFNAME")).ToString.ToUpper(Cl_En)
+         If (gvCustomFieldsSearch.GetRowCellValue(gvCustomFieldsSearch.FocusedRowHandle, "CFNAME")).ToString.ToUpper(Cl_En) <> "-00" Then
+            datatype = (gvCustomFieldsSearch.GetRowCellValue(gvCustomFieldsSearch.FocusedRowHandle, "CFDATATYPE")).ToString.ToUpper(Cl_En)
          Else
             datatype = FindDataType(displayvalue).ToUpper(Cl_En)
          End If
@@ -915,7 +922,7 @@ Public Class frmRTNSearchRecords
                   Me.replkupCFVal.CaseSensitiveSearch = False
                   Me.replkupCFVal.HotTrackItems = True
                   Me.replkupCFVal.NullText = ""
-                  Me.replkupCF.SearchMode = SearchMode.AutoComplete
+                  Me.replkupCFVal.SearchMode = SearchMode.AutoComplete
                   Me.replkupCFVal.ReadOnly = False
                   Me.replkupCFVal.ShowFooter = False
                   Me.replkupCFVal.ShowHeader = False
@@ -1077,7 +1084,7 @@ Public Class frmRTNSearchRecords
    End Sub
    Private Sub cmdRecSerSelect_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdRecSerSelect.Click
       Try
-         Dim frmRS As New frmRTNRecordSeriesSelect
+         Using frmRS As New frmRTNRecordSeriesSelect
          If frmRS.ShowDialog() = Windows.Forms.DialogResult.OK Then
             dtCollSeries = frmRS.getCollRecordSeries
             Dim strrecname, strrecid As String
@@ -1090,6 +1097,7 @@ Public Class frmRTNSearchRecords
                txtRecSeries.ToolTip = strrecname.Substring(0, strrecname.Length - 1)
             End If
          End If
+         End Using
       Catch ex As Exception
          WriteLog(ex.ToString)
          If show_error = True Then
