@@ -79,6 +79,7 @@ Partial Public Class frmRTNNewRecord
                                     objDB.RollbackTran()
                                 End If
                             End If
+                            WriteLog(ex.ToString)
                         End Try
                     Next
                 End If

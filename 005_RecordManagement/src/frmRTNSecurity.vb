@@ -149,11 +149,12 @@ Public Class FrmRTNSecurity
                         Me.Close()
                     End If
                 Catch ex As Exception
-                    ' Only a transaction begun here is rolled back. The error is not shown and the
-                    ' dialog stays open.
+                    ' Only a transaction begun here is rolled back. The error goes on to the handler
+                    ' below, which logs it, and the dialog stays open.
                     If blnBegan AndAlso objDB.blnTran Then
                         objDB.RollbackTran()
                     End If
+                    Throw
                 End Try
 
             Else
