@@ -184,4 +184,24 @@ Public Class FailedBackupTests
         Assert.Equal(1, queue.Rows.Count)
         Assert.Contains("failed", queue.Rows(0)(0).ToString())
     End Sub
+
+    ''' <summary>
+    ''' A differential with the flag at manual whose full backup fails (its database is gone): the
+    ''' new set's folder goes and the set the registry records stays.
+    ''' </summary>
+    <Fact>
+    Public Sub ManualFlagWithAFailingFullBackupKeepsTheRecordedSet()
+        Dim recorded As String = RecordedSet()
+        SuiteDatabase.SetValue("backupflag", "manual")
+        SuiteDatabase.SetValue("DBName", "NoSuchDatabase")
+        Try
+            Dim program As Type = Type.GetType("SBScheduleBackup.main_module, dvScheduleBackup", True)
+            program.GetMethod("main").Invoke(Nothing, New Object() {New String() {"\I"}})
+        Finally
+            SuiteDatabase.SetValue("DBName", SuiteDatabase.DBName)
+        End Try
+
+        Assert.True(Directory.Exists(recorded))
+        Assert.Equal({recorded}, Sets(Path.GetDirectoryName(recorded)))
+    End Sub
 End Class
