@@ -68,6 +68,8 @@ Public Class WatchFolderTests
         Dim bytes As Byte() = CType(thumbnail, Byte())
         Assert.True(bytes.Length > 8)
         Assert.Equal(New Byte() {&H89, &H50, &H4E, &H47}, bytes.Take(4).ToArray())
+        ' The stored PNG ends with its IEND chunk's CRC, no byte after it.
+        Assert.Equal(New Byte() {&HAE, &H42, &H60, &H82}, bytes.Skip(bytes.Length - 4).ToArray())
     End Sub
 
     Private Function AddPng(ByVal relative As String) As String
