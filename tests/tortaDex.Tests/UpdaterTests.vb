@@ -57,6 +57,8 @@ Public Class UpdaterTests
             ' The user settings get the tags of 5.5.0726 and keep the user's own values.
             Dim userXml As String = Encoding.UTF8.GetString(CType(db.Scalar("SELECT USERSETTING FROM USERMASTER WHERE USERID = 'UR0002'"), Byte()))
             Assert.Contains("<scan_thumbnailsize>80</scan_thumbnailsize>", userXml)
+            ' A tag the user already has is not added a second time.
+            Assert.Equal(1, Text.RegularExpressions.Regex.Matches(userXml, "<scan_thumbnailsize>").Count)
             Assert.Contains("<pdfviewzoom>1</pdfviewzoom>", userXml)
             Assert.Contains("<import_size>924,554,341,156</import_size>", Encoding.UTF8.GetString(CType(db.Scalar("SELECT USERSETTING FROM USERMASTER WHERE USERID = 'UR0001'"), Byte())))
         End Using
