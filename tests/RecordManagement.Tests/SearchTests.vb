@@ -126,6 +126,27 @@ Public Class SearchTests
         Assert.Contains("FL00000601", Grid(main, "gdCOlog").AsEnumerable().Select(Function(r) r("FILEID").ToString()))
     End Sub
 
+    ''' <summary>R06: a check-out of two selected records is refused when the second is already out.</summary>
+    <Fact>
+    Public Sub R06_CheckOutRefusedWhenALaterRecordIsOut()
+        MakeRecord(db, "FL00000603", "Maps 1990", New Date(2040, 1, 1))
+        MakeRecord(db, "FL00000604", "Maps 1991", New Date(2040, 1, 1))
+        Search("Maps")
+        db.Exec("INSERT INTO RTNCHECKINOUTRECORD (FILEID, CHECKOUTDATE, CHECKOUTBY, CHECKOUTTO, RECORDDUEDATE) VALUES ('FL00000604', @P0, 'UR0001', 'UR0001', @P1)", Date.Today, Date.Today.AddDays(7))
+        Focus("FL00000603")
+        Dim gv As DevExpress.XtraGrid.Views.Grid.GridView = Ui.Ctl(main, "gvRecordsSearch")
+        gv.SelectRow(Enumerable.Range(0, gv.RowCount).First(Function(r) gv.GetRowCellValue(r, "FILEID").ToString() = "FL00000604"))
+        ui.OnForm("frmRTNCheckoutRecord", Sub(f)
+                                              SetValue(f, "LkpUserList", CType(CType(Ui.Ctl(f, "LkpUserList"), DevExpress.XtraEditors.LookUpEdit).Properties.DataSource, DataTable).Rows(0)(0))
+                                              SetValue(f, "dtDueDate", Date.Today.AddDays(7))
+                                              Ui.Click(f, "cmdOk")
+                                              f.Close()
+                                          End Sub)
+        Run("cmdCOCIRecord_Click")
+        Assert.Equal(0, CInt(db.Scalar("SELECT COUNT(*) FROM RTNCHECKINOUTRECORD WHERE FILEID='FL00000603'")))
+        Assert.Equal(1, CInt(db.Scalar("SELECT COUNT(*) FROM RTNCHECKINOUTRECORD WHERE FILEID='FL00000604' AND CHECKINDATE IS NULL")))
+    End Sub
+
     ''' <summary>R03: a record is put on hold with a reason from its form, then released.</summary>
     <Fact>
     Public Sub R03_HoldAndReleaseRecord()
