@@ -552,4 +552,27 @@ Public Class MainWindowS10S16Tests
         End Using
     End Sub
 
+    ''' <summary>Under a day-first culture, the purge date reaches the database as the date picked.</summary>
+    <Fact>
+    Public Sub S16_PurgeTheAuditTrailUnderADayFirstCulture()
+        fx.Db.Exec("INSERT INTO AUDITEVENT (USERID, USERNAME, EVENT, EVENTTIME) VALUES ('UR0001', 'admin', 'mid-January', '2002-01-15')")
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+        Try
+            Using frm As frmServer = fx.OpenWindow(R.frmServer_trvLeft_Node10)
+                F.Answering(Sub() frm.btnAuditPurge.PerformClick(),
+                            Function(d)
+                                Dim p = TryCast(d, frmPurgeAudit)
+                                If p Is Nothing Then Return DialogResult.Yes
+                                p.dtpPurgeDate.DateTime = New Date(2002, 2, 1)
+                                F.Click(p.cmdPurge)
+                                Return Nothing
+                            End Function)
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        Assert.Equal(0, CInt(fx.Db.Scalar("SELECT COUNT(*) FROM AUDITEVENT WHERE EVENT='mid-January'")))
+    End Sub
+
 End Class
