@@ -307,7 +307,7 @@ Partial Public Class frmServer
             End If
             ' FileMode.CreateNew throws when the file exists, so an existing name is first passed
             ' through chkFileExists.
-            If File.Exists(strFileNamePath.ToString) Then ' " Back Delete File for Issue DocuVision-209
+            If File.Exists(strFileNamePath.ToString) Then
                 strFileNamePath = chkFileExists(strFileNamePath)
             End If
             filestream = New System.IO.FileStream(strFileNamePath.ToString, FileMode.CreateNew, FileAccess.Write)
