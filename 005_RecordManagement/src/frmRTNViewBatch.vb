@@ -621,8 +621,8 @@ Public Class frmRTNViewBatch
             view.SaveLayoutToStream(str)
             str.Seek(0, System.IO.SeekOrigin.Begin)
             view.BestFitColumns()
-            view.AppearancePrint.HeaderPanel.TextOptions.WordWrap = CType(2, DevExpress.Utils.WordWrap)
-            view.Appearance.HeaderPanel.TextOptions.WordWrap = CType(2, DevExpress.Utils.WordWrap)
+            view.AppearancePrint.HeaderPanel.TextOptions.WordWrap = DevExpress.Utils.WordWrap.NoWrap
+            view.Appearance.HeaderPanel.TextOptions.WordWrap = DevExpress.Utils.WordWrap.NoWrap
 
             Dim printingSystem1 As DevExpress.XtraPrinting.PrintingSystem = New DevExpress.XtraPrinting.PrintingSystem()
             Dim link1 As DevExpress.XtraPrinting.PrintableComponentLink = New DevExpress.XtraPrinting.PrintableComponentLink()
