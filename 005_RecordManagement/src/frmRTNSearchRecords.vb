@@ -213,6 +213,8 @@ Public Class frmRTNSearchRecords
                      Else
                         CFCONDITION += " (" & Chr(ASCIINO) & ".CUSTFIELDID='" & CFINDEXNAME & "')"
                      End If
+                     ASCIINO = ASCIINO + 1
+                     CNTRCUSTFILED = CNTRCUSTFILED + 1
                   ElseIf CFINDEXNAME <> "-00" And CFVALUE <> Search_Any Then 'search defined customfield with valuetype is  not empty
                      datatype = gvCustomFieldsSearch.GetRowCellValue(irow, "CFDATATYPE")
                      blnCustomFileds = True
@@ -364,6 +366,7 @@ Public Class frmRTNSearchRecords
          End If
 
          strSearchFileText += CFCONDITION
+         If Me.rdgCustomFields.SelectedIndex <> 0 AndAlso CFCONDITION <> "" Then strSearchFileText = "(" & strSearchFileText & ")"
          If cmbsearchfor.SelectedIndex = 0 Then
             If strSearchFileText = "" Then
                strSearchFileText = " (FF.DOCUMENTTYPE=1 OR FF.DOCUMENTTYPE=2) " & strSearchFileText

@@ -76,6 +76,33 @@ Public Class SearchTests
         Assert.Equal(0, CInt(db.Scalar("SELECT COUNT(*) FROM RTNRECORDS WHERE FILEID='FL00000501'")))
     End Sub
 
+    ''' <summary>R05: a custom-field condition with the value Any needs a value row of that field; with OR the deleted-file and batch filters still hold.</summary>
+    <Fact>
+    Public Sub R05_SearchByCustomField()
+        db.Exec("INSERT INTO RTNCUSTOMFIELDS (CUSTFIELDID, CFNAME, CFDATATYPE, CFFLAG, CFREQUIRED, CFORDER) VALUES ('CF0511', 'Bay', 'TEXT', '1', 0, 51)")
+        MakeRecord(db, "FL00000511", "Crate 1", New Date(2030, 1, 1))
+        MakeRecord(db, "FL00000512", "Crate 2", New Date(2030, 1, 1))
+        MakeRecord(db, "FL00000513", "Drum 1", New Date(2030, 1, 1))
+        db.Exec("INSERT INTO RTNRECORDCFVALUES (FILEID, CUSTFIELDID, CUSTFIELDVALUE) VALUES ('FL00000511', 'CF0511', N'North'), ('FL00000513', 'CF0511', N'North')")
+        db.Exec("UPDATE RTNRECORDS SET BATCHID='BT00000511' WHERE FILEID='FL00000513'")
+        For Each c In {New With {.Mode = 0, .Value = "", .Found = {"FL00000511"}}, New With {.Mode = 1, .Value = "North", .Found = {"FL00000511", "FL00000512"}}}
+            Dim mode As Integer = c.Mode, value As String = c.Value
+            ui.OnForm("frmRTNSearchRecords", Sub(f)
+                                                 SetText(f, "txtNameId", "Crate")
+                                                 CType(Ui.Ctl(f, "cmbsearchfor"), DevExpress.XtraEditors.ComboBoxEdit).SelectedIndex = 0
+                                                 CType(Ui.Ctl(f, "chkCFSearch"), DevExpress.XtraEditors.CheckEdit).Checked = True
+                                                 CType(Ui.Ctl(f, "rdgCustomFields"), DevExpress.XtraEditors.RadioGroup).SelectedIndex = mode
+                                                 Dim row As DataRow = CType(Ui.Ctl(f, "dtSearchCF"), DataTable).Rows(0)
+                                                 row("CFNAME") = "CF0511" : row("CFDATATYPE") = "TEXT"
+                                                 If value <> "" Then row("CUSTFIELDVALUE") = value
+                                                 Ui.Click(f, "cmdSearch")
+                                             End Sub)
+            Run("nbiSearchEdit_LinkClicked")
+            NoErrors()
+            Assert.Equal(c.Found, Grid(main, "gdRecordsSearch").AsEnumerable().Select(Function(r) r("FILEID").ToString()).OrderBy(Function(s) s).ToArray())
+        Next
+    End Sub
+
     ''' <summary>R06: checked out to a user from the search grid, listed as checked out, checked in from that list, shown in the circulation audit.</summary>
     <Fact>
     Public Sub R06_CheckOutCheckIn()
