@@ -262,10 +262,6 @@ Partial Public Class frmOpenvault
                         For i As Int16 = 0 To Me.lvdrfl.SelectedItems.Count - 1
                             arrIDPath.Add(strfolid & "\" & Me.lvdrfl.SelectedItems(i).Tag)
                             arrNamePath.Add(strnamepath & "\" & Me.lvdrfl.SelectedItems(i).Text)
-                            ' strnamepath grows on every pass, so each later name path includes
-                            ' the earlier items. Starting from "A" with items x and y gives "A\x"
-                            ' and then "A\x\y".
-                            strnamepath = strnamepath & "\" & Me.lvdrfl.SelectedItems(i).Text
                         Next
                     ElseIf Len(txtPath.Text) <> 0 Then
                         arrIDPath.Add(strfolid)
@@ -420,10 +416,9 @@ Partial Public Class frmOpenvault
 
     Private Sub trvdir_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles trvDir.MouseMove
         Try
-            If Not Me.trvDir.CalcHitInfo(New Point(e.X, e.Y)).Node Is Nothing Then
-                ' Hovering moves FocusedNode, and btnOk_Click reads FocusedNode. Whichever node
-                ' the mouse last passed over is the one an OK click uses when nothing in the list
-                ' is selected.
+            ' Only a drag with the left button moves FocusedNode. btnOk_Click reads FocusedNode
+            ' when nothing in the list is selected, so passing over nodes on the way to OK must not.
+            If e.Button = MouseButtons.Left AndAlso Not Me.trvDir.CalcHitInfo(New Point(e.X, e.Y)).Node Is Nothing Then
                 Me.trvDir.FocusedNode = Me.trvDir.CalcHitInfo(New Point(e.X, e.Y)).Node
             End If
         Catch ex As Exception

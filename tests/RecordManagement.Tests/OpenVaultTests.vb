@@ -13,8 +13,8 @@ Public Class OpenVaultTests
     End Sub
 
     ''' <summary>Opens the picker, enters the cabinet, selects the folder and presses OK (or only OK when select is Nothing).</summary>
-    Private Function Pick(ByVal mode As String, ByVal callFrom As frmOpenvault.OpenVaultCallFrom, ByVal selectName As String, Optional ByVal inspect As Action(Of frmOpenvault) = Nothing) As frmOpenvault
-        Dim ov As New frmOpenvault(RtnTestBase.AdminId, mode, "", False, "*.msg", "DV", False, callFrom)
+    Private Function Pick(ByVal mode As String, ByVal callFrom As frmOpenvault.OpenVaultCallFrom, ByVal selectName As String, Optional ByVal inspect As Action(Of frmOpenvault) = Nothing, Optional ByVal multiple As Boolean = False) As frmOpenvault
+        Dim ov As New frmOpenvault(RtnTestBase.AdminId, mode, "", multiple, "*.msg", "DV", False, callFrom)
         ui.OnForm("frmOpenvault", Sub(f)
                                       Dim list As ListView = Ui.Ctl(f, "lvdrfl")
                                       list.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = Folders.Cabinet).Selected = True
@@ -73,6 +73,25 @@ Public Class OpenVaultTests
              End Sub)
     End Sub
 
+    ''' <summary>V01: several items picked at once (RELATION), and a pass over the tree on the way to OK.</summary>
+    <Fact>
+    Public Sub V01_MultipleItemsAndTreeHover()
+        Dim rel As frmOpenvault = Pick("RELATION", frmOpenvault.OpenVaultCallFrom.Server, Nothing,
+                                       Sub(f) CType(Ui.Ctl(f, "lvdrfl"), ListView).Items.Cast(Of ListViewItem)().ToList().ForEach(Sub(i) i.Selected = True), True)
+        Assert.Equal({Folders.Cabinet & "\" & Folders.Folder, Folders.Cabinet & "\" & Folders.FileName}, rel.arrNamePath.Cast(Of String)().Select(Function(s) s.Substring(s.IndexOf(Folders.Cabinet))).ToArray())
+
+        Dim search As frmOpenvault = Pick("SEARCH", frmOpenvault.OpenVaultCallFrom.Server, Nothing,
+                                          Sub(f)
+                                              Dim tree As DevExpress.XtraTreeList.TreeList = Ui.Ctl(f, "trvDir")
+                                              tree.Visible = True
+                                              Ui.Pump(50)
+                                              Dim root As Rectangle = CType(Ui.Ctl(tree, "View"), TreeView).Nodes(0).Bounds
+                                              Ui.Invoke(f, "trvdir_MouseMove", tree, New MouseEventArgs(MouseButtons.None, 0, root.X + 5, root.Y + root.Height \ 2, 0))
+                                          End Sub)
+        Assert.Equal(DialogResult.OK, search.DialogResult)
+        Assert.Equal(Folders.CabinetId, search.arrIDPath(0).ToString().TrimStart("\"c))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         ui.Dispose()
     End Sub
@@ -88,6 +107,6 @@ Public Module Folders
         If CInt(db.Scalar("SELECT COUNT(*) FROM FOLDERSTRUCTURE WHERE FOLDERID=@P0", CabinetId)) > 0 Then Return
         db.Exec("INSERT INTO FOLDERSTRUCTURE (FOLDERID, FOLDERHEADER, FOLDERNAME, FOLDERCREATEDATE, OWNERID, HASCHILD) VALUES (@P0, NULL, @P1, GETDATE(), 'UR0001', 1)", CabinetId, Cabinet)
         db.Exec("INSERT INTO FOLDERSTRUCTURE (FOLDERID, FOLDERHEADER, FOLDERNAME, FOLDERCREATEDATE, OWNERID, HASCHILD) VALUES (@P0, @P1, @P2, GETDATE(), 'UR0001', 0)", FolderId, CabinetId, Folder)
-        db.Exec("INSERT INTO CONTAINER (FILEID, FILENAME, FOLDERID, DOCUMENTTYPE, FILEDELETEFLAG, CREATEDDATE) VALUES (@P0, @P1, @P2, 2, 'N', GETDATE())", FileId, FileName, CabinetId)
+        db.Exec("INSERT INTO CONTAINER (FILEID, FILENAME, FOLDERID, DOCUMENTTYPE, FILEDELETEFLAG, CREATEDDATE, FILESIZE) VALUES (@P0, @P1, @P2, 2, 'N', GETDATE(), 2048)", FileId, FileName, CabinetId)
     End Sub
 End Module
