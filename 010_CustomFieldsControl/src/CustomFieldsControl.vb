@@ -225,6 +225,9 @@ Public Class CustomFieldsControl
 
 
         Catch ex As System.Exception
+            ' The grid still holds the previous record's values, so the ID is blanked and
+            ' Save_customfield writes nothing under the new one.
+            strFlFldrId = ""
             WriteLog(ex.ToString)
             If show_error Then
                 MsgBox(ex.ToString)

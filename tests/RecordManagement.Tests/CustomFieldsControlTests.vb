@@ -85,6 +85,19 @@ Public Class CustomFieldsControlTests
         Assert.Equal(New Date(2001, 2, 3), CDate(Value("CF0803")).Date)
     End Sub
 
+    <Fact>
+    Public Sub F01_FailedLoadLeavesTheNewRecordsValuesAlone()
+        SearchTests.MakeRecord(db, "FL00000804", "Minutes 1976", New Date(2050, 1, 1))
+        db.Exec("INSERT INTO RTNRECORDCFVALUES (FILEID, CUSTFIELDID, CUSTFIELDVALUE) VALUES ('FL00000804', 'CF0801', N'Basement')")
+        cf.GetLookupData(Folders.FolderId & "\FL00000801")
+        Dim good As Object = Ui.Ctl(cf, "ObjDB")
+        Ui.SetField(cf, "ObjDB", New DBOperation.clsSQLDBOperation(db.ConnectionString().Replace(RtnDatabase.SaPassword, "wrong")))
+        cf.GetLookupData(Folders.FolderId & "\FL00000804")
+        Ui.SetField(cf, "ObjDB", good)
+        cf.Save_customfield()
+        Assert.Equal("Basement", db.Scalar("SELECT CUSTFIELDVALUE FROM RTNRECORDCFVALUES WHERE FILEID='FL00000804'"))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         host.Close()
     End Sub
