@@ -80,6 +80,7 @@ Partial Public Class frmRTNNewRecord
                                 End If
                             End If
                             WriteLog(ex.ToString)
+                            XtraMessageBox.Show(Me, ex.Message, strDVTitleRetnetion, MessageBoxButtons.OK, MessageBoxIcon.Error)
                         End Try
                     Next
                 End If
