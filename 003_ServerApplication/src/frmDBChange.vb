@@ -57,7 +57,7 @@ Public Class frmDBChange
         Try
             'code added to test the login information provided when clicke  login test link.
 
-            connectionString = "Data Source=" & txtInstanceName.Text & ";Initial Catalog=master;User ID=" & txtDBUser.Text.Trim() & ";Password=" & txtpwd.Text
+            connectionString = (New SqlConnectionStringBuilder With {.DataSource = txtInstanceName.Text, .InitialCatalog = "master", .UserID = txtDBUser.Text.Trim(), .Password = txtpwd.Text}).ConnectionString
 
             ' Failures are classified by matching the exception text against resource strings.
             ' Exit Sub still runs the Finally block, which closes the connection.
@@ -123,7 +123,7 @@ Public Class frmDBChange
             End If
             ' The catalog is the selected database, so the sysobjects query below inspects that
             ' database and not master.
-            connectionString = "Data Source=" & txtInstanceName.Text & ";Initial Catalog=" & ledatabase.EditValue.ToString.Trim & " ;User ID=" & txtDBUser.Text.Trim() & ";Password=" & txtpwd.Text
+            connectionString = (New SqlConnectionStringBuilder With {.DataSource = txtInstanceName.Text, .InitialCatalog = ledatabase.EditValue.ToString.Trim, .UserID = txtDBUser.Text.Trim(), .Password = txtpwd.Text}).ConnectionString
             conAdmin = New SqlConnection(connectionString)
             Try
                 conAdmin.Open()
@@ -136,8 +136,8 @@ Public Class frmDBChange
                 Exit Try
             End Try
 
-            ' This is set as soon as a connection opens, before the table check, so btnOk_Click
-            ' will not call this function again.
+            ' This is set as soon as a connection opens and cleared again when the table check
+            ' fails, so btnOk_Click calls this function again only for a database not yet passed.
             blnGotoDBempyfuncion = True
             If conAdmin.State = ConnectionState.Open Then
 
@@ -151,6 +151,7 @@ Public Class frmDBChange
                 If dsDBCheck.Tables(0).Rows.Count <> 2 Then
                     XtraMessageBox.Show(Message("CR3"), strDVTitleServer, MessageBoxButtons.OK, MessageBoxIcon.Information)
                     chkEmpty_DB = False
+                    blnGotoDBempyfuncion = False
                     Exit Try
                 Else
                     chkEmpty_DB = True
@@ -262,7 +263,7 @@ Public Class frmDBChange
 
             ' This opens a fresh admin connection to master. The SMO Server wraps this
             ' already-open connection, so the script below runs on it.
-            connectionString = "Data Source=" & txtInstanceName.Text & ";Initial Catalog=master;User ID=" & txtDBUser.Text.Trim() & ";Password=" & txtpwd.Text.Trim()
+            connectionString = (New SqlConnectionStringBuilder With {.DataSource = txtInstanceName.Text, .InitialCatalog = "master", .UserID = txtDBUser.Text.Trim(), .Password = txtpwd.Text.Trim()}).ConnectionString
             conAdmin = New SqlConnection(connectionString)
             conAdmin.Open()
             Dim SERVER11 As New Server(New ServerConnection(conAdmin))
@@ -358,7 +359,7 @@ Public Class frmDBChange
             connWait.Show()
 
             Try 'test whether the user provided information has admin permissions on the entered sql server instance. 
-                connectionString = "Data Source=" & txtInstanceName.Text & ";Initial Catalog=master;User ID=" & txtDBUser.Text.Trim() & ";Password=" & txtpwd.Text
+                connectionString = (New SqlConnectionStringBuilder With {.DataSource = txtInstanceName.Text, .InitialCatalog = "master", .UserID = txtDBUser.Text.Trim(), .Password = txtpwd.Text}).ConnectionString
                 conwithpwd = New SqlClient.SqlConnection(connectionString)
                 Try
                     conwithpwd.Open()

@@ -158,7 +158,7 @@ Partial Public Class frmServer
         Try
             WaitCursor()
             ' If no row is focused, GetFocusedRowCellValue returns Nothing and ToString throws
-            ' into the Catch, so nothing starts and the cursor is not restored.
+            ' into the Catch, so nothing starts. The Finally restores the cursor on every path.
             If gvServices.GetFocusedRowCellValue("Status").ToString = My.Resources.ServiceStatus_Running Then
                 Exit Sub
             Else
@@ -248,7 +248,6 @@ Partial Public Class frmServer
             End If
 
             service_status()
-            DefaultCursorSB()
             ' The DB operation object is rebuilt only after a start that reached this point. An
             ' exception above skips it, and the previous object stays in use.
             objDB = New DBOperation.clsSQLDBOperation(connectionString)
@@ -259,6 +258,7 @@ Partial Public Class frmServer
             ' This runs on every exit, including the early Exit Sub paths, so each click clears
             ' the selection. The next click must reselect a row before the status lookup works.
             gvServices.FocusedRowHandle = -1
+            DefaultCursorSB()
         End Try
     End Sub
 

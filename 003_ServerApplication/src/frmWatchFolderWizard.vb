@@ -311,13 +311,12 @@ Public Class frmWatchFolderWizard
         End Try
     End Sub
     ''' <summary>
-    ''' The focused row handle is used as the DataTable row index, which holds only while the view
-    ''' is neither sorted nor filtered.
+    ''' Removes the table row behind the focused grid row, so a sorted view removes the row shown.
     ''' </summary>
     Private Sub btnDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDelete.Click
         Try
             If gvProperty.SelectedRowsCount > 0 Then
-                dsProperty.Tables(0).Rows.RemoveAt(gvProperty.FocusedRowHandle)
+                dsProperty.Tables(0).Rows.Remove(gvProperty.GetDataRow(gvProperty.FocusedRowHandle))
             End If
         Catch ex As Exception
             WriteLogServer(ex.ToString)

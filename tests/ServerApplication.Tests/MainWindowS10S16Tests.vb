@@ -49,6 +49,10 @@ Public Class MainWindowS10S16Tests
             frm.gvServices.FocusedRowHandle = 2
             F.Handler(frm, "btnStart_Click")
             Assert.Equal(4, CInt(F.Service("MelranexJobs").Status))
+            ' Start on a row already running changes nothing and leaves no wait cursor behind.
+            frm.gvServices.FocusedRowHandle = 2
+            F.Handler(frm, "btnStart_Click")
+            Assert.NotEqual(Cursors.WaitCursor, Cursor.Current)
             frm.gvServices.FocusedRowHandle = 2
             F.Answering(Sub() F.Handler(frm, "btnRestart_Click"), Function(d) DialogResult.Yes)
             Assert.Equal(4, CInt(F.Service("MelranexJobs").Status))
@@ -131,6 +135,31 @@ Public Class MainWindowS10S16Tests
             Assert.Equal(SuiteDatabase.SaPassword, DVsa)
             Assert.Contains("User ID=DVSBSA;password=" & SuiteDatabase.SaPassword, connectionString)
             Assert.Equal(1, CInt(objDB.cmdExecuteScalar("SELECT COUNT(*) FROM USERMASTER WHERE USERID='UR0001'", False)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub S11_ChangeDatabaseRefusesALoginOrADatabaseThatFails()
+        Using frm As frmServer = fx.OpenWindow(R.frmServer_trvLeft_Node15)
+            Dim seen = F.Answering(Sub() frm.btnDatabse.PerformClick(),
+                        Function(d)
+                            Dim c = TryCast(d, frmDBChange)
+                            If c Is Nothing Then Return DialogResult.OK
+                            ' Run after this answer returns, so that the timer answers the message boxes the steps show.
+                            c.BeginInvoke(New MethodInvoker(Sub()
+                                                                c.txtInstanceName.Text = "127.0.0.1," & fx.Db.Port : c.txtDBUser.Text = "sa" : c.txtpwd.Text = "pw;rd"
+                                                                F.Handler(c, "hlSAValidate_OpenLink")
+                                                                c.txtpwd.Text = SuiteDatabase.SaPassword
+                                                                F.Handler(c, "lnkVerify_OpenLink")
+                                                                c.ledatabase.EditValue = "master"
+                                                                F.Handler(c, "btnOk_Click")
+                                                                c.DialogResult = DialogResult.Cancel
+                                                            End Sub))
+                            Return Nothing
+                        End Function)
+            Assert.Equal(1, seen.LongCount(Function(s) s.Contains(F.Msg("SE12"))))
+            Assert.Equal(2, seen.LongCount(Function(s) s.Contains(F.Msg("CR3"))))
+            Assert.Equal(SuiteDatabase.DBName, F.Reg("DBName"))
         End Using
     End Sub
 
@@ -458,7 +487,7 @@ Public Class MainWindowS10S16Tests
 
     <Fact>
     Public Sub S15_NewAndEditAWatchFolder()
-        fx.Db.Exec("INSERT INTO PROPERTIES (PROPERTYID, PROPERTYNAME, DATATYPE, PROPERTYFLAG) VALUES ('PR9001', 'Batch', 'TEXT', '1')")
+        fx.Db.Exec("INSERT INTO PROPERTIES (PROPERTYID, PROPERTYNAME, DATATYPE, PROPERTYFLAG) VALUES ('PR9001', 'Batch', 'TEXT', '1'), ('PR9002', 'Area', 'TEXT', '1')")
         Dim source As String = Path.Combine(fx.Db.DataDir, "inbox")
         Directory.CreateDirectory(source)
         Using frm As frmServer = fx.OpenWindow(R.frmServer_trvLeft_Node9)
@@ -467,7 +496,7 @@ Public Class MainWindowS10S16Tests
                             Dim pick = TryCast(d, frmPropertySelect)
                             If pick IsNot Nothing Then
                                 For Each n As DevExpress.XtraTreeList.Nodes.TreeListNode In pick.trvProperty.Nodes
-                                    n.Checked = CStr(n("PROPERTYID")) = "PR9001"
+                                    n.Checked = CStr(n("PROPERTYID")).StartsWith("PR900")
                                 Next
                                 F.Click(pick.btnOk)
                                 Return Nothing
@@ -490,10 +519,15 @@ Public Class MainWindowS10S16Tests
                             If w Is Nothing Then Return DialogResult.OK
                             w.chkIncludeSubFolder.Checked = False
                             F.Click(w.btnNext)
-                            F.Click(w.btnFinish, 700)
+                            ' Sorted by name downwards, Area shows last: Delete removes that row.
+                            w.gvProperty.Columns("PROPERTYNAME").SortOrder = DevExpress.Data.ColumnSortOrder.Descending
+                            w.gvProperty.FocusedRowHandle = w.gvProperty.LocateByValue("PROPERTYNAME", "Area")
+                            F.Click(w.btnDelete, 500)
+                            F.Click(w.btnFinish, 1000)
                             Return Nothing
                         End Function)
             Assert.True(1 = CInt(fx.Db.Scalar("SELECT COUNT(*) FROM WATCHFOLDER WHERE FOLDERNAME='Inbox' AND INCLUDESUBFOL=0")), String.Join(" / ", seen))
+            Assert.Equal({"PR9001"}, fx.Db.Table("SELECT P.PROPERTYID FROM WATCHFOLDERPROPERTY P, WATCHFOLDER W WHERE P.WFID=W.WFID AND W.FOLDERNAME='Inbox'").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToArray())
         End Using
     End Sub
 
