@@ -257,13 +257,11 @@ Public Class Email
                     EventSntnc = "<Font style=""font-family: verdana; font-size: 80%;color: black"">" & HtmlText(dt.Rows(i).Item("UNAME")) & ","
                     EventSntnc = EventSntnc + "<BR></BR><BR></BR>" + String.Format(My.Resources.Alert_Body1, HtmlText(dt.Rows(i).Item("EMAILALERTNAME"))) & "<BR></BR></font>"
 
-                    If dt.Rows(i).Item("EMAILALERTID").ToString.StartsWith("EA") Then
-                        emlBody = CreateEmailAlertBody(dt.Rows(i).Item("EMAILALERTID").ToString(), dt1)
-                        If emlBody <> "" Then
-                            EmailBody = EventSntnc + emlContentBegin + emlBody + emlContentEnd
-                        Else
-                            Continue For
-                        End If
+                    emlBody = CreateEmailAlertBody(dt.Rows(i).Item("EMAILALERTID").ToString(), dt1)
+                    If emlBody <> "" Then
+                        EmailBody = EventSntnc + emlContentBegin + emlBody + emlContentEnd
+                    Else
+                        Continue For
                     End If
 
                     clsparas.Add("EMAILBODY")

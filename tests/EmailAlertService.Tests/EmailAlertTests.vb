@@ -162,6 +162,21 @@ Public Class EmailAlertTests
     End Sub
 
     <Fact>
+    Public Sub DueAlertOfAnotherKindSendsItsDigestToTheRecipient()
+        Dim smtp As New SmtpListener
+        SmtpSettings(smtp.Port)
+        db.Exec("INSERT INTO USERMASTER (USERID, USERNAME, FULLNAME, EMAIL) VALUES ('T00003', 'dan', 'Dan Doe', 'dan@example.test')")
+        db.Exec("INSERT INTO EMAILALERT (EMAILALERTID, EMAILALERTNAME, USERID, FREQUENCYTYPE, FREQUENCYDAY, FREQUENCYTIME) VALUES ('SA00000001', 'Deeds', 'T00003', '1', '', '09:00')")
+        db.Exec("INSERT INTO EMAILALERTEVENTS (EMAILALERTID, FILEPATH, USERNAME, EVENTTIME, EVENT) VALUES ('SA00000001', 'Deeds\plot.pdf', 'bob', GETDATE(), 'Viewed')")
+        StartService()
+        WaitFor(Function() CInt(db.Scalar("SELECT COUNT(*) FROM EMAILALERTQUEUE WHERE SENDSTATUS<>'PENDING'")) = 1, "no digest sent")
+        smtp.WaitDone()
+        Assert.Contains("<admin@example.test>", smtp.Recipients)
+        Assert.Contains("Deeds\plot.pdf", MailText(smtp.Data))
+        Assert.Equal(0, CInt(db.Scalar("SELECT COUNT(*) FROM EMAILALERTEVENTS")))
+    End Sub
+
+    <Fact>
     Public Sub TaskReminderDueNowIsSentToItsOwner()
         Dim smtp As New SmtpListener
         SmtpSettings(smtp.Port)
