@@ -463,7 +463,7 @@ Partial Module MainModule
                             docsOCR.Refresh()
                             If docsOCR.Status = ServiceControllerStatus.Stopped Then
                                 docsOCR.Start()
-                                docsOCR.WaitForStatus(ServiceControllerStatus.Running)
+                                docsOCR.WaitForStatus(ServiceControllerStatus.Running, TimeSpan.FromSeconds(30))
                             End If
 
                         End If
@@ -519,7 +519,7 @@ Partial Module MainModule
                             docsOCR.Refresh()
                             If docsOCR.Status = ServiceControllerStatus.Stopped Then
                                 docsOCR.Start()
-                                docsOCR.WaitForStatus(ServiceControllerStatus.Running)
+                                docsOCR.WaitForStatus(ServiceControllerStatus.Running, TimeSpan.FromSeconds(30))
                             End If
                         End If
                         'start docsMISC
@@ -626,7 +626,7 @@ Partial Module MainModule
                         docsOCR.Refresh()
                         If docsOCR.Status = ServiceControllerStatus.Running Then
                             docsOCR.Stop()
-                            docsOCR.WaitForStatus(ServiceControllerStatus.Stopped)
+                            docsOCR.WaitForStatus(ServiceControllerStatus.Stopped, TimeSpan.FromSeconds(30))
                         End If
                     End If
 
@@ -679,7 +679,7 @@ Partial Module MainModule
                         docsOCR.Refresh()
                         If docsOCR.Status = ServiceControllerStatus.Running Then
                             docsOCR.Stop()
-                            docsOCR.WaitForStatus(ServiceControllerStatus.Stopped)
+                            docsOCR.WaitForStatus(ServiceControllerStatus.Stopped, TimeSpan.FromSeconds(30))
                         End If
                     End If
 

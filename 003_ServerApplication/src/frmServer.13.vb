@@ -414,12 +414,13 @@ Partial Public Class frmServer
     Sub StopIndexService()
         Try
             docsOCR.Refresh()
-            ' Only a Running service is stopped, and the loop waits until it reports Stopped.
-            ' Paused or pending states are left as they are.
+            ' Only a Running service is stopped, and the loop waits until it reports Stopped, for
+            ' 30 seconds at most. Paused or pending states are left as they are.
             If docsOCR.Status = ServiceControllerStatus.Running Then
                 'If service is start then stop it
                 docsOCR.Stop()
-                While docsOCR.Status <> ServiceControllerStatus.Stopped
+                Dim stopAsked As DateTime = DateTime.Now
+                While docsOCR.Status <> ServiceControllerStatus.Stopped AndAlso DateTime.Now - stopAsked < TimeSpan.FromSeconds(30)
                     Thread.Sleep(100)
                     docsOCR.Refresh()
                 End While

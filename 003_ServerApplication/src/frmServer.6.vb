@@ -237,8 +237,9 @@ Partial Public Class frmServer
             ' Only a Stopped service is started. A pending state is left alone.
             If docsOCR.Status = ServiceControllerStatus.Stopped Then
                 docsOCR.Start()
-                ' Waits with no timeout, which blocks the form until the service reaches Running.
-                docsOCR.WaitForStatus(ServiceControllerStatus.Running)
+                ' Blocks the form until the service reaches Running. After 30 seconds the wait
+                ' throws, and the Catch logs it.
+                docsOCR.WaitForStatus(ServiceControllerStatus.Running, TimeSpan.FromSeconds(30))
             End If
         Catch ex As Exception
             WriteLogServer(ex.ToString)
@@ -250,11 +251,11 @@ Partial Public Class frmServer
 
     Public Sub Stop_OCRService()
         Try
-            ' Only a Running service is stopped, and the wait below has no timeout.
+            ' Only a Running service is stopped, and the wait below gives up after 30 seconds.
             docsOCR.Refresh()
             If docsOCR.Status = ServiceControllerStatus.Running Then
                 docsOCR.Stop()
-                docsOCR.WaitForStatus(ServiceControllerStatus.Stopped)
+                docsOCR.WaitForStatus(ServiceControllerStatus.Stopped, TimeSpan.FromSeconds(30))
             End If
         Catch ex As Exception
             WriteLogServer(ex.ToString)

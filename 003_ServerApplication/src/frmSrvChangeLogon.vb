@@ -185,8 +185,8 @@ Public Class frmSrvChangeLogon
                 docsOCR.Refresh()
                 If docsOCR.Status = ServiceProcess.ServiceControllerStatus.Running Then
                     docsOCR.Stop()
-                    ' No timeout is given, so the form waits until the service reports Stopped.
-                    docsOCR.WaitForStatus(ServiceProcess.ServiceControllerStatus.Stopped)
+                    ' The form waits until the service reports Stopped, for 30 seconds at most.
+                    docsOCR.WaitForStatus(ServiceProcess.ServiceControllerStatus.Stopped, TimeSpan.FromSeconds(30))
                 End If
             ElseIf strSerName = "MelranexFileServer" Then
                 ' The file server and the SQL instance are stopped only after the user confirms.
@@ -290,7 +290,7 @@ Public Class frmSrvChangeLogon
                     docsOCR.Refresh()
                     If docsOCR.Status = ServiceProcess.ServiceControllerStatus.Stopped Then
                         docsOCR.Start()
-                        docsOCR.WaitForStatus(ServiceProcess.ServiceControllerStatus.Running)
+                        docsOCR.WaitForStatus(ServiceProcess.ServiceControllerStatus.Running, TimeSpan.FromSeconds(30))
                     End If
                 ElseIf strSerName = "MelranexFileServer" Then
                     docsFileServer.Refresh()
