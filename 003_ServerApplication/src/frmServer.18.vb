@@ -345,7 +345,7 @@ Line1:
                         RESOURCE_READER.Dispose()
                         ' Rebuilding master drops server logins, so the application login is
                         ' created again with the stored password.
-                        SqlscriptTobeExec = SqlscriptTobeExec.Replace("DVSBSA_8uSr@CLd8", DVsa)
+                        SqlscriptTobeExec = SqlscriptTobeExec.Replace("DVSBSA_8uSr@CLd8", DVsa.Replace("'", "''"))
                         serverrecollation.ConnectionContext.ExecuteNonQuery(SqlscriptTobeExec)
 
                         WriteLogServer("MELRANEX LOGIN CREATED SUCCESSFULLY")

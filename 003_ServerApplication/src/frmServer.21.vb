@@ -378,7 +378,7 @@ Partial Public Class frmServer
 
                         ' The token in the embedded script is replaced with DVsa before the script
                         ' runs as sa.
-                        strQuery = strQuery.Replace("DVSBSA_8uSr@CLd8", DVsa)
+                        strQuery = strQuery.Replace("DVSBSA_8uSr@CLd8", DVsa.Replace("'", "''"))
 
                         Try
                             sqlsrvsql.ConnectionContext.ExecuteNonQuery(strQuery)

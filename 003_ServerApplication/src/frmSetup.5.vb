@@ -76,7 +76,7 @@ Partial Public Class frmSetup
                 sin.Dispose()
                 'to replace the string if found .
                 Resources = Regex.Replace(Resources, "\bDVSB\b", ledatabase.EditValue.ToString.Trim)
-                Resources = Resources.Replace("DVSBSA_8uSr@CLd8", txtDOCSSApwd.Text.Trim)
+                Resources = Resources.Replace("DVSBSA_8uSr@CLd8", txtDOCSSApwd.Text.Trim.Replace("'", "''"))
                 srv.ConnectionContext.ExecuteNonQuery(Resources)
                 wait.Dispose()
                 Return True 'if everything ok. creating login and user credential in database

@@ -727,7 +727,7 @@ Public Class setupStatus
                         str = streamReader.ReadToEnd
                         streamReader.Close()
                         streamReader.Dispose()
-                        str = str.Replace("DVSBSA_8uSr@CLd8", DVSBsa)
+                        str = str.Replace("DVSBSA_8uSr@CLd8", DVSBsa.Replace("'", "''"))
                         sqlServer.ConnectionContext.ExecuteNonQuery(str)
 
                     End If
