@@ -193,7 +193,7 @@ Partial Public Class frmSetup
 
 
             ' The form stays disabled during the registry writes and the modal status dialog. It
-            ' is re-enabled only after that dialog closes.
+            ' is re-enabled after that dialog closes, or when a step before fails.
             Me.Enabled = False
 
             Registry.LocalMachine.CreateSubKey("Software\Melranex\DVSB\Server").SetValue("InstallDBbyUs", blnInstallDBbyUs)
@@ -221,7 +221,8 @@ Partial Public Class frmSetup
             Me.Enabled = True
 
         Catch ex As Exception
-            frmSetupStatus.Close()
+            If frmSetupStatus IsNot Nothing Then frmSetupStatus.Close()
+            Me.Enabled = True
             WriteLogServer(ex.ToString())
             If show_error = True Then
                 Windows.Forms.MessageBox.Show(ex.ToString())
