@@ -94,13 +94,13 @@ Partial Module MainModule
 
         os_architecture = 64
 
-        Return 1
+      Else
+
+        os_architecture = 32
 
       End If
 
-      os_architecture = 32
-
-      ' Example: a 32-bit system reporting version 6.1 returns 1, while 6.0 or 10.0 returns 0.
+      ' Example: a system reporting version 6.1 returns 1, while 6.0 or 10.0 returns 0.
       v = System.Environment.OSVersion.Version.Major.ToString
 
       If v = "6" Then
