@@ -399,7 +399,7 @@ Partial Public Class frmServer
             ' Build Action array
             For iAction = 0 To actions.Count - 1
                 If iAction = 0 Then 'first fail
-                    actions(iAction) = 2
+                    actions(iAction) = 1
                 ElseIf iAction = 2 Then '2nd fail
                     actions(iAction) = 3
                 ElseIf iAction = 4 Then '3rd fail
