@@ -111,7 +111,8 @@ namespace DevExpress.XtraTreeList
             View.AfterCheck += (s, e) => { if (!syncing) AfterCheckNode?.Invoke(this, new NodeEventArgs((TreeListNode)e.Node.Tag)); };
             View.Click += (s, e) => OnClick(e);
             View.DoubleClick += (s, e) => OnDoubleClick(e);
-            View.MouseDown += (s, e) => { var n = View.GetNodeAt(e.Location); if (n != null && e.Button == MouseButtons.Right) View.SelectedNode = n; OnMouseDown(e); };
+            // As the real control, a press on a node (not on its expand button) focuses it before Click.
+            View.MouseDown += (s, e) => { var n = View.GetNodeAt(e.Location); if (n != null && (e.Button == MouseButtons.Right || e.Button == MouseButtons.Left && View.HitTest(e.Location).Location != TreeViewHitTestLocations.PlusMinus)) View.SelectedNode = n; OnMouseDown(e); };
             View.MouseUp += (s, e) => OnMouseUp(e);
             View.MouseMove += (s, e) => OnMouseMove(e);
             View.MouseHover += (s, e) => OnMouseHover(e);
